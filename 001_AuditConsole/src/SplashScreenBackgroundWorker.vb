@@ -1,0 +1,47 @@
+Option Strict On
+Imports System.ComponentModel
+Imports UIShell = System.Windows.Forms
+Imports System.Windows.Forms
+
+Public Class SplashScreenBackgroundWorker
+    Private WithEvents m_SplashScreenBW As BackgroundWorker
+    ''' <summary>
+    ''' Replaced by a new form on the worker thread when the splash screen starts; CloseSplashScreen
+    ''' closes whichever instance the field holds at that moment.
+    ''' </summary>
+    Private m_frmSplashScreen As frmSplashScreen = New frmSplashScreen
+    Private m_Running As Boolean
+
+    Public Sub New()
+        ' The form runs on the worker's thread while CloseSplashScreen is called from the caller's
+        ' thread; switching off this process-wide check stops Windows Forms throwing on that
+        ' cross-thread Close.
+        Control.CheckForIllegalCrossThreadCalls = False
+        m_Running = False
+    End Sub
+
+    ReadOnly Property Running() As Boolean
+        Get
+            Return (m_Running)
+        End Get
+    End Property
+
+    Public Sub ShowSplashScreen()
+        m_Running = True
+        m_SplashScreenBW = New BackgroundWorker
+        m_SplashScreenBW.RunWorkerAsync()
+    End Sub
+
+    Public Sub CloseSplashScreen()
+        m_Running = False
+        m_frmSplashScreen.Close()
+    End Sub
+
+    Private Sub m_SplashScreenBW_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles m_SplashScreenBW.DoWork
+        System.Windows.Forms.Application.EnableVisualStyles()
+        m_frmSplashScreen = New frmSplashScreen
+        ' Application.Run gives the worker thread its own message loop and blocks it until the
+        ' form closes, which ends the worker.
+        System.Windows.Forms.Application.Run(m_frmSplashScreen)
+    End Sub
+End Class
