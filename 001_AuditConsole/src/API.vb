@@ -29,8 +29,10 @@ Module API
    ByVal dwLanguageId As Integer, ByVal lpBuffer As String, ByVal nSize As Integer, _
    ByVal Arguments As Integer) As Integer
 
-    Declare Auto Function PostMessage Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal Msg As Integer, _
+    Function PostMessage(ByVal hWnd As IntPtr, ByVal Msg As Integer, _
                             ByVal wParam As Short, ByVal lParam As Integer) As Boolean
+        Return Global.Win32.User32.PostMessage(hWnd, Msg, wParam, lParam)
+    End Function
 
 
     Declare Auto Function FindExecutable Lib "shell32.dll" (ByVal lpFile As String, ByVal lpDirectory As String, _

@@ -903,7 +903,7 @@ Public Class RemoteAudit
                 ' the loop with Result set, res stays False, and the packages written so far
                 ' remain in the document.
                 Select Case Entry
-                    Case ERROR_SUCCESS ' Everything provided to check
+                    Case RemoteReg.ERROR_SUCCESS ' Everything provided to check
                     Case 2
                     Case Else
                         Result = "Failed to get key, Error " & CStr(Entry) & " -> " & API.ErrorMessage(Entry)

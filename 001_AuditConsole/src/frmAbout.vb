@@ -1,6 +1,6 @@
 Imports CommonRoutines
 Imports LicDecode
-Imports WNetCS
+Imports WNet
 
 ''' <summary>
 ''' An About dialog that fills its labels in Load from three sources: the application version, the

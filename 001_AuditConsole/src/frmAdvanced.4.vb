@@ -443,7 +443,7 @@ Partial Public Class frmAdvanced
             dvTempList.ValueListItems.Add(Microsoft.Win32.RegistryHive.Users.ToString)
 
             ' The DropDownList style only allows choosing from the list, not typing free text.
-            ugdRemoteAuditRegistryKeys.DisplayLayout.Bands.Item(0).Columns.Item(0).Style = ColumnStyle.DropDownList
+            ugdRemoteAuditRegistryKeys.DisplayLayout.Bands.Item(0).Columns.Item(0).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList
             ugdRemoteAuditRegistryKeys.DisplayLayout.Bands.Item(0).Columns.Item(0).ValueList = dvTempList
 
             'Cell Alignment

@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 
 Imports System.Management
-Imports WNetCS
+Imports WNet
 
 Partial Public Class frmAdvanced
     Inherits System.Windows.Forms.Form

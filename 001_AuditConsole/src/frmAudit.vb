@@ -102,6 +102,19 @@ Partial Public Class frmAudit
     End Sub
 
     ''' <summary>
+    ''' Creates the audit engine on the caller's document and starts its WMI audit on a worker
+    ''' thread; the engine calls ThreadComplete when it has finished.
+    ''' </summary>
+    Private Sub DoAudit()
+        Trace.WriteLine("frmAudit.DoAudit " & SystemName)
+        m_Audit = New RemoteAudit(AddressOf ThreadComplete, XmlDoc, SystemName, UserName, Password)
+        m_Audit.RegKeyToCollect = m_RegKeyToCollect
+        m_AuditThread = New Threading.Thread(AddressOf m_Audit.DoWMIAudit)
+        m_AuditThread.Name = "Remote Audit"
+        m_AuditThread.Start()
+    End Sub
+
+    ''' <summary>
     ''' Runs itself again on the UI thread through Invoke when called from another thread. It
     ''' maps the outcome: a cancel gives Cancel, a non-empty engine Result gives Abort with that
     ''' text, and anything else gives OK. Hide is used instead of Close so the caller can still

@@ -89,6 +89,37 @@ Partial Public Class frmCreateDataBase
 	End Property
 
 	''' <summary>
+	''' Sets up the database maker from the properties and starts it on a worker thread as soon as
+	''' the form loads. A Jet database keeps its software and system sections in two files named
+	''' after the user file, e.g. C:\a.mdb gives C:\a_Software.mdb and C:\a_System.mdb. An upgrade
+	''' runs the upgrade script for the database's current version instead of the schema script.
+	''' </summary>
+	Private Sub frmCreateDataBase_Load(ByVal sender As Object, ByVal e As EventArgs)
+		Trace.WriteLine("frmCreateDataBase.frmCreateDataBase_Load")
+		Try
+			m_CreateDB = New CreateDatabase(AddressOf ThreadComplete)
+			m_CreateDB.DBType = m_DBTypeToCreate
+			m_CreateDB.ConnectionString = m_Connection
+			Dim JetBase As String = IO.Path.ChangeExtension(m_JetFileName, Nothing)
+			m_CreateDB.JetUserDBFileName = m_JetFileName
+			m_CreateDB.JetSoftwareFileName = JetBase & "_Software.mdb"
+			m_CreateDB.JetSystemFileName = JetBase & "_System.mdb"
+			m_CreateDB.ReMakeAll = m_FirstTime
+			If m_UpgradeRequired Then
+				ChangeTitleToUpgrade()
+				m_CreateDB.DDLSchemaFile = Utils.GetUpgradeFile(Utils.GetDBVersion(m_Connection))
+			Else
+				m_CreateDB.DDLSchemaFile = UserSettings.AppBase & "\" & UserSettings.TemplateFolder & "\" & UserSettings.DDLCmdsFile
+			End If
+			m_CreateDBThread = New Threading.Thread(AddressOf m_CreateDB.Start)
+			m_CreateDBThread.Name = "Create Database"
+			m_CreateDBThread.Start()
+		Catch ex As Exception
+			Utils.LogError(cMyClass & "frmCreateDataBase_Load", ex, False)
+		End Try
+	End Sub
+
+	''' <summary>
 	''' Nothing closes here: the flags make the work stop, and ThreadComplete later sets the result.
 	''' Disabling the button prevents repeat clicks.
 	''' </summary>

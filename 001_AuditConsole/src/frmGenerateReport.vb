@@ -122,6 +122,28 @@ Partial Public Class frmGenerateReport
     End Sub
 
     ''' <summary>
+    ''' Starts AssetToXML.GenerateReportData for m_AID on its own thread. It writes the asset XML to
+    ''' m_tmpXMLFile and ends in AssetToXMLComplete, which sets the dialog result. Returns False
+    ''' only when the worker could not be started.
+    ''' </summary>
+    Private Function GenerateReport() As Boolean
+        Trace.WriteLine("frmGenerateReport.GenerateReport AID " & m_AID)
+        GenerateReport = False
+        Try
+            m_AssetToXML = New AssetToXML(m_db, m_AID, m_tmpXMLFile, AddressOf AssetToXMLComplete)
+
+            m_AssetToXMLThread = New Thread(AddressOf m_AssetToXML.GenerateReportData)
+            m_AssetToXMLThread.Name = "Asset To XML"
+            m_AssetToXMLThread.Priority = ThreadPriority.BelowNormal
+            m_AssetToXMLThread.Start()
+
+            GenerateReport = True
+        Catch ex As Exception
+            Utils.LogError("frmGenerateReport.GenerateReport", ex, False)
+        End Try
+    End Function
+
+    ''' <summary>
     ''' The designer also makes this the form's CancelButton, so Esc triggers it. Both flags are set
     ''' so the generator and the completion callback each see the cancel.
     ''' </summary>

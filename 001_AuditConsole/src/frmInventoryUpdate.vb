@@ -1256,6 +1256,49 @@ skip1:
     End Sub
 
     ''' <summary>
+    ''' Runs on the loader thread: lists every *.inv file in the semicolon-separated
+    ''' UserSettings.InvLocations (a missing folder is traced and skipped) and hands the list to
+    ''' FillFilesToLoad. Example: "D:\Audits" holding pc01.inv gives the row Import? False,
+    ''' File Name "pc01.inv", File Path "D:\Audits"; Records stays DBNull until counted.
+    ''' </summary>
+    Private Sub RefreshInvFiles()
+        Trace.WriteLine(cMyClass & "RefreshInvFiles '" & UserSettings.InvLocations & "'")
+        Try
+            Dim dt As DataTable = m_dsFilesToLoad.Tables("Files To Load").Clone
+            For Each InvDir As String In UserSettings.InvLocations.Split(";"c)
+                If InvDir.Length > 0 Then
+                    Try
+                        For Each InvFile As FileInfo In New DirectoryInfo(InvDir).GetFiles("*.inv")
+                            dt.Rows.Add(New Object() {False, DBNull.Value, DBNull.Value, DBNull.Value, InvFile.Name, InvDir})
+                        Next
+                    Catch ex As Exception
+                        Trace.WriteLine(cMyClass & "RefreshInvFiles Err " & ex.Message)
+                    End Try
+                End If
+            Next
+            FillFilesToLoad(dt)
+        Catch ex As Exception
+            Utils.LogError(cMyClass & "RefreshInvFiles", ex, False)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Replaces the rows of the "Files To Load" table with dt, on the UI thread once the form has a
+    ''' window. Only then does the grid hold the list, so m_GridAttachedToDataTable follows it;
+    ''' before the form is first shown the loader thread reads the table itself.
+    ''' </summary>
+    Private Sub FillFilesToLoad(ByVal dt As DataTable)
+        If Me.InvokeRequired Then
+            Me.Invoke(New DelegateSubDataTable(AddressOf FillFilesToLoad), New Object() {dt})
+        Else
+            m_dsFilesToLoad.Tables("Files To Load").Clear()
+            m_dsFilesToLoad.Tables("Files To Load").Merge(dt)
+            m_GridAttachedToDataTable = Me.IsHandleCreated
+            EnableStart()
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Replaces the default spin behaviour: NextItem counts down and PreviousItem counts up, each
     ''' kept inside MinValue..MaxValue (0 to 99 for days). Example: at 0 a down click leaves 0, and
     ''' at 98 an up click gives 99.

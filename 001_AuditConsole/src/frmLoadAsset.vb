@@ -149,6 +149,27 @@ Partial Public Class frmLoadAsset
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Opens the user's database in a transaction that ThreadComplete commits or rolls back, then
+    ''' loads DocToLoad, or the .inv file InvFileToLoad when no document is given, on a worker
+    ''' thread. Returns False when the transaction cannot be started.
+    ''' </summary>
+    Private Function DoLoad() As Boolean
+        Trace.WriteLine("frmLoadAsset.DoLoad")
+        m_db.ConnectionString = UserSettings.DataBaseConnection
+        If m_db.BeginTransaction().Length > 0 Then Return False
+        If DocToLoad Is Nothing Then
+            m_LoadAsset = New LoadAsset(AddressOf ThreadComplete, InvFileToLoad, m_db, m_hWnd)
+            m_LoadAssetThread = New Thread(AddressOf m_LoadAsset.LoadINVFile)
+        Else
+            m_LoadAsset = New LoadAsset(AddressOf ThreadComplete, DocToLoad, m_db, m_hWnd)
+            m_LoadAssetThread = New Thread(AddressOf m_LoadAsset.LoadFromXMLDoc)
+        End If
+        m_LoadAssetThread.Name = "Load Asset"
+        m_LoadAssetThread.Start()
+        Return True
+    End Function
+
     Private Sub ThreadComplete()
         Trace.WriteLine("frmLoadAsset.ThreadComplete")
         ' Abort stays the result for both a cancel and a loader that reports a Result message;

@@ -327,6 +327,59 @@ Partial Public Class frmMain
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Rebuilds nNodeLic from LicenseMapper in three levels: a node per vendor (tag "V" and the
+    ''' vendor), under it a node per product name (ArrayList tag "v", vendor, name), and under that
+    ''' a node per licence record (tag "I" and the LicID) whose machines AddAssetNodes loads when it
+    ''' is selected. A licence label is its versions and serial number followed by installations
+    ''' found and licences bought, e.g. "2003 - ABC-123 ( 12 / 10 )". ClearNodes empties the branch
+    ''' first; TreeRefresh has already emptied it and passes False.
+    ''' </summary>
+    Private Sub RebuildSoftwareLicenseRecords(ByVal ClearNodes As Boolean)
+        Trace.WriteLine("frmMain.RebuildSoftwareLicenseRecords " & ClearNodes)
+
+        Try
+            If ClearNodes Then nNodeLic.Nodes.Clear()
+
+            Dim oLicenses As New DataTable
+            m_db.FillDataTable("SELECT LicID, Vendor, Name, Versions, LicenseSerialNum, NumLicenses FROM LicenseMapper ORDER BY Vendor, Name, Versions", oLicenses)
+
+            Dim nVendor As UltraTreeNode = Nothing
+            Dim nName As UltraTreeNode = Nothing
+            Dim sVendor As String = Nothing
+            Dim sName As String = Nothing
+            Dim dtrRow As DataRow
+            For Each dtrRow In oLicenses.Rows
+                ' The rows arrive sorted, so a change of vendor or name starts a new branch.
+                If nVendor Is Nothing OrElse GetRowString(dtrRow, "Vendor") <> sVendor Then
+                    sVendor = GetRowString(dtrRow, "Vendor")
+                    nVendor = nNodeLic.Nodes.Add("L." & nNodeLic.Nodes.Count, sVendor)
+                    nVendor.Tag = "V" & sVendor
+                    nName = Nothing
+                End If
+                If nName Is Nothing OrElse GetRowString(dtrRow, "Name") <> sName Then
+                    sName = GetRowString(dtrRow, "Name")
+                    nName = nVendor.Nodes.Add(nVendor.Key & "." & nVendor.Nodes.Count, sName)
+                    Dim oParams As New ArrayList
+                    oParams.Add("v")
+                    oParams.Add(sVendor)
+                    oParams.Add(sName)
+                    nName.Tag = oParams
+                End If
+
+                Dim iLicID As Int32 = GetRowInteger(dtrRow, "LicID", 0, True)
+                Dim sText As String = GetRowString(dtrRow, "Versions")
+                If GetRowString(dtrRow, "LicenseSerialNum").Length > 0 Then sText &= " - " & GetRowString(dtrRow, "LicenseSerialNum")
+                Dim nLic As UltraTreeNode
+                nLic = nName.Nodes.Add(nName.Key & "." & nName.Nodes.Count, sText & " ( " & GenSoftwareLicenseTotal(iLicID).Count & " / " & GetRowInteger(dtrRow, "NumLicenses", 0, True) & " )")
+                nLic.Tag = "I" & iLicID
+            Next dtrRow
+
+        Catch ex As Exception
+            LogError("frmMain.RebuildSoftwareLicenseRecords", ex, False)
+        End Try
+    End Sub
+
     'This second step of the dictionary is so that on your first display you have the top level nodes
     '  then the second part loads the leaves.  Otherwise the whole dictionary load stalled the interface too much.
     Private Sub RefreshDictionaryFillIn()

@@ -497,6 +497,9 @@ Partial Public Class frmMain
 
     Private Sub StartAssetTableMapThread()
         Trace.WriteLine("frmMain.StartAssetTableMapThread")
+        Dim AssetTableMapThread As New Threading.Thread(AddressOf CacheAssetTableMapThread)
+        AssetTableMapThread.Name = "Cache Asset Table Map"
+        AssetTableMapThread.Start()
     End Sub
 
     ''' <summary>

@@ -419,6 +419,48 @@ Partial Public Class frmMain
         End Try
     End Function
 
+    ''' <summary>
+    ''' Lists the machines whose OS has the serial number Ref. OS is the serial node's tree text, which
+    ''' becomes the title with its count suffix; the caption is shown as a column, since the same serial
+    ''' can be reported under more than one OS caption.
+    ''' </summary>
+    Private Function GenOperatingSerialNumReport(ByVal OS As String, ByVal Ref As String) As Boolean
+        Trace.WriteLine("frmMain.GenOperatingSerialNumReport")
+        Dim SQL As String
+        Dim Ans As String
+        Try
+            GenOperatingSerialNumReport = False
+
+            SQL = "##TITLE#" & vbNewLine
+            SQL = SQL & OS & vbNewLine
+
+            SQL = SQL & "##VERTICAL#" & vbNewLine
+            SQL = SQL & "false" & vbNewLine
+
+            SQL = SQL & "##SQL#" & vbNewLine
+            ' Ref is the serial number from the node tag; its quotes are doubled so it stays
+            ' inside the literal.
+            SQL = SQL & "SELECT DISTINCT Asset.[AssetID] AS [Asset ID], " & _
+                "Win32_OperatingSystem.[RegisteredUser] AS [Registered User], " & _
+                "Win32_ComputerSystem.[PC_Domain] AS [Domain Name], " & _
+                "Win32_ComputerSystem.[PC_Name] AS [Computer Name], " & _
+                "Win32_OperatingSystem.[Caption] AS [Operating system] " & vbNewLine & _
+                "FROM ((Asset LEFT JOIN Win32_OperatingSystem ON Win32_OperatingSystem.AID = Asset.AID) " & vbNewLine & _
+                "LEFT JOIN Win32_ComputerSystem ON Win32_ComputerSystem.AID = Asset.AID) " & vbNewLine & _
+                "WHERE Win32_OperatingSystem.[SerialNumber] = '" & Ref.Replace("'", "''") & "' " & vbNewLine & _
+                "ORDER BY 1,2,3,4"
+
+            Ans = RunQuery(SQL, False, True)
+            If Ans.Length = 0 Then
+                GenOperatingSerialNumReport = True
+            Else
+                Trace.WriteLine("frmMain.GenOperatingSerialNumReport Query failed '" & Ans & "'")
+            End If
+        Catch e As Exception
+            LogError("frmMain.GenOperatingSerialNumReport", e, False)
+        End Try
+    End Function
+
     'Software matching files report for this package
     Private Function GenSoftwareFileMatchReport(ByVal al As System.Collections.ArrayList, _
                         ByVal TreeNode As UltraTreeNode) As Boolean
@@ -533,6 +575,78 @@ Partial Public Class frmMain
             End If
         Catch e As Exception
             LogError("frmMain.GenSoftwareFileMatchReport", e, False)
+        End Try
+    End Function
+
+    'Software registry report for this package
+    Private Function GenSoftwareRegReport(ByVal al As System.Collections.ArrayList, _
+                        ByVal TreeNode As UltraTreeNode) As Boolean
+        ' Per-package report for a registry node. The tag list holds "R", the registered name,
+        ' the creator and the version, and the report lists the computers where that package is
+        ' registered, matched the same way as AddRegNodes.
+        Trace.WriteLine("frmMain.GenSoftwareRegReport")
+        Dim Name, Creator, Version As String
+        Dim SQL As String
+        Dim Ans As String
+        Try
+            GenSoftwareRegReport = False
+
+            ' Exactly four items, as AddRegNodes requires.
+            If al Is Nothing OrElse al.Count <> 4 Then
+                Trace.WriteLine("frmMain.GenSoftwareRegReport Arg count wrong!")
+                Exit Function
+            End If
+
+            Name = CType(al.Item(1), String)
+            Creator = CType(al.Item(2), String)
+            Version = CType(al.Item(3), String)
+
+            ' With Name "Pkg", Creator "Acme", Version "2.1" and three child nodes, the title is
+            ' "Pkg From 'Acme' Version 2.1 ( 3 )".
+            Ans = Name
+            If Creator.Length > 0 Then
+                Ans = Ans & " From '" & Creator & "'"
+            End If
+            If Version.Length > 0 Then
+                Ans = Ans & " Version " & Version
+            End If
+            Ans = Ans & " ( " & TreeNode.Nodes.Count & " )"
+
+            'Report title
+            SQL = "##TITLE#" & vbNewLine
+            SQL = SQL & Ans & vbNewLine
+
+            SQL = SQL & "##SQL#" & vbNewLine
+            SQL = SQL & "SELECT DISTINCT Asset.[AssetID] AS [Asset ID], " & _
+                "Win32_OperatingSystem.[RegisteredUser] AS [Registered User], " & _
+                "Win32_ComputerSystem.[PC_Domain] AS [Domain Name], " & _
+                "Win32_ComputerSystem.[PC_Name] AS [Computer Name] " & vbNewLine & _
+                "FROM (((Asset LEFT JOIN Win32_OperatingSystem ON Win32_OperatingSystem.AID = Asset.AID) " & vbNewLine & _
+                "LEFT JOIN Win32_ComputerSystem ON Win32_ComputerSystem.AID = Asset.AID) " & vbNewLine & _
+                "LEFT JOIN Win32_RegisteredPackage ON Win32_RegisteredPackage.AID = Asset.AID) " & vbNewLine & _
+                "WHERE Win32_RegisteredPackage.RegisteredName='" & Name.Replace("'", "''") & "' "
+
+            ' An empty creator or version matches null or blank values, as in AddRegNodes.
+            If Creator.Length > 0 Then
+                SQL = SQL & "AND Win32_RegisteredPackage.Creator='" & Creator.Replace("'", "''") & "' "
+            Else
+                SQL = SQL & "AND (Win32_RegisteredPackage.Creator is null OR Win32_RegisteredPackage.Creator = '') "
+            End If
+            If Version.Length > 0 Then
+                SQL = SQL & "AND Win32_RegisteredPackage.Version='" & Version.Replace("'", "''") & "' "
+            Else
+                SQL = SQL & "AND (Win32_RegisteredPackage.Version is null or Win32_RegisteredPackage.Version = '') "
+            End If
+            SQL = SQL & vbNewLine & "ORDER BY 1,2,3,4"
+
+            Ans = RunQuery(SQL, False, True)
+            If Ans.Length = 0 Then
+                GenSoftwareRegReport = True
+            Else
+                Trace.WriteLine("frmMain.GenSoftwareRegReport Query failed '" & Ans & "'")
+            End If
+        Catch e As Exception
+            LogError("frmMain.GenSoftwareRegReport", e, False)
         End Try
     End Function
 

@@ -18,6 +18,77 @@ Partial Public Class frmMain
 #End Region  'Enums
 
     ''' <summary>
+    ''' Runs a report script (##TITLE#, ##SQL#, ##ONETABLE#, ... markers, or bare SQL) through
+    ''' Utils.CreateReport into m_CurrentDS, m_CurrentReport, m_Queries and m_Operations. User SQL
+    ''' (UserQuery) selects the Easy builder node first, so ID_ReQuery runs m_CurrentReport again.
+    ''' With ShowGrid the HTML is also written to m_tmpHTMLFile and GridOrHtml shows the grid or the
+    ''' page; without it only the data is loaded and the view is left to the caller. Returns "" on
+    ''' success, otherwise the error text.
+    ''' </summary>
+    Public Function RunQuery(ByVal Script As String, ByVal UserQuery As Boolean, ByVal ShowGrid As Boolean) As String
+        Trace.WriteLine(cMyClass & "RunQuery UserQuery " & UserQuery.ToString & " ShowGrid " & ShowGrid.ToString)
+
+        Dim ValidReport As Boolean = False
+        Dim HTMLFile As String = Nothing
+        Dim Result As String = ""
+
+        Try
+            If UserQuery Then
+                ' The selection is only moved; m_IgnoreSelect stops TreeSelect from running the
+                ' easy builder's own query over this one.
+                m_IgnoreSelect = True
+                UltraTree1.ActiveNode = nNodeEasyBuilder
+                nNodeEasyBuilder.Selected = True
+                m_IgnoreSelect = False
+            End If
+
+            ' Report results are read only, whatever table was edited before.
+            m_RowEdit = RowEditMode.NoEdit
+
+            ' A Nothing HTML file makes CreateReport fill the dataset only.
+            If ShowGrid Then
+                HTMLFile = m_tmpHTMLFile
+            End If
+
+            ' No assembly: the script is in the string.
+            If Not Utils.CreateReport(Nothing, _
+                                      UserSettings.UserBase, _
+                                      m_db, _
+                                      Script, _
+                                      HTMLFile, _
+                                      Nothing, _
+                                      ValidReport, _
+                                      m_dtGridColumnMap, _
+                                      True, _
+                                      m_CurrentReport, _
+                                      m_CurrentDS, _
+                                      m_Queries, _
+                                      m_Operations) Then
+                If ValidReport Then
+                    Result = "The query failed to run"
+                Else
+                    Result = "The query could not be read"
+                End If
+                Trace.WriteLine(cMyClass & "RunQuery " & Result)
+                Exit Try
+            End If
+
+            If ShowGrid Then
+                UltraGrid1.DisplayLayout.Appearance.ImageBackground = Nothing
+                lblContextMessage.Visible = False
+                ' The node is not checked again, as the report for it is the one just run.
+                GridOrHtml(False)
+            End If
+
+        Catch ex As Exception
+            Utils.LogError(cMyClass & "RunQuery", ex, False)
+            Result = ex.Message
+        End Try
+
+        Return Result
+    End Function
+
+    ''' <summary>
     ''' Rebuilds the display for the current report. Tree nodes of category A, W or G, and M nodes
     ''' for GeneralEquipmentRecords, go to their own loaders and return early. Otherwise the HTML
     ''' button chooses the browser. On the grid path, a one-table result picks its layout from the

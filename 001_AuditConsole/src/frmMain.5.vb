@@ -188,7 +188,7 @@ Partial Public Class frmMain
                         Dim SplitExpected() As String
                         Dim SQLCmd As String
 
-                        SplitExpected = CommonRoutines.UserSettings.DataBaseVersionExpected.Split("."c)
+                        SplitExpected = UserSettings.DataBaseVersionExpected.Split("."c)
 
                         If SplitExpected.Length = 3 Then
                             Try
@@ -199,7 +199,7 @@ Partial Public Class frmMain
                                 Trace.WriteLine("frmMain.SQLCmdComplete Err " & ex.Message)
                             End Try
                         Else
-                            Trace.WriteLine("frmMain.SQLCmdComplete Version format error '" & CommonRoutines.UserSettings.DataBaseVersionExpected & "'")
+                            Trace.WriteLine("frmMain.SQLCmdComplete Version format error '" & UserSettings.DataBaseVersionExpected & "'")
                         End If
 
                         ' If the database version reaches the expected one, the real NetworkAudit
@@ -386,8 +386,8 @@ Partial Public Class frmMain
 
                     ' Len of a Nothing string is 0 in VB, so an unset saved tag skips the restore.
                     ' Because of the flag, the restore happens only once.
-                    If (Not m_FormMainLoaded) And (Len(CommonRoutines.UserSettings.SelectedAssetTreeTag) > 0) Then
-                        SelectNodeContainingTag(CommonRoutines.UserSettings.SelectedAssetTreeTag, UltraTree1.Nodes)
+                    If (Not m_FormMainLoaded) And (Len(UserSettings.SelectedAssetTreeTag) > 0) Then
+                        SelectNodeContainingTag(UserSettings.SelectedAssetTreeTag, UltraTree1.Nodes)
                     End If
                     m_FormMainLoaded = True
 

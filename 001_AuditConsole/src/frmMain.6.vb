@@ -392,6 +392,135 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
+    ''' Empties the popup menu Key and removes from the toolbars manager every query button and sub
+    ''' menu that CreateMenuTree made for it (their keys start with Key and a "."), so that the menu
+    ''' can be built again with the same keys.
+    ''' </summary>
+    Private Sub ClearPopupMenu(ByVal Key As String)
+        Dim Popup As PopupMenuTool
+        Dim Tool As ToolBase
+        Dim ToolsToRemove As New ArrayList
+
+        Try
+            Trace.WriteLine("frmMain.ClearPopupMenu " & Key)
+            Popup = CType(UltraToolbarsManager1.Tools(Key), PopupMenuTool)
+            Popup.Tools.Clear()
+
+            ' Collected first, as the collection must not change while it is walked.
+            For Each Tool In UltraToolbarsManager1.Tools
+                If Tool.Key.StartsWith(Key & ".") Then
+                    ToolsToRemove.Add(Tool)
+                End If
+            Next
+            For Each Tool In ToolsToRemove
+                UltraToolbarsManager1.Tools.Remove(Tool)
+            Next
+        Catch Ex As Exception
+            LogError("frmMain.ClearPopupMenu", Ex, False)
+        End Try
+
+    End Sub
+
+    ' Build popup menu Key from directory FilePath picking up .ext files, one sub menu per directory
+    Private Sub CreateMenuTree(ByVal Key As String, ByVal FilePath As String, ByVal Ext As String)
+        Dim Popup As PopupMenuTool
+        Dim SubPopup As PopupMenuTool
+        Dim Button As ButtonTool
+        Dim BaseKey As String
+        Dim ToolKey As String
+        Dim sFiles() As String
+        Dim sEntry As String
+
+        Try
+            Trace.WriteLine("frmMain.CreateMenuTree Path " & FilePath)
+            Popup = CType(UltraToolbarsManager1.Tools(Key), PopupMenuTool)
+            ' Every tool of the menu, at any depth, is keyed by the menu's own key ("ID_SQLStandard"
+            ' or "ID_SQLMine"), a "." and the full path, as Cmds and ClearPopupMenu expect. Files
+            ' come before sub menus, as in CreateSQLTree, and the extension test ignores case.
+            BaseKey = Key.Split("."c)(0)
+            sFiles = Directory.GetFiles(FilePath)
+            For Each sEntry In sFiles
+                If (sEntry.ToUpper.EndsWith(Ext.ToUpper) = True) Then
+                    ToolKey = BaseKey & "." & sEntry
+                    Button = New ButtonTool(ToolKey)
+                    Button.SharedProps.Caption = Path.GetFileNameWithoutExtension(sEntry)
+                    ' Cmds runs the query file named in the Tag.
+                    Button.Tag = sEntry
+                    UltraToolbarsManager1.Tools.Add(Button)
+                    Popup.Tools.Add(Button)
+                End If
+            Next
+            sFiles = Directory.GetDirectories(FilePath)
+            For Each sEntry In sFiles
+                ToolKey = BaseKey & "." & sEntry
+                SubPopup = New PopupMenuTool(ToolKey)
+                SubPopup.SharedProps.Caption = Path.GetFileName(sEntry)
+                SubPopup.AllowTearaway = False
+                UltraToolbarsManager1.Tools.Add(SubPopup)
+                Popup.Tools.Add(SubPopup)
+                CreateMenuTree(ToolKey, sEntry, Ext)
+            Next
+        Catch Ex As Exception
+            LogError("frmMain.CreateMenuTree", Ex, False)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' A standard query file or folder was created, changed or deleted. The watcher raises this on
+    ''' a thread-pool thread, so the call is passed to the UI thread first. There the Standard menu
+    ''' is flagged to be rebuilt when next opened, and the Standard tree branch is reloaded.
+    ''' </summary>
+    Private Sub OnSQLStandardChanged(ByVal sender As Object, ByVal e As FileSystemEventArgs)
+        Try
+            If Me.InvokeRequired Then
+                ' BeginInvoke does not wait, so a busy UI thread does not hold up the watcher.
+                Me.BeginInvoke(New FileSystemEventHandler(AddressOf OnSQLStandardChanged), New Object() {sender, e})
+                Exit Sub
+            End If
+            Trace.WriteLine("frmMain.OnSQLStandardChanged " & e.ChangeType.ToString & " '" & e.FullPath & "'")
+
+            m_RebuildStandardMenu = True
+            m_RebuildStandardTree = False
+            nNodeStandard.Nodes.Clear()
+            CreateSQLTree(nNodeStandard, UserSettings.AppBase & "\Queries\Standard", ".sql")
+        Catch ex As Exception
+            Trace.WriteLine("frmMain.OnSQLStandardChanged Err " & ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A rename needs the same rebuild as any other change.
+    ''' </summary>
+    Private Sub OnSQLStandardRenamed(ByVal sender As Object, ByVal e As RenamedEventArgs)
+        OnSQLStandardChanged(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' As OnSQLStandardChanged, for the user's own queries: the Mine menu and tree branch.
+    ''' </summary>
+    Private Sub OnSQLMineChanged(ByVal sender As Object, ByVal e As FileSystemEventArgs)
+        Try
+            If Me.InvokeRequired Then
+                Me.BeginInvoke(New FileSystemEventHandler(AddressOf OnSQLMineChanged), New Object() {sender, e})
+                Exit Sub
+            End If
+            Trace.WriteLine("frmMain.OnSQLMineChanged " & e.ChangeType.ToString & " '" & e.FullPath & "'")
+
+            m_RebuildMineMenu = True
+            m_RebuildMineTree = False
+            nNodeMine.Nodes.Clear()
+            CreateSQLTree(nNodeMine, UserSettings.UserBase & "\Queries\Mine", ".sql")
+        Catch ex As Exception
+            Trace.WriteLine("frmMain.OnSQLMineChanged Err " & ex.Message)
+        End Try
+    End Sub
+
+    Private Sub OnSQLMineRenamed(ByVal sender As Object, ByVal e As RenamedEventArgs)
+        OnSQLMineChanged(sender, e)
+    End Sub
+
+    ''' <summary>
     ''' Maps a menu name to the view or report it opens; a report case leaves the Select when its
     ''' generator returns True and resets the background otherwise, and every path ends at
     ''' EndOfStuff.

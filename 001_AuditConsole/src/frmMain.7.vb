@@ -152,6 +152,41 @@ Partial Public Class frmMain
     End Function
 
     ''' <summary>
+    ''' Audits the machine the console runs on, with no logon prompt, and marks its asset to be
+    ''' selected by the caller's next tree refresh.
+    ''' </summary>
+    Private Sub AuditThisPC()
+        Trace.WriteLine("frmMain.AuditThisPC")
+        m_AssetNodeToSelectOnTreeRefresh = AuditAsset(Environment.MachineName)
+    End Sub
+
+    ''' <summary>
+    ''' Lets the user pick one or more .inv files and loads each into the database through the load
+    ''' dialog, stopping once the licence limit is reached; the tree is then refreshed.
+    ''' </summary>
+    Private Sub SelectAndLoadInvFiles()
+        Trace.WriteLine("frmMain.SelectAndLoadInvFiles")
+        Try
+            Dim dlg As New OpenFileDialog
+            dlg.Filter = "Inventory files (*.inv)|*.inv"
+            dlg.Multiselect = True
+            If dlg.ShowDialog(Me) <> DialogResult.OK Then Exit Try
+
+            For Each InvFile As String In dlg.FileNames
+                Trace.WriteLine("frmMain.SelectAndLoadInvFiles Loading '" & InvFile & "'")
+                Dim aLoadAsset As New frmLoadAsset
+                aLoadAsset.Main_hWnd = m_hWnd
+                aLoadAsset.InvFileToLoad = InvFile
+                aLoadAsset.ShowDialog(Me)
+                If aLoadAsset.LicenceLimitReached Then Exit For
+            Next
+            TreeRefresh()
+        Catch ex As Exception
+            Utils.LogError("frmMain.SelectAndLoadInvFiles", ex, False)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Expects "AID,TableName", for example "42,Win32_DiskDrive", which gives h = 42 and
     ''' TableToView "Win32_DiskDrive". With no comma, i is -1, Substring throws, and the exception
     ''' is only logged.

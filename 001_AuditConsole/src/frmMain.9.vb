@@ -1302,4 +1302,72 @@ ByeBye:
             LogError("frmMain.Cmds", ex, False)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Asks for the new database in the open dialog in create mode, opened on the SQL server tab
+    ''' when UseInitalDBType is set and the setup wizard chose SQL Server. The create dialog then
+    ''' builds the schema; only when it succeeds is the new connection stored and used, as ID_Open
+    ''' does, and True returned. A failure shows the create dialog's Result.
+    ''' </summary>
+    Private Function CreateNewDataBase(ByVal FirstTime As Boolean, ByVal UseInitalDBType As Boolean) As Boolean
+        Trace.WriteLine("frmMain.CreateNewDataBase " & FirstTime & " " & UseInitalDBType)
+        Dim Created As Boolean = False
+        Try
+            Dim dlg As New frmOpenDatabase
+            dlg.InitialDirectory = UserSettings.UserBase & "\" & UserSettings.DatabasesFolder
+            dlg.CreateDB = True
+            If UseInitalDBType AndAlso m_InitalDBType = "SQLSERVER" Then dlg.DBTypeSelected = frmOpenDatabase.dbType.SQL
+            If dlg.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Exit Try
+
+            ' As in ID_Open, the stored ConnectionString carries the SQL password through
+            ' EnDeCrypt, while the create dialog connects with the password as entered.
+            Dim ConnectionString As String = Nothing
+            Dim frmDBCreate As New frmCreateDataBase
+            frmDBCreate.FirstTime = FirstTime
+            frmDBCreate.DBTypeToCreate = CreateDatabase.DB_Type.MSQL
+            frmDBCreate.JetFileName = ""
+            Select Case dlg.DBTypeSelected
+                Case frmOpenDatabase.dbType.Jet
+                    ' A bare file name goes in the databases folder, as in ID_Open.
+                    Dim jf As String = dlg.JetFileName
+                    If Path.GetDirectoryName(jf) = "" Then jf = UserSettings.UserBase & "\" & UserSettings.DatabasesFolder & "\" & jf
+                    ConnectionString = "Provider='Microsoft.Jet.OLEDB.4.0';Data Source='" & jf.Replace("'", "''") & "';User ID=Admin;Password=;"
+                    frmDBCreate.DBTypeToCreate = CreateDatabase.DB_Type.Jet
+                    frmDBCreate.JetFileName = jf
+                    frmDBCreate.Connection = ConnectionString
+                Case frmOpenDatabase.dbType.SQL
+                    ConnectionString = "Provider='SQLOLEDB';Data Source='" & dlg.SQLServerName & "';Initial Catalog='" & dlg.SQLDatabaseName & "';"
+                    If dlg.SQLSecurityToUse = frmOpenDatabase.SQLSecurityMode.Integrated Then
+                        ConnectionString &= "integrated security=SSPI;"
+                        frmDBCreate.Connection = ConnectionString
+                    Else
+                        ConnectionString &= "user id=" & dlg.SQLUserName & ";"
+                        frmDBCreate.Connection = ConnectionString & "password=" & dlg.SQLPassword & ";"
+                        ConnectionString &= "password=" & EnDeCrypt(dlg.SQLPassword) & ";"
+                    End If
+                Case frmOpenDatabase.dbType.MSDE
+                    ConnectionString = "Provider='SQLOLEDB';Data Source='" & SystemInformation.ComputerName & "\galnoFen';Initial Catalog='GALNOFENSQL';user id=sa;"
+                    frmDBCreate.Connection = ConnectionString & "password=<sa-password>;"
+                    ConnectionString &= "password=" & EnDeCrypt("<sa-password>") & ";"
+            End Select
+
+            If frmDBCreate.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                UserSettings.DataBaseConnection = ConnectionString
+                m_db.ConnectionString = ConnectionString
+                m_frmInventoryUpdate.DataBaseConnection = ConnectionString
+                m_frmAuditAssets.DataBaseConnection = ConnectionString
+                UpdateDBConnection()
+                Created = True
+            Else
+                Dim msg As New frmShowMessage
+                msg.Text = "Create database"
+                msg.Message = frmDBCreate.Result
+                msg.ShowDialog(Me)
+            End If
+        Catch ex As Exception
+            LogError("frmMain.CreateNewDataBase", ex, False)
+        End Try
+        Trace.WriteLine("frmMain.CreateNewDataBase Complete " & Created)
+        Return Created
+    End Function
 End Class

@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.Diagnostics
 Imports Microsoft.Win32
-Imports WNetCS
+Imports WNet
 Imports CommonRoutines
 Imports System.DirectoryServices
 

@@ -70,6 +70,20 @@ Partial Public Class frmRefreshDictionary
     End Sub
 
     ''' <summary>
+    ''' Starts the refresh of db on a worker thread; it ends in ThreadComplete. Returns False when no
+    ''' database is open.
+    ''' </summary>
+    Private Function DoRefresh() As Boolean
+        Trace.WriteLine(cMyClass & "DoRefresh")
+        If Not db.IsDBOpen Then Return False
+        m_RefreshDictionary = New RefreshDictionary(AddressOf ThreadComplete, db)
+        m_RefreshThread = New Threading.Thread(AddressOf m_RefreshDictionary.Start)
+        m_RefreshThread.Name = "Refresh Dictionary"
+        m_RefreshThread.Start()
+        Return True
+    End Function
+
+    ''' <summary>
     ''' May run on the worker thread, so it re-invokes itself on the UI thread; there a user cancel
     ''' gives Abort with a fixed message, a non-empty worker Result gives Abort with that text, and
     ''' an empty one gives OK.

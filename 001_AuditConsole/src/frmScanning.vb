@@ -29,6 +29,25 @@ Public Class frmScanning
     End Sub
 
 #Region "Form overrides"
+    ''' <summary>
+    ''' Loads the animation, starts collecting the server names on a worker thread, which ends in
+    ''' ThreadComplete, and starts animating while it runs.
+    ''' </summary>
+    Private Sub frmScanning_Load(ByVal sender As Object, ByVal e As EventArgs)
+        Trace.WriteLine("frmScanning.frmScanning_Load")
+        Try
+            m_animatedImage = New Bitmap(Me.GetType.Assembly.GetManifestResourceStream("AuditConsole.Scanning.gif"))
+            m_ServerNames = New ServerNames(AddressOf ThreadComplete)
+            m_ServerNames.NetworkScanList = dtNetworkScanList
+            m_GetServerNames = New System.Threading.Thread(AddressOf m_ServerNames.BeginProcessing)
+            m_GetServerNames.Name = "Get Server Names"
+            m_GetServerNames.Start()
+            AnimateImage()
+        Catch ex As Exception
+            Utils.LogError("frmScanning.frmScanning_Load", ex, False)
+        End Try
+    End Sub
+
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Trace.WriteLine("frmScanning.btnCancel_Click")
         Try

@@ -1,9 +1,9 @@
 Imports CommonRoutines
 Imports System.IO
 Imports System.Windows.Forms
-Imports Interop.ADOX
+Imports ADOX
 Imports ADODB
-Imports Interop.msjro
+Imports JRO
 Imports SysReflect = System.Reflection
 
 Module JetUtils

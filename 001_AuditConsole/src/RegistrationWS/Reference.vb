@@ -43,7 +43,7 @@ Namespace RegistrationWS
             MyBase.New
             ' The assignment goes through the shadowed Url setter below. At this point MyBase.Url
             ' has no local endpoint yet, so the setter never clears credentials here.
-            Me.Url = Global.AuditConsole.My.MySettings.Default.AuditConsole_RegistrationWS_Registration
+            Me.Url = Global.AuditConsole.MySettings.Default.AuditConsole_RegistrationWS_Registration
             ' A localhost endpoint on port 1024 or above gets default credentials. Setting
             ' UseDefaultCredentials through the shadowed property flips the explicit flag to True,
             ' so the next line must follow it to mark the choice as automatic again.

@@ -34,7 +34,7 @@ Namespace UpdateWS
             MyBase.New
             ' The endpoint comes from the application setting with exactly this key name. Renaming
             ' the setting means changing this line.
-            Me.Url = Global.AuditConsole.My.MySettings.Default.AuditConsole_UpdeateWS_AuditConsoleUpdate
+            Me.Url = Global.AuditConsole.MySettings.Default.AuditConsole_UpdeateWS_AuditConsoleUpdate
             If (Me.IsLocalFileSystemWebService(Me.Url) = true) Then
                 ' Setting the property marks the choice as explicit, so the next line has to reset
                 ' the flag to keep it automatic.
