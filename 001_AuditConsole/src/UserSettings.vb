@@ -1029,10 +1029,10 @@ Friend Module UserSettings
             ' first match is changed.
             For Each node In baseNodes
                 'this is the key
-                key = node.Attributes.Item("key").Value
+                key = node.Attributes.ItemOf("key").Value
                 If key = elementName Then
                     'existing just set the value
-                    node.Attributes.Item("value").Value = value
+                    node.Attributes.ItemOf("value").Value = value
                     UpdateNode = True
                     ' Stopping at the first match leaves any later duplicate with its old value.
                     Exit For

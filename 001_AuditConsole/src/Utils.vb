@@ -1117,7 +1117,7 @@ Module Utils
 
 		' Create empty Jet database in background command to avoid AV birthmark issues !!
 		Dim createdb As New ProcessStartInfo
-		createdb.FileName = UserSettings.AppBase & "\JetUtils.exe"
+		createdb.FileName = IO.Path.Combine(UserSettings.AppBase, "JetUtils.exe")
 		createdb.Arguments = "CreateJetDBFile," & FilePath & "," & OverWriteDBFile
 		createdb.CreateNoWindow = True
 		createdb.ErrorDialog = False
@@ -1129,11 +1129,12 @@ Module Utils
 			Result.WaitForExit(15000)
 			If Result.HasExited Then
 				Trace.WriteLine("Utils.CreateJetDBFileCmd complete ExitCode " & Result.ExitCode)
-				' -1 is the helper's success code. Zero and every other value count as failure.
-				If Result.ExitCode = -1 Then
+				' -1 is the helper's success code (255 where exit codes are 8-bit). Zero and every
+				' other value count as failure.
+				If Result.ExitCode = -1 OrElse Result.ExitCode = 255 Then
 					Succeeded = True
 				Else
-					If Result.ExitCode = 900 Then
+					If Result.ExitCode = 900 OrElse Result.ExitCode = (900 And &HFF) Then
 						NoJet4Installed = True
 					End If
 					Succeeded = False
@@ -1159,7 +1160,7 @@ Module Utils
 
 		' Remake Jet database links in background command to avoid AV birthmark issues !!
 		Dim MakePassword As New ProcessStartInfo
-		MakePassword.FileName = UserSettings.AppBase & "\JetUtils.exe"
+		MakePassword.FileName = IO.Path.Combine(UserSettings.AppBase, "JetUtils.exe")
 		MakePassword.Arguments = "ReMakeJetDBLinks," & LinkMaster & "," & LinkFileName
 		MakePassword.CreateNoWindow = True
 		MakePassword.ErrorDialog = False
@@ -1169,7 +1170,7 @@ Module Utils
 			Result.WaitForExit(15000)
 			If Result.HasExited Then
 				Trace.WriteLine("Utils.ReMakeJetDBLinksCmd complete ExitCode " & Result.ExitCode)
-				If Result.ExitCode = -1 Then
+				If Result.ExitCode = -1 OrElse Result.ExitCode = 255 Then
 					Succeeded = True
 				Else
 					Succeeded = False

@@ -65,9 +65,6 @@ Public Class frmAuditAssets
         InitializeComponent()
 
         Try
-            m_db = New DBAccess
-            m_db.ConnectionString = UserSettings.DataBaseConnection
-
             m_dsAssets = New DataSet
             m_dtAssets = New DataTable("Assets To Audit")
             m_dtAssets.Columns.Add("Audit?", GetType(System.Boolean))
@@ -86,6 +83,9 @@ Public Class frmAuditAssets
             UltraGrid1.DisplayLayout.Bands(0).Columns(2).Width = 150
             UltraGrid1.DisplayLayout.Bands(0).Columns(3).Width = 300
             UltraGrid1.DisplayLayout.Bands(0).Columns(0).CellAppearance.TextHAlign = Infragistics.Win.HAlign.Center
+
+            m_db = New DBAccess
+            m_db.ConnectionString = UserSettings.DataBaseConnection
         Catch ex As Exception
             Utils.LogError(cMyClass & "New", ex, False)
         End Try

@@ -63,6 +63,9 @@ Public Sub Main()
     If (lCmdLine.StartsWith("""")) Then
       Dim lOffset As Integer = lCmdLine.IndexOf(""""c, 1)
       lCmdLine = lCmdLine.Remove(0, lOffset + 1)
+    ElseIf (lCmdLine.StartsWith(Environment.GetCommandLineArgs()(0))) Then
+      ' Mono does not quote the program path: it is cut off the same way.
+      lCmdLine = lCmdLine.Remove(0, Environment.GetCommandLineArgs()(0).Length)
     End If
 
     lParams = lCmdLine.Split(","c)

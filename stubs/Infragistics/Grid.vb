@@ -411,7 +411,7 @@ Namespace Global.Infragistics.Win.UltraWinGrid
         Friend Sub ActivateRow(ByVal row As UltraGridRow)
             If row Is m_activeRow Then Return
             Dim old As UltraGridRow = m_activeRow
-            If old IsNot Nothing AndAlso m_dirty.Contains(old) AndAlso ViewOf(old) IsNot Nothing AndAlso Not ViewOf(old).ContainsFocus Then CommitRow(old)
+            If old IsNot Nothing AndAlso m_dirty.Contains(old) Then CommitRow(old)
             RaiseEvent BeforeRowActivate(Me, New RowEventArgs(row))
             m_activeRow = row
             If m_activeCell IsNot Nothing AndAlso m_activeCell.Row IsNot row Then m_activeCell = Nothing
@@ -686,6 +686,11 @@ Namespace Global.Infragistics.Win.UltraWinGrid
         Private m_skipUp As Boolean
         Private m_inMouse As Boolean
         Private m_editReady As Boolean
+        Private m_inKeyPress As Boolean
+        Private m_lastKey As KeyPressEventArgs
+        Private m_lastChar As Char
+        Private m_lastTick As Integer
+        Private m_editOld As Object
         Private ReadOnly m_hooked As New List(Of Control)()
 
         Friend Sub New(ByVal grid As UltraGrid, ByVal band As UltraGridBand, ByVal rows As RowsCollection, ByVal level As Integer)
@@ -856,15 +861,15 @@ Namespace Global.Infragistics.Win.UltraWinGrid
 
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
             Grid.ForwardMouseDown(Me, e)
-            If e.Button = MouseButtons.Left Then
-                Dim ht As HitTestInfo = HitTest(e.X, e.Y)
-                If ht.RowIndex >= 0 AndAlso ht.RowIndex < Rows_.Count AndAlso
-                   (ht.Type = DataGridViewHitTestType.Cell OrElse ht.Type = DataGridViewHitTestType.RowHeader) Then
-                    Dim col As Integer = If(ht.Type = DataGridViewHitTestType.Cell, ht.ColumnIndex, -1)
-                    If Not Grid.UserClick(Me, ht.RowIndex, col) Then
-                        m_skipUp = True
-                        Return
-                    End If
+            ' Only the left button selects, edits or sorts (Mono's grid would sort on any button).
+            If e.Button <> MouseButtons.Left Then Return
+            Dim ht As HitTestInfo = HitTest(e.X, e.Y)
+            If ht.RowIndex >= 0 AndAlso ht.RowIndex < Rows_.Count AndAlso
+               (ht.Type = DataGridViewHitTestType.Cell OrElse ht.Type = DataGridViewHitTestType.RowHeader) Then
+                Dim col As Integer = If(ht.Type = DataGridViewHitTestType.Cell, ht.ColumnIndex, -1)
+                If Not Grid.UserClick(Me, ht.RowIndex, col) Then
+                    m_skipUp = True
+                    Return
                 End If
             End If
             m_inMouse = True
@@ -877,11 +882,26 @@ Namespace Global.Infragistics.Win.UltraWinGrid
 
         Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
             Grid.ForwardMouseUp(Me, e)
-            If m_skipUp Then
+            If m_skipUp OrElse e.Button <> MouseButtons.Left Then
                 m_skipUp = False
                 Return
             End If
-            MyBase.OnMouseUp(e)
+            m_inMouse = True
+            Try
+                MyBase.OnMouseUp(e)
+            Finally
+                m_inMouse = False
+            End Try
+        End Sub
+
+        Protected Overrides Sub OnMouseClick(ByVal e As MouseEventArgs)
+            If e.Button <> MouseButtons.Left Then Return
+            m_inMouse = True
+            Try
+                MyBase.OnMouseClick(e)
+            Finally
+                m_inMouse = False
+            End Try
         End Sub
 
         Protected Overrides Sub OnDoubleClick(ByVal e As EventArgs)
@@ -889,9 +909,26 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             Grid.ForwardDoubleClick(e)
         End Sub
 
+        ' The key that starts editing can reach both the grid and its editor: report it once.
+        Private Function SeenKey(ByVal e As KeyPressEventArgs) As Boolean
+            Dim now As Integer = Environment.TickCount
+            Dim seen As Boolean = e Is m_lastKey OrElse (e.KeyChar = m_lastChar AndAlso Math.Abs(now - m_lastTick) < 40)
+            m_lastKey = e
+            m_lastChar = e.KeyChar
+            m_lastTick = now
+            Return seen
+        End Function
+
         Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
-            Grid.ForwardKeyPress(e)
-            If Not e.Handled Then MyBase.OnKeyPress(e)
+            If Not SeenKey(e) Then Grid.ForwardKeyPress(e)
+            If e.Handled Then Return
+            ' The key that starts editing reaches the editor too: report it once.
+            m_inKeyPress = True
+            Try
+                MyBase.OnKeyPress(e)
+            Finally
+                m_inKeyPress = False
+            End Try
         End Sub
 
         Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
@@ -913,6 +950,8 @@ Namespace Global.Infragistics.Win.UltraWinGrid
 
         Protected Overrides Sub OnCellBeginEdit(ByVal e As DataGridViewCellCancelEventArgs)
             m_editReady = False
+            m_editOld = Nothing
+            If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then m_editOld = Rows(e.RowIndex).Cells(e.ColumnIndex).Value
             MyBase.OnCellBeginEdit(e)
             Dim row As UltraGridRow = RowAt(e.RowIndex)
             If row Is Nothing OrElse e.ColumnIndex < 0 OrElse e.ColumnIndex >= Band.Columns.Count Then Return
@@ -935,6 +974,7 @@ Namespace Global.Infragistics.Win.UltraWinGrid
         End Sub
 
         Private Sub EditorKeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
+            If m_inKeyPress OrElse SeenKey(e) Then Return
             Grid.ForwardKeyPress(e)
         End Sub
 
@@ -965,6 +1005,8 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             If Grid.InSync Then Return
             Dim row As UltraGridRow = RowAt(e.RowIndex)
             If row Is Nothing OrElse e.ColumnIndex < 0 OrElse e.ColumnIndex >= Band.Columns.Count Then Return
+            If m_editOld IsNot Nothing AndAlso Object.Equals(m_editOld, Rows(e.RowIndex).Cells(e.ColumnIndex).Value) Then Return
+            m_editOld = Nothing
             Grid.RaiseCellUpdated(row.Cells(e.ColumnIndex))
         End Sub
 
@@ -1005,12 +1047,13 @@ Namespace Global.Infragistics.Win.UltraWinGrid
         Protected Overrides Sub OnDataBindingComplete(ByVal e As DataGridViewBindingCompleteEventArgs)
             MyBase.OnDataBindingComplete(e)
             Dim row As UltraGridRow = Grid.ActiveRow
-            If row IsNot Nothing AndAlso row.View Is Rows_.View Then Grid.PushCurrentCell()
+            If row IsNot Nothing AndAlso row.View Is Rows_.View AndAlso IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf Grid.PushCurrentCell))
         End Sub
 
         Protected Overrides Sub OnSorted(ByVal e As EventArgs)
             MyBase.OnSorted(e)
             Grid.InvalidateViews()
+            If IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf Grid.PushCurrentCell))
             Grid.RaiseSortChange(Band)
         End Sub
 
@@ -1027,59 +1070,77 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             End If
         End Sub
 
-        ' Opens the pick list (ValueList) or the calendar of a cell under the cell.
+        ' Opens the pick list (ValueList) or the calendar of a cell under the cell, as a child of the view.
+        Private m_popup As Control
+
+        Private Sub ClosePopup()
+            Dim p As Control = m_popup
+            m_popup = Nothing
+            If p Is Nothing Then Return
+            Controls.Remove(p)
+            p.Dispose()
+            Focus()
+        End Sub
+
         Friend Sub ShowDropDown(ByVal cell As UltraGridCell)
+            ClosePopup()
             Dim r As Integer = cell.Row.Index
             Dim c As Integer = cell.Column.Index
             If r < 0 OrElse r >= RowCount OrElse c < 0 OrElse c >= ColumnCount Then Return
             Dim rect As Rectangle = GetCellDisplayRectangle(c, r, False)
-            Dim dd As New ToolStripDropDown()
-            dd.Padding = Padding.Empty
-            Dim host As ToolStripControlHost
+            Dim ctl As Control
             If cell.Style = ColumnStyle.DropDownCalendar Then
                 Dim cal As New MonthCalendar()
                 cal.MaxSelectionCount = 1
                 Dim d As Date
                 If Date.TryParse(cell.Text, d) Then cal.SetDate(d)
                 AddHandler cal.DateSelected, Sub(s As Object, a As DateRangeEventArgs)
-                                                 dd.Close()
-                                                 Dim t As Type = cell.Column.DataType
-                                                 If t Is GetType(String) Then
+                                                 ClosePopup()
+                                                 If cell.Column.DataType Is GetType(String) Then
                                                      Grid.DropDownPicked(cell, a.Start.ToShortDateString())
                                                  Else
                                                      Grid.DropDownPicked(cell, a.Start.Date)
                                                  End If
                                              End Sub
-                host = New ToolStripControlHost(cal)
+                ctl = cal
             Else
                 Dim items As ValueListItemsCollection = Nothing
                 If cell.Column.ValueList IsNot Nothing Then items = cell.Column.ValueList.ValueListItems
                 Dim lb As New ListBox()
                 lb.IntegralHeight = False
+                lb.Font = Font
                 Dim n As Integer = 0
                 If items IsNot Nothing Then n = items.Count
                 For i As Integer = 0 To n - 1
                     lb.Items.Add(items(i).DisplayText)
                 Next
                 lb.Width = Math.Max(rect.Width, 120)
-                lb.Height = Math.Min(Math.Max(n, 1), 10) * lb.ItemHeight + 4
-                Dim cur As String = cell.Text
-                lb.SelectedIndex = lb.Items.IndexOf(cur)
+                lb.Height = Math.Min(Math.Max(n, 1), 10) * Math.Max(lb.ItemHeight, lb.Font.Height + 2) + 6
+                lb.SelectedIndex = lb.Items.IndexOf(cell.Text)
                 Dim pick As Action = Sub()
                                          Dim k As Integer = lb.SelectedIndex
-                                         dd.Close()
+                                         ClosePopup()
                                          If k >= 0 Then Grid.DropDownPicked(cell, items(k).DataValue)
                                      End Sub
-                AddHandler lb.Click, Sub(s As Object, a As EventArgs) pick()
+                AddHandler lb.MouseClick, Sub(s As Object, a As MouseEventArgs) pick()
                 AddHandler lb.KeyDown, Sub(s As Object, a As KeyEventArgs)
                                            If a.KeyCode = Keys.Enter Then pick()
                                        End Sub
-                host = New ToolStripControlHost(lb)
+                ctl = lb
             End If
-            host.Margin = Padding.Empty
-            host.Padding = Padding.Empty
-            dd.Items.Add(host)
-            dd.Show(Me, New Point(rect.Left, rect.Bottom))
+            AddHandler ctl.KeyDown, Sub(s As Object, a As KeyEventArgs)
+                                        If a.KeyCode = Keys.Escape Then ClosePopup()
+                                    End Sub
+            AddHandler ctl.LostFocus, Sub(s As Object, a As EventArgs)
+                                          If m_popup Is s AndAlso IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf ClosePopup))
+                                      End Sub
+            Dim y As Integer = rect.Bottom
+            If y + ctl.Height > ClientSize.Height AndAlso rect.Top - ctl.Height >= 0 Then y = rect.Top - ctl.Height
+            ctl.Location = New Point(Math.Max(0, Math.Min(rect.Left, ClientSize.Width - ctl.Width)), y)
+            m_popup = ctl
+            Controls.Add(ctl)
+            ctl.BringToFront()
+            ctl.Focus()
         End Sub
     End Class
 

@@ -122,7 +122,7 @@ Namespace Global.System.Data.OleDb
 
         ''' <summary>An open SQLite connection on an existing file, waiting for other writers.</summary>
         Public Function OpenSqlite(ByVal file As String) As SqliteConnection
-            Dim conn As New SqliteConnection("Data Source=" & file & ";Version=3")
+            Dim conn As New SqliteConnection("Data Source=""" & file & """;Version=3")
             conn.Open()
             Execute(conn, "PRAGMA busy_timeout = 10000")
             Return conn

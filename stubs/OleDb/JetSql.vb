@@ -6,7 +6,7 @@
 '   a / b                  ->  a *1.0/ b (Jet divides in floating point)
 '   UPDATE T SET T.[c] =   ->  UPDATE T SET [c] =
 '   CREATE TABLE / ALTER TABLE ADD: Jet types -> SQLite declared types; text columns COLLATE NOCASE;
-'     COUNTER -> INTEGER PRIMARY KEY AUTOINCREMENT
+'     COUNTER -> INTEGER PRIMARY KEY AUTOINCREMENT (beside another primary key: INTEGER numbered by a trigger)
 '   CREATE INDEX i ON t (...) WITH PRIMARY -> CREATE UNIQUE INDEX [t_i] ...; DROP INDEX i ON t -> DROP INDEX [t_i]
 Imports System.Collections.Generic
 Imports System.Globalization
@@ -163,10 +163,18 @@ Namespace Global.System.Data.OleDb
                 If joined.Contains("PRIMARY") AndAlso Not IsCounter(item) Then otherKey = True
             Next
             Dim parts As New List(Of String)
+            Dim triggers As String = ""
+            Dim table As String = Unbracket(t(nameAt))
             For Each item As List(Of String) In items
                 parts.Add(ColumnDef(item, Not otherKey))
+                If otherKey AndAlso IsCounter(item) Then
+                    ' A counter beside another primary key is numbered by a trigger.
+                    Dim col As String = Unbracket(item(NextSig(item, -1)))
+                    triggers &= String.Format("; CREATE TRIGGER [{0}_{1}_counter] AFTER INSERT ON [{0}] FOR EACH ROW WHEN new.[{1}] IS NULL " &
+                                              "BEGIN UPDATE [{0}] SET [{1}] = (SELECT IFNULL(MAX([{1}]), 0) + 1 FROM [{0}]) WHERE _rowid_ = new._rowid_; END", table, col)
+                End If
             Next
-            Return String.Concat(t.GetRange(0, open + 1)) & String.Join(",", parts) & String.Concat(t.GetRange(close, t.Count - close))
+            Return String.Concat(t.GetRange(0, open + 1)) & String.Join(",", parts) & String.Concat(t.GetRange(close, t.Count - close)).TrimEnd().TrimEnd(";"c) & triggers
         End Function
 
         Private Function AlterTable(ByVal t As List(Of String), ByVal nameAt As Integer) As String
@@ -300,7 +308,7 @@ Namespace Global.System.Data.OleDb
 
         ' ---- tokens ----
 
-        ''' <summary>Words, quoted strings, [names], #dates#, runs of white space and single characters.</summary>
+        ''' <summary>Words, quoted strings, [names], #dates#, comments, runs of white space and single characters.</summary>
         Private Function Tokenize(ByVal sql As String) As List(Of String)
             Dim t As New List(Of String)
             Dim i As Integer = 0
@@ -327,6 +335,12 @@ Namespace Global.System.Data.OleDb
                         End If
                         j += 1
                     End While
+                ElseIf c = "-"c AndAlso j < sql.Length AndAlso sql(j) = "-"c Then
+                    Dim e As Integer = sql.IndexOf(vbLf, i)
+                    j = If(e < 0, sql.Length, e)
+                ElseIf c = "/"c AndAlso j < sql.Length AndAlso sql(j) = "*"c Then
+                    Dim e As Integer = sql.IndexOf("*/", i + 2)
+                    j = If(e < 0, sql.Length, e + 2)
                 ElseIf c = "["c Then
                     Dim e As Integer = sql.IndexOf("]"c, i)
                     j = If(e < 0, sql.Length, e + 1)
