@@ -245,7 +245,7 @@ Module Utils
 
 		' GetProcessesByName includes this process, so an upper bound above 0 means at least two
 		' processes with this name, and the newer one quits.
-		If UBound(Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName)) > 0 Then
+		If UBound(Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName)) > 0 OrElse OtherCopyUnderMono() Then
 			' Is already running so bomb out
 			MsgBox("Is already running")
 			Return
@@ -1004,6 +1004,22 @@ Module Utils
 	End Sub
 
 #End Region
+
+	''' <summary>
+	''' Mono names every other managed process after the runtime (mono-sgen), so another running
+	''' copy of this program is found by the program file in that process's command line.
+	''' </summary>
+	Private Function OtherCopyUnderMono() As Boolean
+		Dim ExeName As String = Path.GetFileName(Application.ExecutablePath)
+		For Each p As Process In Process.GetProcesses()
+			Try
+				If p.Id <> Process.GetCurrentProcess.Id AndAlso p.ProcessName.StartsWith("mono") AndAlso _
+				 Array.Exists(File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(ChrW(0)), Function(a) Path.GetFileName(a) = ExeName) Then Return True
+			Catch ex As Exception
+			End Try
+		Next
+		Return False
+	End Function
 
 	''' <summary>
 	''' Returns the argument after Index and moves Index onto it. When there is none, it returns an
