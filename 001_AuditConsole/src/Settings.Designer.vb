@@ -45,7 +45,7 @@ End Sub
     
     <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
      Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
-     Global.System.Configuration.DefaultSettingValueAttribute("http://203.0.113.10/wdsl/registration.asmx"),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8731/wdsl/registration.asmx"),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
     Public ReadOnly Property AuditConsole_RegistrationWS_Registration() As String
         Get
@@ -55,11 +55,20 @@ End Sub
     
     <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
      Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
-     Global.System.Configuration.DefaultSettingValueAttribute("http://203.0.113.10/wdsl/auditconsoleupdate.asmx"),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8731/wdsl/auditconsoleupdate.asmx"),  _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
     Public ReadOnly Property AuditConsole_UpdeateWS_AuditConsoleUpdate() As String
         Get
             Return CType(Me("AuditConsole_UpdeateWS_AuditConsoleUpdate"),String)
+        End Get
+    End Property
+    
+    <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8731/"),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
+    Public ReadOnly Property AuditConsole_WebSite() As String
+        Get
+            Return CType(Me("AuditConsole_WebSite"),String)
         End Get
     End Property
 End Class

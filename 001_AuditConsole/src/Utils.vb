@@ -1849,7 +1849,7 @@ Module Utils
 		Dim Ok As Boolean = False
 
 		Try
-			Dim Req As HttpWebRequest = CType(WebRequest.Create("http://www.vendor.example/"), HttpWebRequest)
+			Dim Req As HttpWebRequest = CType(WebRequest.Create(My.Settings.AuditConsole_WebSite), HttpWebRequest)
 			Dim Resp As HttpWebResponse = CType(Req.GetResponse(), HttpWebResponse)
 			Req.Abort()
 			' The request is aborted before the status is read. The response object is not closed.

@@ -39,7 +39,7 @@ Public Class frmDownloadFile
         wc.Credentials = New NetworkCredential()
         AddHandler wc.DownloadFileCompleted, AddressOf DownloadFileCallback
 
-        Dim uri As Uri = New Uri("http://203.0.113.10/wdsl/update/" & m_FileName)
+        Dim uri As Uri = New Uri(My.Settings.AuditConsole_WebSite & "wdsl/update/" & m_FileName)
         wc.DownloadFileAsync(uri, m_FilePath)
 
     End Sub

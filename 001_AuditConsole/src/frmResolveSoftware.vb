@@ -1236,7 +1236,7 @@ Public Class frmResolveSoftware
             m_panel2.Text = "Getting master dictionary response"
 
             Dim myRequest As HttpWebRequest = _
-            DirectCast(WebRequest.Create("http://203.0.113.10/console/xml/" & LoadRef), HttpWebRequest)
+            DirectCast(WebRequest.Create(My.Settings.AuditConsole_WebSite & "console/xml/" & LoadRef), HttpWebRequest)
             myRequest.Method = "GET"
             myRequest.ContentType = "application/x-www-form-urlencoded"
 
@@ -1284,7 +1284,7 @@ Public Class frmResolveSoftware
 
             ' Send file to the server to be resolved
             Dim myRequest As HttpWebRequest = _
-            DirectCast(WebRequest.Create("http://203.0.113.10/console/upload.asp"), HttpWebRequest)
+            DirectCast(WebRequest.Create(My.Settings.AuditConsole_WebSite & "console/upload.asp"), HttpWebRequest)
             myRequest.Method = "POST"
             myRequest.ContentType = "application/octet-stream"
 
@@ -1351,7 +1351,7 @@ Public Class frmResolveSoftware
             ' Now request he web server to resolve the software returning the results in a
             ' temporary text file which we then read
             Dim myRequest As HttpWebRequest = _
-            DirectCast(WebRequest.Create("http://203.0.113.10/console/resolver.asp"), HttpWebRequest)
+            DirectCast(WebRequest.Create(My.Settings.AuditConsole_WebSite & "console/resolver.asp"), HttpWebRequest)
             myRequest.Method = "POST"
             myRequest.ContentType = "application/x-www-form-urlencoded"
 
@@ -1415,7 +1415,7 @@ Public Class frmResolveSoftware
 
             ' Now request he web server to insert the manual SW entries
             Dim myRequest As HttpWebRequest = _
-            DirectCast(WebRequest.Create("http://203.0.113.10/console/manresolver.asp"), HttpWebRequest)
+            DirectCast(WebRequest.Create(My.Settings.AuditConsole_WebSite & "console/manresolver.asp"), HttpWebRequest)
             myRequest.Method = "POST"
             myRequest.ContentType = "application/x-www-form-urlencoded"
 

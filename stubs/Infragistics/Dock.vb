@@ -325,13 +325,7 @@ Namespace Global.Infragistics.Win.UltraWinDock
         Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
             MyBase.OnMouseMove(e)
             If m_dragging Then
-                Dim p As Point = Control.MousePosition
-                Select Case Dock
-                    Case DockStyle.Right : Width = Math.Max(20, m_dragSize.Width - (p.X - m_dragStart.X))
-                    Case DockStyle.Top : Height = Math.Max(20, m_dragSize.Height + (p.Y - m_dragStart.Y))
-                    Case DockStyle.Bottom : Height = Math.Max(20, m_dragSize.Height - (p.Y - m_dragStart.Y))
-                    Case Else : Width = Math.Max(20, m_dragSize.Width + (p.X - m_dragStart.X))
-                End Select
+                DragTo(Control.MousePosition)
             ElseIf SplitterBounds().Contains(e.Location) Then
                 Cursor = If(Vertical, Cursors.VSplit, Cursors.HSplit)
             Else
@@ -340,8 +334,18 @@ Namespace Global.Infragistics.Win.UltraWinDock
         End Sub
         Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
             MyBase.OnMouseUp(e)
+            If m_dragging Then DragTo(Control.MousePosition)
             m_dragging = False
             Capture = False
+        End Sub
+        ' Resizes the area by how far the splitter was dragged (screen point p).
+        Private Sub DragTo(ByVal p As Point)
+            Select Case Dock
+                Case DockStyle.Right : Width = Math.Max(20, m_dragSize.Width - (p.X - m_dragStart.X))
+                Case DockStyle.Top : Height = Math.Max(20, m_dragSize.Height + (p.Y - m_dragStart.Y))
+                Case DockStyle.Bottom : Height = Math.Max(20, m_dragSize.Height - (p.Y - m_dragStart.Y))
+                Case Else : Width = Math.Max(20, m_dragSize.Width + (p.X - m_dragStart.X))
+            End Select
         End Sub
     End Class
 

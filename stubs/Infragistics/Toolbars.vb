@@ -99,7 +99,13 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
                 If p IsNot Nothing Then LinkInstances(p.Tools)
             Next
             BuildToolbars()
-            If Not m_hooked Then
+            ' Shortcut keys and the text box colour need application hooks; a manager without such tools
+            ' (an empty one) adds none.
+            Dim needed As Boolean = False
+            For Each t As ToolBase In m_tools
+                If t.SharedProps.Shortcut <> Shortcut.None OrElse TypeOf t Is TextBoxTool Then needed = True
+            Next
+            If needed AndAlso Not m_hooked Then
                 m_hooked = True
                 Application.AddMessageFilter(Me)
                 AddHandler Application.Idle, AddressOf OnIdle
@@ -107,10 +113,12 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
         End Sub
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-            If disposing AndAlso m_hooked Then
-                m_hooked = False
-                Application.RemoveMessageFilter(Me)
-                RemoveHandler Application.Idle, AddressOf OnIdle
+            If disposing Then
+                If m_hooked Then
+                    m_hooked = False
+                    Application.RemoveMessageFilter(Me)
+                    RemoveHandler Application.Idle, AddressOf OnIdle
+                End If
                 For Each cm As ContextMenuStrip In m_contextMenus.Values
                     cm.Dispose()
                 Next
@@ -276,27 +284,27 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
             Next
         End Sub
 
-        ' Pushes the state of every root tool to the items that show it.
-        Friend Sub RefreshItems()
+        ' Pushes the state of the root tools (or of one) to the items that show them.
+        Friend Sub RefreshItems(Optional ByVal only As ToolBase = Nothing)
             If m_refreshing Then Return
             m_refreshing = True
             Try
                 For Each s As ToolStrip In m_strips.Values
-                    ApplyAll(s.Items)
+                    ApplyAll(s.Items, only)
                 Next
                 For Each cm As ContextMenuStrip In m_contextMenus.Values
-                    ApplyAll(cm.Items)
+                    ApplyAll(cm.Items, only)
                 Next
             Finally
                 m_refreshing = False
             End Try
         End Sub
 
-        Private Sub ApplyAll(ByVal items As ToolStripItemCollection)
+        Private Sub ApplyAll(ByVal items As ToolStripItemCollection, Optional ByVal only As ToolBase = Nothing)
             For Each item As ToolStripItem In items
-                ApplyState(item)
+                If only Is Nothing OrElse item.Tag Is only Then ApplyState(item)
                 Dim dd As ToolStripDropDownItem = TryCast(item, ToolStripDropDownItem)
-                If dd IsNot Nothing Then ApplyAll(dd.DropDownItems)
+                If dd IsNot Nothing Then ApplyAll(dd.DropDownItems, only)
             Next
         End Sub
 
@@ -628,7 +636,13 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
         End Property
         ' Removing a root tool from the manager also removes its instances from toolbars and popups.
         Public Sub Remove(ByVal tool As ToolBase)
-            If Not m_list.Remove(tool) Then Return
+            If tool Is Nothing Then Return
+            ' An instance in a toolbar or popup may be a different object with the tool's key.
+            If Not m_list.Remove(tool) Then
+                Dim same As ToolBase = If(m_manager Is Nothing, Find(tool.Key), Nothing)
+                If same Is Nothing Then Return
+                m_list.Remove(same)
+            End If
             Dim m As UltraToolbarsManager = Manager
             If m_manager IsNot Nothing Then m_manager.RemoveInstances(tool.Key)
             If m IsNot Nothing Then m.ToolsChanged(m_owner)
@@ -776,7 +790,7 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
         End Property
         Friend Sub StateChanged()
             Dim m As UltraToolbarsManager = ToolbarsManager
-            If m IsNot Nothing AndAlso m.IsReady Then m.RefreshItems()
+            If m IsNot Nothing AndAlso m.IsReady Then m.RefreshItems(RootTool)
         End Sub
     End Class
     Public Class InstanceProps
@@ -894,7 +908,7 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
                 m_checked = value
                 Dim m As UltraToolbarsManager = ToolbarsManager
                 If m IsNot Nothing AndAlso m.IsReady Then
-                    m.RefreshItems()
+                    m.RefreshItems(Me)
                     m.RaiseToolClick(Me)
                 End If
             End Set
