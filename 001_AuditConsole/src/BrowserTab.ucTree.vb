@@ -98,11 +98,13 @@ Public Class NodeMyGroups
 
 
     Public Sub Add(ByVal GroupID As Integer)
-
+        Dim groupNode As New NodeUserGroup(m_Db, GroupID)
+        Call groupNode.Load()
+        Call Nodes.Add(groupNode)
     End Sub
 
     Public Sub Delete(ByVal GroupID As Integer)
-
+        Call Nodes(String.Format("Grp{0}", GroupID)).Remove()
     End Sub
 
     Public Sub Refresh()

@@ -49,15 +49,14 @@ Public Class NetworkUtils
     ''' <summary>
     ''' Returns the handle that IcmpSendEcho takes as its first argument.
     ''' </summary>
-    <DllImport("ICMP.DLL", EntryPoint:="IcmpCreateFile", CharSet:=CharSet.Auto, SetLastError:=True)> _
     Public Shared Function IcmpCreateFile() As IntPtr
+        Return Global.Win32.Icmp.IcmpCreateFile()
     End Function
 
     ''' <summary>
     ''' RequestData is marshalled with VBByRefStr, so the VB string's characters are passed by
     ''' reference. The Integer result is the number of replies written to ReplyBuffer.
     ''' </summary>
-    <DllImport("ICMP.DLL", EntryPoint:="IcmpSendEcho", CharSet:=CharSet.Auto, SetLastError:=True)> _
      Private Shared Function IcmpSendEcho(ByVal IcmpHandle As IntPtr, _
      ByVal DestinationAddress As Integer, _
      <MarshalAs(UnmanagedType.VBByRefStr)> ByRef RequestData As String, _
@@ -67,6 +66,7 @@ Public Class NetworkUtils
      ByVal ReplySize As Integer, _
      ByVal Timeout As Integer) _
      As Integer
+        Return Global.Win32.Icmp.IcmpSendEcho(IcmpHandle, DestinationAddress, RequestData, RequestOptions.Ttl, ReplyBuffer.Status, ReplyBuffer.RoundTripTime, Timeout)
     End Function
     ''' <summary>
     ''' Status values reported in ICMP_ECHO_REPLY.Status; EvaluatePingResponse turns each into text.

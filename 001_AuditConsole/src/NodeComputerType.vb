@@ -51,7 +51,11 @@ Public Class NodeComputerType
     End Sub
 
     Public Sub Refresh()
-
+        Me.Nodes.Clear()
+        m_AssetCount = 0
+        Me.Text = m_Text
+        RaiseEvent AssetCountChanged()
+        Call Load()
     End Sub
 
     Private Sub LoadGroupProperties()

@@ -1519,7 +1519,7 @@ Module Utils
 				' User-group property values are matched with LIKE on the short asset name. Any
 				' property whose value merely contains that name is also removed.
 				db.ExecuteNonQuery("DELETE FROM UserGroupAssets WHERE AID = " & AID)
-				db.ExecuteNonQuery("DELETE FROM UserGroupProperties WHERE Value LIKE '%" & UGPValue.Replace("'", "''") & "%'")
+				db.ExecuteNonQuery("DELETE FROM UserGroupProperties WHERE FieldValue LIKE '%" & UGPValue.Replace("'", "''") & "%'")
 			End If
 
 			Ret = True

@@ -46,6 +46,15 @@ Public Class frmAssignToGroup
   
 
     Private Sub btnAddNewGroup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddNewGroup.Click
+        Dim i As Integer = 0
+        Dim Title As String = "New group"
+        Do While CInt(m_Db.ExecuteScalar(String.Format("SELECT Count(*) FROM UserGroups WHERE UserGroups.[Title] = '{0}'", Title))) > 0
+            i += 1
+            Title = String.Format("New group ({0})", i)
+        Loop
+        m_Db.ExecuteNonQuery(String.Format("INSERT INTO UserGroups (Title) VALUES ('{0}')", Title))
+        Dim GroupID As String = m_Db.ExecuteScalar(String.Format("SELECT UserGroups.[GroupID] FROM UserGroups WHERE UserGroups.[Title] = '{0}'", Title))
+        Me.utGroups.Nodes.Add(GroupID, Title).CheckedState = CheckState.Checked
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click

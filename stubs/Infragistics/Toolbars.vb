@@ -243,8 +243,10 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
                 AddHandler dd.DropDownOpening, AddressOf OnDropDownOpening
                 item = dd
             ElseIf TypeOf root Is TextBoxTool Then
-                Dim tbox As New ToolStripTextBox()
+                Dim tbox As New ToolTextBox()
                 tbox.AutoSize = False
+                ' Like a toolbar tool, the box takes the focus only when clicked.
+                tbox.TextBox.TabStop = False
                 AddHandler tbox.Enter, AddressOf OnEditEnter
                 AddHandler tbox.Leave, AddressOf OnEditLeave
                 AddHandler tbox.KeyPress, AddressOf OnEditKeyPress
@@ -319,7 +321,11 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
             Dim img As Image = sp.SmallImage()
             If TypeOf item Is ToolStripTextBox Then
                 Dim tbox As ToolStripTextBox = DirectCast(item, ToolStripTextBox)
-                If sp.Width > 0 Then tbox.Width = sp.Width
+                Dim box As ToolTextBox = TryCast(tbox, ToolTextBox)
+                If box IsNot Nothing AndAlso sp.Width > 0 AndAlso box.DesiredWidth <> sp.Width Then
+                    box.DesiredWidth = sp.Width
+                    box.Width = sp.Width
+                End If
                 item.ToolTipText = caption.Replace("&&", "&")
                 SyncEditor(tbox)
                 Return
@@ -522,6 +528,18 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
         End Function
     End Class
 
+    ' A toolbar text box as wide as its tool's SharedProps.Width (the strip lays items out at their
+    ' preferred size).
+    Friend Class ToolTextBox
+        Inherits ToolStripTextBox
+        Friend DesiredWidth As Integer
+        Public Overrides Function GetPreferredSize(ByVal constrainingSize As Size) As Size
+            Dim size As Size = MyBase.GetPreferredSize(constrainingSize)
+            If DesiredWidth > 0 Then size.Width = DesiredWidth
+            Return size
+        End Function
+    End Class
+
     Public Class ToolbarsCollection
         Implements IEnumerable
         Private ReadOnly m_owner As UltraToolbarsManager
@@ -699,7 +717,7 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
             If m_manager Is Nothing Then Return
             Dim y As Integer = 0
             For Each s As ToolStrip In m_manager.StripsFor(Me)
-                Dim h As Integer = s.GetPreferredSize(New Size(Width, 0)).Height
+                Dim h As Integer = StripHeight(s)
                 s.SetBounds(0, y, Width, h)
                 y += h
             Next
@@ -710,6 +728,14 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
             MyBase.OnResize(e)
             PerformLayout()
         End Sub
+        ' One row: the tallest shown item plus the strip's padding.
+        Private Shared Function StripHeight(ByVal s As ToolStrip) As Integer
+            Dim h As Integer = 0
+            For Each item As ToolStripItem In s.Items
+                If item.Available Then h = Math.Max(h, item.GetPreferredSize(Size.Empty).Height + item.Margin.Vertical)
+            Next
+            Return Math.Max(h, 16) + s.Padding.Vertical + 2
+        End Function
     End Class
 
     Public Class UltraToolbar

@@ -4,9 +4,10 @@
 ' HttpListener on 127.0.0.1 only; the console's settings point at it.
 '
 ' Start:  mono WebServices.exe [port] [store folder]     (defaults: 8731, "Store" beside the exe)
-' Data it answers from: versions.xml and signatures.xml, taken from the store folder when one is
-' there, else from beside the exe (where the build puts the shipped ones). What it receives goes
-' into the store folder: registrations/, uploads/, results/, manual-signatures.xml.
+' Data it answers from: versions.xml, signatures.xml and the setup files in update/, taken from
+' the store folder when it holds them, else from beside the exe (where the build puts the shipped
+' data files; no setup file ships). What it receives goes into the store folder: registrations/,
+' uploads/, results/, manual-signatures.xml. Runs until killed.
 Public Module Server
 
     Public ReadOnly AppBase As String = AppDomain.CurrentDomain.BaseDirectory
@@ -73,7 +74,7 @@ Public Module Server
             Else
                 Throw New FileNotFoundException("No such page")
             End If
-        Catch ex As FileNotFoundException
+        Catch ex As Exception When TypeOf ex Is FileNotFoundException OrElse TypeOf ex Is DirectoryNotFoundException
             status = 404
             body = Encoding.UTF8.GetBytes("Not found: " & url)
         Catch ex As Exception

@@ -113,13 +113,11 @@ namespace WNet
         ///    ERROR_NO_MORE_ITEMS (259)	No more entries
         ///    ERROR_INVALID_HANDLE (6)	Invalid enumeration handle
         /// </returns>
-        [DllImport("mpr.dll",
-            CharSet = CharSet.Auto)]
-        public static extern int WNetEnumResource(
+        public static int WNetEnumResource(
             IntPtr hEnum,
             ref Int32 lpcCount,
             IntPtr lpBuffer,
-            ref Int32 lpBufferSize);
+            ref Int32 lpBufferSize) { return global::Win32.Mpr.WNetEnumResource(hEnum, ref lpcCount, lpBuffer, ref lpBufferSize); }
 
 
 
@@ -129,21 +127,16 @@ namespace WNet
         ///    ERROR_INVALID_PARAMETER (87)	    Invalid dwUsage or bad network type
         ///    ERROR_NO_MORE_ITEMS (259)	    No (more) resources available
         /// </returns>
-        [DllImport("mpr.dll",
-            CharSet = CharSet.Auto)]
-        public static extern int WNetOpenEnum(
+        public static int WNetOpenEnum(
             RESOURCE_SCOPE dwScope,
             RESOURCE_TYPE dwType,
             RESOURCE_USAGE dwUsage,
-            [MarshalAs(UnmanagedType.AsAny), In]
             object lpNetResource,
-            out IntPtr lphEnum);
+            out IntPtr lphEnum) { return global::Win32.Mpr.WNetOpenEnum((int)dwScope, (int)dwType, (int)dwUsage, lpNetResource, out lphEnum); }
 
 
-        [DllImport("mpr.dll",
-            CharSet = CharSet.Auto)]
-        public static extern int WNetCloseEnum(
-            IntPtr hEnum);
+        public static int WNetCloseEnum(
+            IntPtr hEnum) { return global::Win32.Mpr.WNetCloseEnum(hEnum); }
         #endregion
 
 
@@ -196,7 +189,7 @@ namespace WNet
                         Cmds.NETRESOURCE nr;
                         // Steps through the array of fixed-size records at the start of the
                         // buffer; the strings they point to also live in the buffer.
-                        int ptr2 = ptr.ToInt32();
+                        long ptr2 = ptr.ToInt64();
                         for (i = 0; i < iCount; i++)
                         {
                             string szKey;
