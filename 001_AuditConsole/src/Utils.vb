@@ -394,7 +394,7 @@ Module Utils
 				' bundled with the console is used. If its left over
 				' an older version could still be being used.
 				' Remove last bit of path so deletes from parent folder
-				Dim BaseFolder As String = UserSettings.UserBase.Remove(UserSettings.UserBase.LastIndexOf("\"), UserSettings.UserBase.Length - UserSettings.UserBase.LastIndexOf("\"))
+				Dim BaseFolder As String = Path.GetDirectoryName(UserSettings.UserBase)
 				' BaseFolder is UserBase with its last path segment removed. For "C:\Data\User"
 				' the file checked is "C:\Data\toolbarinfo.xml".
 				Dim TBI As New FileInfo(BaseFolder & "\toolbarinfo.xml")

@@ -123,7 +123,7 @@ Partial Public Class frmDeleteAllAssets
 		Else
 			DialogResult = System.Windows.Forms.DialogResult.OK
 		End If
-		Hide()
+		Invoke(New MethodInvoker(AddressOf Hide))
 	End Sub
 
 	Private Sub frmDeleteAllAssets_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown

@@ -423,6 +423,17 @@ Namespace Global.Infragistics.Win.Misc
 
         Public Property [ShowOutline] As Boolean
 
+        ' Mono's Button leaves the text out when the button is less than about 8 px taller than the
+        ' font (the designer's 20 px buttons): draw it here in that case.
+        Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+            MyBase.OnPaint(e)
+            If Text.Length = 0 OrElse ClientSize.Height - 8 > Font.Height Then Return
+            Dim color = If(Enabled, ForeColor, SystemColors.GrayText)
+            Dim flags = TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter Or TextFormatFlags.SingleLine Or TextFormatFlags.EndEllipsis
+            If Not ShowKeyboardCues Then flags = flags Or TextFormatFlags.HidePrefix
+            TextRenderer.DrawText(e.Graphics, Text, Font, Rectangle.Inflate(ClientRectangle, -2, 0), color, flags)
+        End Sub
+
         Private Sub ApplyAppearance(ByVal sender As Object, ByVal e As EventArgs)
             If m_Appearance Is Nothing Then Return
             Dim img = TryCast(m_Appearance.Image, Image)
@@ -555,8 +566,10 @@ Namespace Global.Infragistics.Win.UltraWinEditors
 
         Protected Overrides Sub OnSelectedIndexChanged(ByVal e As EventArgs)
             MyBase.OnSelectedIndexChanged(e)
-            m_LastValue = Text
-            RaiseEvent ValueChanged(Me, EventArgs.Empty)
+            If Text <> m_LastValue Then
+                m_LastValue = Text
+                RaiseEvent ValueChanged(Me, EventArgs.Empty)
+            End If
             If SelectedIndex >= 0 Then RaiseEvent SelectionChanged(Me, EventArgs.Empty)
         End Sub
 

@@ -173,6 +173,8 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
                 Dim strip As ToolStrip
                 If tb.IsMainMenuBar Then strip = New MenuStrip() Else strip = New ToolStrip()
                 strip.GripStyle = ToolStripGripStyle.Hidden
+                ' As on Windows, a menu bar has no overflow button: its tools stay on the bar.
+                If tb.IsMainMenuBar Then strip.CanOverflow = False
                 strip.AutoSize = False
                 strip.Dock = DockStyle.None
                 strip.Text = tb.Text
@@ -245,8 +247,6 @@ Namespace Global.Infragistics.Win.UltraWinToolbars
             ElseIf TypeOf root Is TextBoxTool Then
                 Dim tbox As New ToolTextBox()
                 tbox.AutoSize = False
-                ' Like a toolbar tool, the box takes the focus only when clicked.
-                tbox.TextBox.TabStop = False
                 AddHandler tbox.Enter, AddressOf OnEditEnter
                 AddHandler tbox.Leave, AddressOf OnEditLeave
                 AddHandler tbox.KeyPress, AddressOf OnEditKeyPress

@@ -219,8 +219,9 @@ Namespace Global.Infragistics.Win.UltraWinTree
 
         Friend Sub ViewBeforeSelect(ByVal e As TreeViewCancelEventArgs)
             If m_Quiet > 0 Then Return
-            ' A right click does not select: the program's MouseDown handler does that itself.
-            If e.Action = TreeViewAction.ByMouse AndAlso Control.MouseButtons = MouseButtons.Right Then
+            ' The TreeView selects on its own when it gets the focus (Action Unknown); the tree does
+            ' not. A right click does not select either: the program's MouseDown handler does that.
+            If e.Action = TreeViewAction.Unknown OrElse (e.Action = TreeViewAction.ByMouse AndAlso Control.MouseButtons = MouseButtons.Right) Then
                 e.Cancel = True
                 Return
             End If

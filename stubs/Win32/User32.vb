@@ -11,9 +11,33 @@ Namespace Win32
         Public Shared Function PostMessage(ByVal hWnd As IntPtr, ByVal Msg As Integer, ByVal wParam As Short, ByVal lParam As Integer) As Boolean
             Dim target As Control = Control.FromHandle(hWnd)
             If target Is Nothing OrElse target.IsDisposed Then Return False
+            If Not TypeOf target.WindowTarget Is PostedMessagesOnly Then target.WindowTarget = New PostedMessagesOnly(target.WindowTarget)
             Dim m As Message = Message.Create(hWnd, Msg, New IntPtr(wParam), New IntPtr(lParam))
             target.BeginInvoke(New MethodInvoker(Sub() m_WndProc.Invoke(target, New Object() {m})))
             Return True
         End Function
+
+        ''' <summary>
+        ''' Windows sends no message of the WM_USER range to a window by itself, so a window that is
+        ''' posted to gets only the program's own there. Mono sends its mouse-enter notice as
+        ''' WM_USER + 1 (1025): it is kept from such a window.
+        ''' </summary>
+        Private Class PostedMessagesOnly
+            Implements IWindowTarget
+            Private Const WM_MOUSE_ENTER As Integer = &H401
+            Private ReadOnly m_Inner As IWindowTarget
+
+            Public Sub New(ByVal inner As IWindowTarget)
+                m_Inner = inner
+            End Sub
+
+            Public Sub OnHandleChange(ByVal newHandle As IntPtr) Implements IWindowTarget.OnHandleChange
+                m_Inner.OnHandleChange(newHandle)
+            End Sub
+
+            Public Sub OnMessage(ByRef m As Message) Implements IWindowTarget.OnMessage
+                If m.Msg <> WM_MOUSE_ENTER Then m_Inner.OnMessage(m)
+            End Sub
+        End Class
     End Class
 End Namespace
