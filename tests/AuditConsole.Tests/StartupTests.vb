@@ -31,4 +31,32 @@ Public Class StartupTests
         Assert.Equal(100, AuditConsole.Utils.TotalAssetsAllowed)
         Assert.Contains("[Invalid License]", AuditConsole.Utils.ConsoleTitle)
     End Sub
+
+    <Fact>
+    Public Sub HelpSwitchShowsTheUsageAndEnds()
+        Using console As Process = ConsoleProcess.Start("/H")
+            ConsoleProcess.Answer(ConsoleProcess.WaitForWindow("AuditConsole"), console)
+            Assert.True(console.HasExited)
+            Assert.Equal(0, console.ExitCode)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASecondCopyIsRefusedWhileOneRuns()
+        Using first As Process = ConsoleProcess.Start("/H")
+            Dim usage As String = ConsoleProcess.WaitForWindow("AuditConsole")
+            Dim second As Process = ConsoleProcess.Start("")
+            Try
+                ' Started alone, the second copy would show the setup wizard; here it says it is
+                ' already running and ends once that is answered.
+                ConsoleProcess.Answer(ConsoleProcess.WaitForWindow("AuditConsole", usage), second)
+                Assert.True(second.HasExited)
+                Assert.False(first.HasExited)
+            Finally
+                ConsoleProcess.Answer(usage, first)
+                If Not second.HasExited Then second.Kill()
+                second.Dispose()
+            End Try
+        End Using
+    End Sub
 End Class

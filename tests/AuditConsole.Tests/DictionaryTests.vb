@@ -1,0 +1,328 @@
+Imports System.Windows.Forms
+Imports System.Xml
+
+' The software dictionary on a database with two imported assets: refresh, resolve (from a file
+' and over the web), clear, teach, delete, browse and report, through the console's own forms.
+Public Class DictionaryTests
+
+    ' Two audits as the console imports them: both assets have WINWORD.EXE, PC02 also NOTEPAD.EXE.
+    Private Const cAudits As String =
+        "<galnoFen>" &
+        "<AuditMachine><HardwareAudit><Admin><AssetID>PC01</AssetID><AssetType>Win32</AssetType></Admin></HardwareAudit>" &
+        "<SoftwareAudit>" & cWord & "<Win32_RegisteredPackage><RegisteredName>Word</RegisteredName><Version>11</Version><Creator>Microsoft</Creator></Win32_RegisteredPackage></SoftwareAudit></AuditMachine>" &
+        "<AuditMachine><HardwareAudit><Admin><AssetID>PC02</AssetID><AssetType>Win32</AssetType></Admin></HardwareAudit>" &
+        "<SoftwareAudit>" & cWord &
+        "<Win32FilesFound><Win32FilesFoundFileName>NOTEPAD.EXE</Win32FilesFoundFileName><Win32FilesFoundSize>69120</Win32FilesFoundSize><Win32FilesFoundMagic>8802</Win32FilesFoundMagic><Win32FilesFoundFilePath>C:\WINDOWS\NOTEPAD.EXE</Win32FilesFoundFilePath></Win32FilesFound>" &
+        "</SoftwareAudit></AuditMachine>" &
+        "</galnoFen>"
+    Private Const cWord As String =
+        "<Win32FilesFound><Win32FilesFoundFileName>WINWORD.EXE</Win32FilesFoundFileName><Win32FilesFoundSize>12047064</Win32FilesFoundSize><Win32FilesFoundMagic>1179927</Win32FilesFoundMagic><Win32FilesFoundFilePath>C:\Office\WINWORD.EXE</Win32FilesFoundFilePath></Win32FilesFound>"
+
+    ' A resolve file as the master dictionary returns it: Word, identified by WINWORD.EXE.
+    Private Const cWordResolved As String =
+        "<MatchedSoftware><Software><Manufacturer>Microsoft Corporation</Manufacturer><Package>Microsoft Office Word</Package>" &
+        "<MajorVersion>11</MajorVersion><MinorVersion>0</MinorVersion><Identifying>true</Identifying>" &
+        "<FileName>WINWORD.EXE</FileName><FileSize>12047064</FileSize><FileMagic>1179927</FileMagic></Software></MatchedSoftware>"
+
+    <Fact>
+    Public Sub RefreshMatchesTheAssetsFilesAgainstTheDictionary()
+        Dim db = TwoImportedAssets()
+        LoadResolveFile(db, cWordResolved)
+
+        Assert.Equal(DialogResult.OK, Refresh(db))
+
+        Assert.Equal("2", db.ExecuteScalar("SELECT COUNT(*) FROM SWLicenceCounts WHERE SWLicPackage = 'Microsoft Office Word'"))
+        Assert.Equal("2", db.ExecuteScalar("SELECT COUNT(*) FROM Win32FilesFound WHERE Win32FilesFoundPAID > 0 AND Win32FilesFoundIdentifying = 1"))
+        Assert.Equal("0", db.ExecuteScalar("SELECT Win32FilesFoundPAID FROM Win32FilesFound WHERE Win32FilesFoundFileName = 'NOTEPAD.EXE'"))
+    End Sub
+
+    <Fact>
+    Public Sub ResolveFileIsLoadedIntoTheDictionaryAfterItIsCleared()
+        Dim db = TwoImportedAssets()
+        LoadResolveFile(db, cWordResolved)
+        Dim cleared As Boolean
+        Dialogs.CloseEach(Of AuditConsole.frmYesNo)(Sub() cleared = AuditConsole.Utils.ClearSoftwareDictionary(db), DialogResult.Yes)
+        Assert.True(cleared)
+        Assert.Equal("0", db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData"))
+
+        LoadResolveFile(db, cWordResolved)
+
+        ' Package and file names are kept in their EnDeCrypt form.
+        Assert.Equal(AuditConsole.Utils.EnDeCrypt("Microsoft Office Word"), db.ExecuteScalar("SELECT CryPackage FROM SWPackage WHERE MajorVersion = '11'"))
+        Assert.Equal(AuditConsole.Utils.EnDeCrypt("WINWORD.EXE"), db.ExecuteScalar("SELECT FileName FROM SWSignatureData WHERE Identifying = 1"))
+    End Sub
+
+    <Fact>
+    Public Sub ClearingTheDictionaryTakesAYes()
+        Dim db = TwoImportedAssets()
+        LoadResolveFile(db, cWordResolved)
+        Dim cleared As Boolean = True
+
+        Dialogs.CloseEach(Of AuditConsole.frmYesNo)(Sub() cleared = AuditConsole.Utils.ClearSoftwareDictionary(db), DialogResult.No)
+        Assert.False(cleared)
+        Assert.Equal("1", db.ExecuteScalar("SELECT COUNT(*) FROM SWPackage"))
+
+        Dialogs.CloseEach(Of AuditConsole.frmYesNo)(Sub() cleared = AuditConsole.Utils.ClearSoftwareDictionary(db), DialogResult.Yes)
+        Assert.True(cleared)
+        Assert.Equal("0", db.ExecuteScalar("SELECT COUNT(*) FROM SWPackage"))
+        Assert.Equal("0", db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData"))
+    End Sub
+
+    <Fact>
+    Public Sub WebResolveSendsTheUnmatchedFilesAndStoresWhatComesBack()
+        Dim db = TwoImportedAssets()
+        Using server As New ResolverServer()
+            Dim resolver As New AuditConsole.frmResolveSoftware
+            resolver.db = db
+            Try
+                ' As Tools > Resolve unmatched software: the resolver starts, its dialog closes itself when done.
+                resolver.Start()
+                Assert.Equal(DialogResult.OK, resolver.ShowDialog())
+            Finally
+                resolver.Shutdown()
+            End Try
+
+            Assert.Equal(2, Directory.GetFiles(Path.Combine(server.Store, "uploads")).Length)
+        End Using
+
+        ' The stand-in's master dictionary knows both files; Notepad is known by name only.
+        Assert.Equal("1", db.ExecuteScalar("SELECT COUNT(*) FROM SWPackage WHERE CryPackage = '" & AuditConsole.Utils.EnDeCrypt("Microsoft Office Word") & "'"))
+        Assert.Equal("1", db.ExecuteScalar("SELECT COUNT(*) FROM SWPackage WHERE CryPackage = '" & AuditConsole.Utils.EnDeCrypt("Windows Notepad") & "'"))
+        Assert.Equal(DialogResult.OK, Refresh(db))
+        Assert.Equal("3", db.ExecuteScalar("SELECT COUNT(*) FROM SWLicenceCounts"))
+    End Sub
+
+    <Fact>
+    Public Sub MarkingAFileIdentifyingOrNotChangesItsMatch()
+        Dim db = TwoImportedAssets()
+        LoadResolveFile(db, cWordResolved)
+        Refresh(db)
+
+        ' Edit > Add record > Software dictionary > Identifying: Notepad, as a new package.
+        Assert.Equal(DialogResult.OK, Teach(db, True, "NOTEPAD.EXE", Sub(pkg)
+                                                                         pkg.cmbManufacture.Text = "Microsoft Corporation"
+                                                                         pkg.cmbPackageName.Text = "Windows Notepad"
+                                                                         pkg.cmbMajorVersion.Text = "5"
+                                                                     End Sub))
+        Refresh(db)
+        Assert.Equal("Windows Notepad", db.ExecuteScalar("SELECT SWLicPackage FROM SWLicenceCounts WHERE AID = (SELECT AID FROM Asset WHERE AssetID = 'PC02') AND PAID <> (SELECT AID FROM SWPackage WHERE MajorVersion = '11')"))
+
+        ' Non identifying: the file is filed under the fixed package and counts for no asset.
+        Dim pc01 As String = db.ExecuteScalar("SELECT AID FROM Asset WHERE AssetID = 'PC01'")
+        Dialogs.CloseEach(Of AuditConsole.frmYesNo)(Sub() AuditConsole.Utils.ClearSoftwareDictionary(db), DialogResult.Yes)
+        Refresh(db)
+        Assert.Equal(DialogResult.OK, Teach(db, False, "WINWORD.EXE", Nothing))
+        Refresh(db)
+        Assert.Equal("0", db.ExecuteScalar("SELECT COUNT(*) FROM SWLicenceCounts"))
+        Assert.Equal("0", db.ExecuteScalar("SELECT Win32FilesFoundIdentifying FROM Win32FilesFound WHERE AID = " & pc01))
+        Assert.Equal(db.ExecuteScalar("SELECT AID FROM SWPackage WHERE CryPackage = '" & AuditConsole.Utils.EnDeCrypt("Manual resolved v7 Non-Identifying") & "'"),
+                     db.ExecuteScalar("SELECT Win32FilesFoundPAID FROM Win32FilesFound WHERE AID = " & pc01))
+    End Sub
+
+    <Fact>
+    Public Sub PackageDialogRefusesAnEmptyField()
+        Dim db = TwoImportedAssets()
+        Using pkg As New AuditConsole.frmAddSoftwareDictionaryRecord
+            pkg.db = db
+            pkg.Show()
+            pkg.cmbManufacture.Text = "Acme"
+            pkg.cmbPackageName.Text = "Tool"
+            Assert.False(pkg.btnOK.Enabled)
+            pkg.cmbMajorVersion.Text = "1"
+            Assert.True(pkg.btnOK.Enabled)
+            pkg.cmbMajorVersion.Text = " "
+            Assert.False(pkg.btnOK.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RecordAddedThenDeletedLeavesTheDictionaryAsItWas()
+        Dim db = TwoImportedAssets()
+        LoadResolveFile(db, cWordResolved)
+        Refresh(db)
+        Dim before As String = Dictionary(db)
+
+        Teach(db, True, "NOTEPAD.EXE", Sub(pkg)
+                                           pkg.cmbManufacture.Text = "Acme"
+                                           pkg.cmbPackageName.Text = "Editor"
+                                           pkg.cmbMajorVersion.Text = "2"
+                                       End Sub)
+        Assert.NotEqual(before, Dictionary(db))
+
+        ' Edit > Delete record > Software dictionary > Identifying: tick the package, Delete.
+        Using del As New AuditConsole.frmDeleteSoftwareDictionaryRecord
+            del.db = db
+            del.Identifying = True
+            del.Show()
+            Dim row = del.UltraGrid1.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().Single(Function(r) CStr(r.Cells(1).Value) = "Editor")
+            del.UltraGrid1.ActiveCell = row.Cells(0)
+            del.btnDelete.PerformClick()
+            Assert.Equal(DialogResult.OK, del.DialogResult)
+        End Using
+        Assert.Equal(before, Dictionary(db))
+    End Sub
+
+    <Fact>
+    Public Sub DeletingAPackageUnlinksItsFiles()
+        Dim db = TwoImportedAssets()
+        LoadResolveFile(db, cWordResolved)
+        Refresh(db)
+
+        ' The dictionary package popup's Delete identifying.
+        AuditConsole.Utils.DeleteSWPackage(db, CInt(db.ExecuteScalar("SELECT AID FROM SWPackage")))
+
+        Assert.Equal("0", db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData"))
+        Assert.Equal("0", db.ExecuteScalar("SELECT COUNT(*) FROM SWLicenceCounts"))
+        Assert.Equal("0", db.ExecuteScalar("SELECT COUNT(*) FROM Win32FilesFound WHERE Win32FilesFoundPAID <> 0 OR Win32FilesFoundIdentifying <> 0"))
+    End Sub
+
+    <Fact>
+    Public Sub LocalDictionaryShowsPackagesTheirFilesAndTheAssetsThatHaveThem()
+        Dim db = TwoImportedAssets()
+        LoadResolveFile(db, cWordResolved)
+        Using browser As New AuditConsole.frmSoftwareDictionary
+            browser.db = db
+            browser.Show()
+            Dim package = browser.UltraTree1.Nodes(0).Nodes(0)
+            Assert.Equal("Microsoft Office Word From 'Microsoft Corporation'  Version 11.0", package.Text)
+
+            browser.UltraTree1.ActiveNode = package
+            package.Selected = True
+            Dim file = package.Nodes(0)
+            Assert.Equal("WINWORD.EXE - 1179927 - 12047064", file.Text)
+            browser.UltraTree1.ActiveNode = file
+            file.Selected = True
+
+            Dim assets As New List(Of String)
+            For i As Integer = 0 To file.Nodes.Count - 1
+                assets.Add(file.Nodes(i).Text)
+            Next
+            assets.Sort()
+            Assert.Equal({"PC01", "PC02"}, assets)
+        End Using
+    End Sub
+
+    ' ---- the console's own steps, as its menus join them ----
+
+    ''' <summary>A new database holding the two audits, imported by the console's loader under the demo licence.</summary>
+    Private Shared Function TwoImportedAssets() As AuditConsole.DBAccess
+        Dim db As New AuditConsole.DBAccess
+        db.ConnectionString = TestDatabase.NewJetDatabase()
+        Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() AuditConsole.Utils.SetLicenceDetails())
+        Dim doc As New XmlDocument
+        doc.LoadXml(cAudits)
+        Dim loader As New AuditConsole.LoadAsset(Nothing, doc, db, IntPtr.Zero)
+        loader.LoadFromXMLDoc()
+        Assert.Equal("", loader.Result)
+        Assert.Equal(2, loader.AssetCount)
+        Return db
+    End Function
+
+    ''' <summary>Support > Load resolve file: the resolver loads the file on its own thread.</summary>
+    Private Shared Sub LoadResolveFile(ByVal db As AuditConsole.DBAccess, ByVal xml As String)
+        Dim file As String = Path.Combine(AuditConsole.UserSettings.UserBase, "resolve" & Guid.NewGuid().ToString("N") & ".xml")
+        IO.File.WriteAllText(file, xml)
+        Dim doc As New XmlDocument
+        doc.LoadXml(xml)
+        Dim expected As Integer = CInt(db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData")) + doc.SelectNodes("MatchedSoftware/Software").Count
+        Dim resolver As New AuditConsole.frmResolveSoftware
+        resolver.db = db
+        Try
+            Assert.Null(resolver.LoadResolveFile(file))
+            Dim until As Date = Date.Now.AddSeconds(20)
+            While CInt(db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData")) < expected AndAlso Date.Now < until
+                Threading.Thread.Sleep(100)
+            End While
+            Assert.Equal(expected, CInt(db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData")))
+        Finally
+            resolver.Shutdown()
+        End Try
+    End Sub
+
+    ''' <summary>Tools > Refresh software dictionary: the dialog runs the refresh and closes itself.</summary>
+    Private Shared Function Refresh(ByVal db As AuditConsole.DBAccess) As DialogResult
+        Using frm As New AuditConsole.frmRefreshDictionary
+            frm.db = db
+            Return frm.ShowDialog()
+        End Using
+    End Function
+
+    ''' <summary>Edit > Add record > Software dictionary: ticks the file's row (in identifying mode the package dialog is answered by fill and OK) and updates.</summary>
+    Private Shared Function Teach(ByVal db As AuditConsole.DBAccess, ByVal identifying As Boolean, ByVal fileName As String, ByVal fill As Action(Of AuditConsole.frmAddSoftwareDictionaryRecord)) As DialogResult
+        Using f As New AuditConsole.frmIdentifying
+            f.db = db
+            f.Identifying = identifying
+            f.Show()
+            Dim row = f.UltraGrid1.Rows.Cast(Of Infragistics.Win.UltraWinGrid.UltraGridRow)().First(Function(r) CStr(r.Cells(2).Value) = fileName)
+            AnswerPackageDialog(fill, Sub() f.UltraGrid1.ActiveCell = row.Cells(0))
+            f.btnUpdate.PerformClick()
+            Return f.DialogResult
+        End Using
+    End Function
+
+    ''' <summary>Fills each package dialog that opens during the action and presses its OK.</summary>
+    Private Shared Sub AnswerPackageDialog(ByVal fill As Action(Of AuditConsole.frmAddSoftwareDictionaryRecord), ByVal action As Action)
+        Dim running As Boolean = True
+        Dim watcher As New Threading.Thread(Sub()
+                                                While running
+                                                    For Each pkg In Application.OpenForms.OfType(Of AuditConsole.frmAddSoftwareDictionaryRecord)().ToArray()
+                                                        If pkg.Visible AndAlso pkg.Tag IsNot "answered" Then
+                                                            pkg.Tag = "answered"
+                                                            pkg.BeginInvoke(Sub()
+                                                                                fill(pkg)
+                                                                                pkg.btnOK.PerformClick()
+                                                                            End Sub)
+                                                        End If
+                                                    Next
+                                                    Threading.Thread.Sleep(50)
+                                                End While
+                                            End Sub)
+        watcher.IsBackground = True
+        watcher.Start()
+        Try
+            action()
+        Finally
+            running = False
+            watcher.Join()
+        End Try
+    End Sub
+
+    ''' <summary>The dictionary's packages and signatures as text, to compare before and after; the fixed non-identifying package, which the teach dialog makes when it opens, is left out.</summary>
+    Private Shared Function Dictionary(ByVal db As AuditConsole.DBAccess) As String
+        Dim text As New Text.StringBuilder
+        For Each query As String In {"SELECT AID, Company, CryPackage, MajorVersion, MinorVersion FROM SWPackage WHERE CryPackage <> '" & AuditConsole.Utils.EnDeCrypt("Manual resolved v7 Non-Identifying") & "' ORDER BY AID",
+                         "SELECT AID, FileName, [Size], Magic, Identifying FROM SWSignatureData ORDER BY RowID"}
+            Dim dt As New DataTable
+            db.FillDataTable(query, dt)
+            For Each r As DataRow In dt.Rows
+                text.AppendLine(String.Join("|", r.ItemArray))
+            Next
+        Next
+        Return text.ToString()
+    End Function
+
+    ''' <summary>The web-services stand-in on a free 127.0.0.1 port with its own store; the console's web address points at it.</summary>
+    Private NotInheritable Class ResolverServer
+        Implements IDisposable
+        Public ReadOnly Store As String = Path.Combine(Path.GetTempPath(), "resolver" & Guid.NewGuid().ToString("N"))
+        Private ReadOnly m_Process As Process
+        Private ReadOnly m_OldSite As String = AuditConsole.My.Settings.AuditConsole_WebSite
+
+        Public Sub New()
+            Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            probe.Start()
+            Dim port As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+            probe.Stop()
+            Dim exe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/WebServices/bin/Debug/WebServices.exe"))
+            m_Process = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & port & " """ & Store & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Assert.Equal("WebServices listening", m_Process.StandardOutput.ReadLine().Substring(0, 21))
+            AuditConsole.My.Settings.Item("AuditConsole_WebSite") = "http://127.0.0.1:" & port & "/"
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            AuditConsole.My.Settings.Item("AuditConsole_WebSite") = m_OldSite
+            If Not m_Process.HasExited Then m_Process.Kill()
+            m_Process.WaitForExit()
+        End Sub
+    End Class
+End Class

@@ -1,0 +1,65 @@
+Imports System.Windows.Forms
+
+' The main window as the console shows it: its menus reach the console's commands.
+Public Class MainWindowTests
+    <Fact>
+    Public Sub MenuClickReachesTheCommandOfTheToolsKey()
+        TestDatabase.NewJetDatabase()
+        AuditConsole.UserSettings.FirstTimeAppRun = False
+        AuditConsole.UserSettings.SelfAuditNetworkScan = False
+        Dim main As New AuditConsole.frmMain
+        Dim aboutFromMenu As Integer
+        Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(
+            Sub()
+                ' The start-up work, which shows the demo's About once, runs first.
+                Dialogs.CloseEach(Of AuditConsole.frmAbout)(Sub()
+                                                                main.Show()
+                                                                Pump(4000)
+                                                            End Sub)
+                aboutFromMenu = Dialogs.CloseEach(Of AuditConsole.frmAbout)(Sub()
+                                                                                MenuItem(main, "ID_About").PerformClick()
+                                                                                Pump(1000)
+                                                                            End Sub)
+                main.Close()
+            End Sub)
+
+        Assert.Equal(1, aboutFromMenu)
+    End Sub
+
+    ''' <summary>Runs the window's messages for a while, as the console's message loop would.</summary>
+    Friend Shared Sub Pump(ByVal milliseconds As Integer)
+        Dim until As Date = Date.Now.AddMilliseconds(milliseconds)
+        While Date.Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+    ''' <summary>The menu entry that shows the tool with this key.</summary>
+    Friend Shared Function MenuItem(ByVal form As Control, ByVal key As String) As ToolStripItem
+        For Each strip As ToolStrip In AllControls(form).OfType(Of ToolStrip)()
+            Dim found As ToolStripItem = FindItem(strip.Items, key)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    Private Shared Function FindItem(ByVal items As ToolStripItemCollection, ByVal key As String) As ToolStripItem
+        For Each item As ToolStripItem In items
+            If item.Name = key AndAlso TypeOf item Is ToolStripMenuItem Then Return item
+            If TypeOf item Is ToolStripDropDownItem Then
+                Dim found As ToolStripItem = FindItem(DirectCast(item, ToolStripDropDownItem).DropDownItems, key)
+                If found IsNot Nothing Then Return found
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    Private Shared Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Dim all As New List(Of Control) From {parent}
+        For Each child As Control In parent.Controls
+            all.AddRange(AllControls(child))
+        Next
+        Return all
+    End Function
+End Class
