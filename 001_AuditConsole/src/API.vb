@@ -35,8 +35,10 @@ Module API
     End Function
 
 
-    Declare Auto Function FindExecutable Lib "shell32.dll" (ByVal lpFile As String, ByVal lpDirectory As String, _
+    Function FindExecutable(ByVal lpFile As String, ByVal lpDirectory As String, _
         ByVal lpResult As StringBuilder) As Integer
+        Return Global.Win32.Shell32.FindExecutable(lpFile, lpDirectory, lpResult)
+    End Function
 
     ''' <summary>
     ''' Looks up the system text for a Windows error code using a 256-character buffer of spaces;

@@ -432,7 +432,7 @@ Public Class AssetToXML
 
                     m_Report &= " FROM " & t & " WHERE AID = " & AID & vbNewLine
                     If ByField IsNot Nothing Then
-                        m_Report &= "ORDER BY " & ByField
+                        m_Report &= "ORDER BY " & ByField & vbNewLine
                     End If
                 End If
             Next
@@ -538,7 +538,12 @@ Public Class AssetToXML
                                         End If
 
                                         ' Create the data
-                                        a = Convert.ToString(row(v))
+                                        ' Dates go out in the agent's own format, which the import reads back in any culture
+                                        If TypeOf row(v) Is DateTime Then
+                                            a = Utils.DateTimeToAgentFormat(CDate(row(v)))
+                                        Else
+                                            a = Convert.ToString(row(v))
+                                        End If
                                         If IsAdmin AndAlso v.ToUpper = "ASSETID" Then
                                             If a Is Nothing OrElse a.Length = 0 Then
                                                 a = m_db.ExecuteScalar("SELECT AssetID FROM Asset WHERE AID = " & AID)

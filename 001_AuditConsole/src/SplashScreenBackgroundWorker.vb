@@ -34,6 +34,9 @@ Public Class SplashScreenBackgroundWorker
 
     Public Sub CloseSplashScreen()
         m_Running = False
+        ' Mono's modal loop of the main form disables every open form, this one on its own thread
+        ' too, and a disabled form ignores Close; so it is enabled first, as it is on Windows.
+        m_frmSplashScreen.Enabled = True
         m_frmSplashScreen.Close()
     End Sub
 

@@ -568,6 +568,8 @@ Module Utils
 
 			' Set licence details
 			SetLicenceDetails()
+			' Count the assets already in the database, so that the limit holds from the first file on
+			UpdateAssetTotal(db)
 
 			' Split INV Directories, the locations are seperated by a semicolon
 			InvDirs = UserSettings.InvLocations.Split(";"c)

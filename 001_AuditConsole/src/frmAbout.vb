@@ -37,6 +37,7 @@ Public Class frmAbout
             ' Offsets are traced over the text above: (0,3) is "Buy", (7,7) is "upgrade" and
             ' (24,20) is the 20-character email address. Links(0) to Links(2) are meant to match
             ' these three Add calls in order.
+            lnkBuy.Links.Clear()
             lnkBuy.Links.Add(0, 3)
             lnkBuy.Links.Add(7, 7)
             lnkBuy.Links.Add(24, 20)
@@ -47,6 +48,7 @@ Public Class frmAbout
             lnkSupport.Text = "Support or email support@vendor.example"
             ' (0,7) covers "Support" and (17,22) covers the 22-character address. The two LinkData
             ' values below follow the same order.
+            lnkSupport.Links.Clear()
             lnkSupport.Links.Add(0, 7)
             lnkSupport.Links.Add(17, 22)
             lnkSupport.Links(0).LinkData = "http://support.vendor.example/ics/support/default.asp?deptID=1808"

@@ -72,13 +72,13 @@ Partial Public Class frmExportAssetData
             If db Is Nothing Then
                 Trace.WriteLine("frmExportAssetData.WorkerThread db not set !")
                 DialogResult = Windows.Forms.DialogResult.Abort
-                Me.Hide()
+                Me.Invoke(New MethodInvoker(AddressOf Hide))
                 Exit Try
             End If
             If m_ExportPath Is Nothing OrElse m_ExportPath.Length = 0 Then
                 Trace.WriteLine("frmExportAssetData.WorkerThread ExportPath not set !")
                 DialogResult = Windows.Forms.DialogResult.Abort
-                Me.Hide()
+                Me.Invoke(New MethodInvoker(AddressOf Hide))
                 Exit Try
             End If
 
@@ -154,8 +154,8 @@ Partial Public Class frmExportAssetData
             Utils.LogError("frmExportAssetData.WorkerThread", ex, False)
             DialogResult = Windows.Forms.DialogResult.Abort
         End Try
-        ' hide dialog
-        Me.Hide()
+        ' hide dialog, on the UI thread: Mono's Hide from this thread waits forever for the window's unmap
+        Me.Invoke(New MethodInvoker(AddressOf Hide))
         Trace.WriteLine("frmExportAssetData.WorkerThread thread shutting down")
     End Sub
 

@@ -497,8 +497,9 @@ Public Class frmImportgalnoFenDataStatus
 			source_db.Shutdown()
 			If Not lstream Is Nothing Then lstream.Flush() : lstream.Close()
 		End Try
-		' Hide runs on every path, including errors and the licence-limit stop.
-		Me.Hide()
+		' Hide runs on every path, including errors and the licence-limit stop, on the form's own
+		' thread (a Hide from this worker thread hangs the window system under Mono).
+		Me.BeginInvoke(New MethodInvoker(AddressOf Hide))
 	End Sub
 
 	Private Sub LoadAssetComplete()

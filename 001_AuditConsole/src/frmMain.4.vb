@@ -288,7 +288,7 @@ Partial Public Class frmMain
                 ' handler, while Renamed needs its own because it receives RenamedEventArgs.
                 ' SynchronizingObject is not set, so these events are raised on thread-pool
                 ' threads, not the UI thread.
-                watcher = New FileSystemWatcher(UserSettings.AppBase & "\Queries\Standard")
+                watcher = New FileSystemWatcher(Path.Combine(UserSettings.AppBase, "Queries", "Standard"))
                 watcher.NotifyFilter = NotifyFilters.LastWrite Or NotifyFilters.FileName Or NotifyFilters.DirectoryName
                 watcher.Filter = ""
                 watcher.IncludeSubdirectories = True
@@ -300,7 +300,7 @@ Partial Public Class frmMain
                 ' The standard queries live under AppBase and the user's own queries under
                 ' UserBase. If the standard folder is missing, its constructor throws and the
                 ' "Mine" watcher is never created either.
-                watcher = New FileSystemWatcher(UserSettings.UserBase & "\Queries\Mine")
+                watcher = New FileSystemWatcher(Path.Combine(UserSettings.UserBase, "Queries", "Mine"))
                 watcher.NotifyFilter = NotifyFilters.LastWrite Or NotifyFilters.FileName Or NotifyFilters.DirectoryName
                 watcher.Filter = ""
                 watcher.IncludeSubdirectories = True

@@ -263,8 +263,7 @@ Public Class frmResolveSoftware
                 SetStartStopButtons()
                 If m_HideOnComplete Then
                     m_HideOnComplete = False
-                    Me.DialogResult = DialogResult.OK
-                    Me.Hide()
+                    Call HideOnComplete()
                 End If
 
                 m_panel1.Text = "Waiting for start"
@@ -279,6 +278,16 @@ Public Class frmResolveSoftware
         End While
 
         Trace.WriteLine(cMyClass & "ResolveThread Exit")
+    End Sub
+
+    ' Closes the dialog with OK on the thread that owns it
+    Private Sub HideOnComplete()
+        If Me.InvokeRequired Then
+            Me.Invoke(New MethodInvoker(AddressOf HideOnComplete))
+        Else
+            Me.DialogResult = DialogResult.OK
+            Me.Hide()
+        End If
     End Sub
 
     Private Function AddDocHeader(ByRef doc As XmlDocument) As XmlNode

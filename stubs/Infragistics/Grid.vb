@@ -397,13 +397,14 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             Return Nothing
         End Function
 
-        ' Raises BeforeCellActivate (and BeforeRowActivate); False when a handler cancels.
+        ' Activates the cell's row (BeforeRowActivate), then raises BeforeCellActivate: the row stays
+        ' active when a handler cancels the cell, as in the grid; False when it cancels.
         Friend Function ActivateCell(ByVal cell As UltraGridCell) As Boolean
             If cell Is m_activeCell Then Return True
+            ActivateRow(cell.Row)
             Dim e As New CancelableCellEventArgs(cell)
             RaiseEvent BeforeCellActivate(Me, e)
             If e.Cancel Then Return False
-            ActivateRow(cell.Row)
             m_activeCell = cell
             Return True
         End Function
@@ -447,7 +448,10 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             Dim row As UltraGridRow = v.RowAt(rowIndex)
             If row Is Nothing Then Return True
             If colIndex >= 0 AndAlso colIndex < row.Band.Columns.Count Then
-                If Not ActivateCell(row.Cells(colIndex)) Then Return False
+                If Not ActivateCell(row.Cells(colIndex)) Then
+                    PushCurrentCell()
+                    Return False
+                End If
             Else
                 ActivateRow(row)
             End If
