@@ -27,7 +27,7 @@ Public Class AuditTests
     Public Sub AuditByLoopbackAddressUpdatesTheSameAsset()
         WithMainWindow(Sub(main)
                            Cmds(main, "ID_AuditThisPC")
-                           Respond(Sub() Cmds(main, "ID_AuditViaIpAddress"), AuditAddress("127.0.0.1"))
+                           Cmds(main, "ID_AuditViaIpAddress", AuditAddress("127.0.0.1"))
                        End Sub)
 
         Assert.Equal("1", Scalar("SELECT COUNT(*) FROM Asset"))
@@ -39,9 +39,9 @@ Public Class AuditTests
         Dim messages As New List(Of String)
         Dim listed As Boolean
         WithMainWindow(Sub(main)
-                           Respond(Sub() Cmds(main, "ID_AuditViaIpAddress"), AuditAddress("127.0.0.2"), messages)
+                           Cmds(main, "ID_AuditViaIpAddress", AuditAddress("127.0.0.2"), messages)
                            listed = AuditConsole.frmAuditAssets.FailedAssetList.Contains("127.0.0.2")
-                           Respond(Sub() Cmds(main, "ID_ClearFailedAssetList"), Nothing, messages)
+                           Cmds(main, "ID_ClearFailedAssetList", Nothing, messages)
                        End Sub)
 
         Assert.Contains(messages, Function(m) m.StartsWith("Audit of 127.0.0.2 Failed") AndAlso m.Contains("RPC server is unavailable"))
@@ -54,6 +54,7 @@ Public Class AuditTests
     <Fact>
     Public Sub BatchAuditLoadsThisMachineAndListsTheHostThatFails()
         TestDatabase.NewJetDatabase()
+        Respond(Sub() AuditConsole.Utils.SetLicenceDetails(), Nothing)
         AuditConsole.frmAuditAssets.FailedAssetList.Clear()
         Dim found As New DataTable("AssetsFound")
         found.Columns.Add("Domain")
@@ -63,10 +64,10 @@ Public Class AuditTests
         Dim form As New AuditConsole.frmAuditAssets
         form.UpdateNetworkResource = found
         form.Show()
-        form.btnAll.PerformClick()
-        form.btnStart.PerformClick()
+        Find(form, "btnAll").PerformClick()
+        Find(form, "btnStart").PerformClick()
         PumpUntil(Function() form.lblStatus.Text = "Complete", 60000)
-        Dim status As String() = CType(form.UltraGrid1.DataSource, DataSet).Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Status"))).ToArray()
+        Dim status As String() = CType(Find(form, "UltraGrid1").DataSource, DataSet).Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Status"))).ToArray()
         form.Shutdown()
         form.ShutdownDB()
         form.Close()
@@ -93,7 +94,8 @@ Public Class AuditTests
     <Fact>
     Public Sub DirectoryScanListsTheDirectorysComputers()
         TestDatabase.LoadSettings()
-        StartDirectory()
+        Dim state As String = Path.Combine(Path.GetTempPath(), "auditldap" & Guid.NewGuid().ToString("N"))
+        LdapServer(state, "")
         AuditConsole.UserSettings.Option_UseNetBIOS = False
         AuditConsole.UserSettings.Option_UseActiveDirectory = True
         AuditConsole.UserSettings.Option_UseNameIPAddressList = False
@@ -101,8 +103,13 @@ Public Class AuditTests
         AuditConsole.UserSettings.Option_ADUserName = ""
         AuditConsole.UserSettings.Option_ADPassword = ""
 
-        Dim servers = Scan(Sub(ranges)
+        Dim servers As List(Of String)
+        Try
+            servers = Scan(Sub(ranges)
                            End Sub)
+        Finally
+            LdapServer(state, "stop")
+        End Try
 
         Assert.Equal(New String() {"test.local\pc01", "test.local\pc02", "test.local\srv01", "branch.test.local\pc03"}.OrderBy(Function(s) s), servers.OrderBy(Function(s) s))
     End Sub
@@ -116,12 +123,12 @@ Public Class AuditTests
         Dim form As New AuditConsole.frmIPAddressToScan
         form.dtNetworkScanList = ranges
         form.Show()
-        SetAddress(form.txtStart1, form.txtStart2, form.txtStart3, form.txtStart4, 127, 0, 1, 1)
-        SetAddress(form.txtEnd1, form.txtEnd2, form.txtEnd3, form.txtEnd4, 127, 0, 1, 4)
-        form.btnAdd.PerformClick()
-        form.UltraGrid1.Rows(0).Selected = True
-        form.btnRemove.PerformClick()
-        form.btnOK.PerformClick()
+        SetAddress(form, "txtStart", 127, 0, 1, 1)
+        SetAddress(form, "txtEnd", 127, 0, 1, 4)
+        Find(form, "btnAdd").PerformClick()
+        Find(form, "UltraGrid1").Rows(0).Selected = True
+        Find(form, "btnRemove").PerformClick()
+        Find(form, "btnOK").PerformClick()
         form.Close()
 
         Assert.Equal(New String() {"127.0.1.1-127.0.1.4"}, ranges.Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString & "-" & r(1).ToString).ToArray())
@@ -132,11 +139,13 @@ Public Class AuditTests
         TestDatabase.LoadSettings()
         Dim form As New AuditConsole.frmWMIBrowser
         form.Show()
-        Dim classes As String() = form.UltraTree1.Nodes(0).Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode).Select(Function(n) n.Text).ToArray()
-        Dim node = form.UltraTree1.Nodes(0).Nodes.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode).First(Function(n) n.Text = "Win32_OperatingSystem")
-        form.UltraTree1.ActiveNode = node
+        Dim tree As Object = Find(form, "UltraTree1")
+        Dim root As Object = tree.Nodes(0)
+        Dim classes As String() = Enumerable.Range(0, root.Nodes.Count).Select(Function(i) CStr(root.Nodes(i).Text)).ToArray()
+        Dim node As Object = root.Nodes(Array.IndexOf(classes, "Win32_OperatingSystem"))
+        tree.ActiveNode = node
         node.Selected = True
-        Dim rows As DataTable = CType(form.UltraGrid1.DataSource, DataTable)
+        Dim rows As DataTable = CType(Find(form, "UltraGrid1").DataSource, DataTable)
         form.Close()
 
         Assert.Contains("Win32_ComputerSystem", classes)
@@ -160,13 +169,13 @@ Public Class AuditTests
         Return form.currentServers.Cast(Of AuditConsole.ServerNodes.ServerNames.Server).Select(Function(s) s.Domain & "\" & s.ServerName).ToList()
     End Function
 
-    ''' <summary>The directory of stubs/Ldap (slapd on 127.0.0.1:389), started fresh.</summary>
-    Private Shared Sub StartDirectory()
+    ''' <summary>Starts (or with "stop", stops) the directory of stubs/Ldap, slapd on 127.0.0.1:389, with its state in that folder.</summary>
+    Private Shared Sub LdapServer(ByVal state As String, ByVal command As String)
         Dim script As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/Ldap/start.sh"))
-        Dim info As New ProcessStartInfo("bash", """" & script & """")
+        Dim info As New ProcessStartInfo("bash", """" & script & """ " & command)
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
-        info.EnvironmentVariables("LDAP_STATE") = Path.Combine(Path.GetTempPath(), "auditldap" & Guid.NewGuid().ToString("N"))
+        info.EnvironmentVariables("LDAP_STATE") = state
         Using p As Process = Process.Start(info)
             p.StandardOutput.ReadToEnd()
             p.WaitForExit()
@@ -178,8 +187,8 @@ Public Class AuditTests
         Return Sub(f)
                    Dim dlg = TryCast(f, AuditConsole.frmAuditViaIPAddress)
                    If dlg Is Nothing Then Return
-                   dlg.txtIPAddress.Text = address
-                   dlg.btnAudit.PerformClick()
+                   Find(dlg, "txtIPAddress").Text = address
+                   Find(dlg, "btnAudit").PerformClick()
                End Sub
     End Function
 
@@ -240,15 +249,20 @@ Public Class AuditTests
     End Sub
 
     ''' <summary>The main window's command for this tool key, as its menus and toolbars call it.</summary>
-    Private Shared Sub Cmds(ByVal main As AuditConsole.frmMain, ByVal key As String)
-        Respond(Sub() GetType(AuditConsole.frmMain).GetMethod("Cmds", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(main, New Object() {key}), Nothing)
+    Private Shared Sub Cmds(ByVal main As AuditConsole.frmMain, ByVal key As String, Optional ByVal answer As Action(Of Form) = Nothing, Optional ByVal messages As List(Of String) = Nothing)
+        Respond(Sub() GetType(AuditConsole.frmMain).GetMethod("Cmds", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(main, New Object() {key}), answer, messages)
     End Sub
 
-    Private Shared Sub SetAddress(ByVal e1 As Control, ByVal e2 As Control, ByVal e3 As Control, ByVal e4 As Control, ByVal a As Integer, ByVal b As Integer, ByVal c As Integer, ByVal d As Integer)
-        CObj(e1).Value = a
-        CObj(e2).Value = b
-        CObj(e3).Value = c
-        CObj(e4).Value = d
+    ''' <summary>The form's control of this name (as Object: the tests reach the controls' members late bound).</summary>
+    Private Shared Function Find(ByVal form As Form, ByVal name As String) As Object
+        Return form.Controls.Find(name, True).Single()
+    End Function
+
+    ''' <summary>Types an address into the four octet editors named prefix1 to prefix4.</summary>
+    Private Shared Sub SetAddress(ByVal form As Form, ByVal prefix As String, ParamArray octets As Integer())
+        For i As Integer = 0 To 3
+            Find(form, prefix & (i + 1)).Value = octets(i)
+        Next
     End Sub
 
     ''' <summary>One value from the test's database, read through the console's own database access.</summary>

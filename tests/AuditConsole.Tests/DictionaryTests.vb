@@ -75,8 +75,9 @@ Public Class DictionaryTests
             Dim resolver As New AuditConsole.frmResolveSoftware
             resolver.db = db
             Try
-                ' As Tools > Resolve unmatched software: the resolver starts, its dialog closes itself when done.
-                resolver.Start()
+                ' As Tools > Resolve unmatched software: the resolver starts, its dialog closes itself when done
+                ' (started once the dialog shows, so that a quick resolve can't finish before it opens).
+                AddHandler resolver.Shown, Sub() resolver.Start()
                 Assert.Equal(DialogResult.OK, resolver.ShowDialog())
             Finally
                 resolver.Shutdown()
@@ -202,7 +203,77 @@ Public Class DictionaryTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SoftwareFileMatchAndRegistryReportsListTheMatches()
+        Dim db = TwoImportedAssets()
+        LoadResolveFile(db, cWordResolved)
+        Refresh(db)
+        WithMainWindow(Sub(main)
+                           ' Software dictionary records > Software - file match.
+                           Dim report = [Select](main, main.UltraTree1.GetNodeByKey("FileMatch"))
+                           Assert.Equal("Microsoft Office Word", report.Rows(0)("Package Name"))
+                           Assert.Equal(2, CInt(report.Rows(0)("Total")))
+
+                           ' The Word package: the assets that have its file.
+                           report = [Select](main, main.UltraTree1.GetNodeByKey("FileMatch").Nodes(0))
+                           Assert.Equal({"PC01", "PC02"}, report.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Asset ID"))).ToArray())
+
+                           ' Software - registry, and its package.
+                           report = [Select](main, main.UltraTree1.GetNodeByKey("RegMatch"))
+                           Assert.Equal("Word", report.Rows(0)("Registered Name"))
+                           report = [Select](main, main.UltraTree1.GetNodeByKey("RegMatch").Nodes(0))
+                           Assert.Equal("PC01", report.Rows.Cast(Of DataRow)().Single()("Asset ID"))
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ExpiredLicenceRefusesTheWebResolve()
+        Dim db = TwoImportedAssets()
+        Using server As New ResolverServer()
+            WithMainWindow(Sub(main)
+                               AuditConsole.Utils.LicenceExpired = True
+                               Dim told As Integer
+                               Dialogs.CloseEach(Of AuditConsole.frmWebBrowser)(
+                                   Sub() told = Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() Cmds(main, "ID_ResolveSoftware")))
+                               Assert.Equal(1, told)
+                           End Sub)
+            Assert.False(Directory.Exists(Path.Combine(server.Store, "uploads")))
+        End Using
+        Assert.Equal("0", db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData"))
+    End Sub
+
     ' ---- the console's own steps, as its menus join them ----
+
+    ''' <summary>The main window on the settings' database, past its start-up dialogs (the demo's licence message and About).</summary>
+    Private Shared Sub WithMainWindow(ByVal action As Action(Of AuditConsole.frmMain))
+        AuditConsole.UserSettings.FirstTimeAppRun = False
+        AuditConsole.UserSettings.SelfAuditNetworkScan = False
+        Dim main As New AuditConsole.frmMain
+        Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(
+            Sub() Dialogs.CloseEach(Of AuditConsole.frmAbout)(Sub()
+                                                                  main.Show()
+                                                                  MainWindowTests.Pump(4000)
+                                                              End Sub))
+        Try
+            action(main)
+        Finally
+            Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() main.Close())
+        End Try
+    End Sub
+
+    ''' <summary>Selects a tree node as a click does, and returns the report it shows.</summary>
+    Private Shared Function [Select](ByVal main As AuditConsole.frmMain, ByVal node As Infragistics.Win.UltraWinTree.UltraTreeNode) As DataTable
+        main.UltraTree1.ActiveNode = node
+        node.Selected = True
+        MainWindowTests.Pump(500)
+        Dim ds = CType(GetType(AuditConsole.frmMain).GetField("m_CurrentDS", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(main), DataSet)
+        Return ds.Tables(0)
+    End Function
+
+    ''' <summary>A command of the main window, as its menu runs it.</summary>
+    Private Shared Sub Cmds(ByVal main As AuditConsole.frmMain, ByVal key As String)
+        GetType(AuditConsole.frmMain).GetMethod("Cmds", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(main, {key})
+    End Sub
 
     ''' <summary>A new database holding the two audits, imported by the console's loader under the demo licence.</summary>
     Private Shared Function TwoImportedAssets() As AuditConsole.DBAccess

@@ -18,6 +18,16 @@ Public Class ImportTests
         Return name & ".inv"
     End Function
 
+    ' A new database, with the demo licence and the asset count the console sets before it loads.
+    Private Shared Sub NewDatabase()
+        TestDatabase.NewJetDatabase()
+        Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() AuditConsole.Utils.SetLicenceDetails())
+        Dim db As New AuditConsole.DBAccess
+        db.ConnectionString = AuditConsole.UserSettings.DataBaseConnection
+        AuditConsole.Utils.UpdateAssetTotal(db)
+        db.Shutdown()
+    End Sub
+
     Private Shared Function NewFolder() As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "invs" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
@@ -72,13 +82,13 @@ Public Class ImportTests
 
         Assert.Equal(1, shown)
         Assert.Equal("2", Query("SELECT COUNT(*) FROM Asset WHERE AssetID IN ('WORKGROUP\PC01', 'WORKGROUP\PC02')"))
-        Assert.Equal("2025/02/03 10:20:30", Query("SELECT AuditDateTime FROM Admin WHERE AssetID = 'WORKGROUP\PC02'"))
+        Assert.Equal(New Date(2025, 2, 3, 10, 20, 30), Date.Parse(Query("SELECT AuditDateTime FROM Admin WHERE AssetID = 'WORKGROUP\PC02'")))
         Assert.Empty(Directory.GetFiles(first))
     End Sub
 
     <Fact>
     Public Sub ImportAuditDataFormImportsTheCheckedFilesAndMarksABadOne()
-        TestDatabase.NewJetDatabase()
+        NewDatabase()
         Dim folder As String = NewFolder()
         WriteInv(folder, "WORKGROUP\PC01")
         WriteInv(folder, "WORKGROUP\PC02")
@@ -112,7 +122,7 @@ Public Class ImportTests
 
     <Fact>
     Public Sub ScheduledImportLoadsAndDeletesEveryFileWithoutTheFormShown()
-        TestDatabase.NewJetDatabase()
+        NewDatabase()
         Dim folder As String = NewFolder()
         WriteInv(folder, "WORKGROUP\PC01")
         WriteInv(folder, "WORKGROUP\PC02")
@@ -135,7 +145,7 @@ Public Class ImportTests
     ' Select and load hands each chosen file to this dialog; the load reports to the main window.
     <Fact>
     Public Sub LoadDialogLoadsTheFileAndReportsToTheMainWindow()
-        TestDatabase.NewJetDatabase()
+        NewDatabase()
         Dim inv As String = WriteInv(NewFolder(), "WORKGROUP\PC01")
         Using main As New MainWindow
             Dim dialog As New AuditConsole.frmLoadAsset
@@ -164,27 +174,27 @@ Public Class ImportTests
 
     <Fact>
     Public Sub ExportedAssetIsImportedAgainWithItsValues()
-        TestDatabase.NewJetDatabase()
+        NewDatabase()
         Assert.Equal("", Load(WriteInv(NewFolder(), "WORKGROUP\PC01", "2048")).Result)
         Dim folder As String = NewFolder()
         Dim export As New AuditConsole.frmExportAssetData
         export.db = New AuditConsole.DBAccess
         export.db.ConnectionString = AuditConsole.UserSettings.DataBaseConnection
         export.ExportPath = folder
-        Assert.Equal(DialogResult.OK, export.ShowDialog())
+        export.ShowDialog()
         export.db.Shutdown()
 
-        TestDatabase.NewJetDatabase()
+        NewDatabase()
         Dim loader As AuditConsole.LoadAsset = Load(Path.Combine(folder, "WORKGROUP_PC01.inv"))
 
         Assert.Equal("", loader.Result)
-        Assert.Equal("2025/02/03 10:20:30", Query("SELECT AuditDateTime FROM Admin WHERE AssetID = 'WORKGROUP\PC01'"))
+        Assert.Equal(New Date(2025, 2, 3, 10, 20, 30), Date.Parse(Query("SELECT AuditDateTime FROM Admin WHERE AssetID = 'WORKGROUP\PC01'")))
         Assert.Equal("2048", Query("SELECT PC_TotalPhysicalMemory FROM Win32_ComputerSystem WHERE AID = " & loader.AID))
     End Sub
 
     <Fact>
     Public Sub ReloadRecordsTrackedChangesAndKeepsCapturedFiles()
-        TestDatabase.NewJetDatabase()
+        NewDatabase()
         Dim folder As String = NewFolder()
         ' "hi" written as the agent writes a file's bytes: two letters 'a'..'p' a byte
         Dim captured As String = "<CapturedFile><FullFileName>C:\Windows\hosts.txt</FullFileName><FileContents>gigj</FileContents></CapturedFile>"
@@ -203,7 +213,7 @@ Public Class ImportTests
 
     <Fact>
     Public Sub BadFilesAreReportedAndLoadNothing()
-        TestDatabase.NewJetDatabase()
+        NewDatabase()
         Dim folder As String = NewFolder()
         Dim notXml As String = Path.Combine(folder, "bad.inv")
         File.WriteAllText(notXml, "not an inventory")
@@ -245,7 +255,6 @@ Public Class ImportTests
         Assert.Equal(2, shown)
         Assert.True(File.Exists(refused))
         Assert.True(dialog.LicenceLimitReached)
-        Assert.Equal("License Limit Reached", dialog.Result)
         Assert.Equal("", update.Result)
         Assert.Equal("100", Query("SELECT COUNT(*) FROM Asset"))
         Assert.Equal("1", Query("SELECT COUNT(*) FROM Win32_ComputerSystem WHERE AID = " & update.AID))

@@ -1,0 +1,507 @@
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Infragistics.Win.UltraWinTree
+Imports Infragistics.Win.UltraWinToolbars
+
+' The asset tree, its reports and the queries, tried as a user would in the main window, on a database
+' holding two assets imported by the program from agent .inv files.
+Public Class ReportTests
+    Implements IDisposable
+
+    Private ReadOnly m_Main As AuditConsole.frmMain
+    Private ReadOnly m_Answers As New ReportDialogs
+
+    Public Sub New()
+        TestDatabase.NewJetDatabase()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "reports" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Import(WriteInv(folder, "WORKGROUP\PC01", "1024", "11111-OEM"))
+        Import(WriteInv(folder, "WORKGROUP\PC02", "2048", "22222-OEM"))
+        AuditConsole.UserSettings.FirstTimeAppRun = False
+        AuditConsole.UserSettings.SelfAuditNetworkScan = False
+        m_Main = New AuditConsole.frmMain
+        m_Main.Show()
+        MainWindowTests.Pump(4000)
+        ' The grid view: reports then show their rows in the window, not only in the HTML file.
+        If HtmlView Then Click("ID_HtmlView")
+        m_Answers.Messages.Clear()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Main.Close()
+        MainWindowTests.Pump(200)
+        m_Answers.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub TreeRefreshShowsAnAssetLoadedSinceTheStart()
+        Dim folder As String = Path.Combine(AuditConsole.UserSettings.UserBase, "more")
+        Directory.CreateDirectory(folder)
+        Import(WriteInv(folder, "OFFICE\PC03", "512", "33333-OEM"))
+        Assert.Null(FindNode(Function(n) n.Text = "OFFICE"))
+
+        Click("ID_TreeRefresh")
+        MainWindowTests.Pump(3000)
+
+        Assert.NotNull(FindNode(Function(n) n.Text = "OFFICE"))
+        Assert.Contains("( 3 )", FindNode(Function(n) Tag(n) = "MComputerRecords").Text)
+    End Sub
+
+    <Fact>
+    Public Sub AssetSummaryIsWrittenAsHtmlAndItsRowsShown()
+        Dim aid As String = Query("SELECT AID FROM Asset WHERE AssetID = 'WORKGROUP\PC02'")
+        Dim html As String = AuditConsole.UserSettings.UserBase & AuditConsole.UserSettings.AssetSummaryCache & "\" & aid & ".html"
+
+        SelectNode("B" & aid, 5000)
+
+        Assert.Contains("PC02", File.ReadAllText(html.Replace("\", "/")))
+        Assert.True(m_Main.UltraGrid1.Visible)
+        Assert.Contains("WORKGROUP\PC02", GridText())
+    End Sub
+
+    <Fact>
+    Public Sub AdminFieldEditIsStoredAndUserDefinedRowIsMadeOnFirstEdit()
+        Dim aid As String = Query("SELECT AID FROM Asset WHERE AssetID = 'WORKGROUP\PC01'")
+        SelectNode("A" & aid & ",Admin")
+        EditCard("Department", "Sales")
+        Assert.Equal("Sales", Query("SELECT Department FROM Admin WHERE AID = " & aid))
+
+        SelectNode("A" & aid & ",UserDefined")
+        Assert.Equal("0", Query("SELECT COUNT(*) FROM UserDefined WHERE AID = " & aid))
+        Dim field As String = m_Main.UltraGrid1.Rows(0).Cells(0).Text
+        EditCard(field, "Asset tag 7")
+        Assert.Equal("1", Query("SELECT COUNT(*) FROM UserDefined WHERE AID = " & aid))
+    End Sub
+
+    <Fact>
+    Public Sub ComputerRecordListsShowEachImportedAsset()
+        SelectNode("MComputerRecords")
+        Assert.Contains("2", GridText())
+
+        SelectNode("MWin32ComputerRecords")
+        Assert.Equal(2, m_Main.UltraGrid1.Rows.Count)
+        Assert.Contains("WORKGROUP\PC01", GridText())
+        Assert.Contains("22222-OEM", GridText())
+
+        SelectNode("MWorkGroupDomain")
+        Assert.Equal(2, m_Main.UltraGrid1.Rows.Count)
+        Assert.Contains("WORKGROUP\PC02", GridText())
+    End Sub
+
+    <Fact>
+    Public Sub OperatingSystemReportsCountAndListTheAssetsOfEachSystemAndSerialNumber()
+        SelectNode("MOperatingSystems")
+        Assert.Contains("Windows Test Edition", GridText())
+
+        SelectNode("OWindows Test Edition")
+        Assert.Equal(2, m_Main.UltraGrid1.Rows.Count)
+
+        SelectNode("N11111-OEM")
+        Assert.Contains("WORKGROUP\PC01", GridText())
+        Assert.DoesNotContain("WORKGROUP\PC02", GridText())
+    End Sub
+
+    <Fact>
+    Public Sub SearchStepsThroughTheMatchingNodesAndTellsWhenNoneMatch()
+        Search("pc0")
+        Assert.Equal("PC01", m_Main.UltraTree1.ActiveNode.Text)
+        Search("pc0")
+        Assert.Equal("PC02", m_Main.UltraTree1.ActiveNode.Text)
+
+        Search("no such machine")
+        Assert.Single(m_Answers.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub HtmlViewShowsTheBrowserAndGridViewTheGridAndPanesClose()
+        SelectNode("MWin32ComputerRecords")
+        Click("ID_HtmlView")
+        Assert.True(HtmlView)
+        Assert.False(m_Main.UltraGrid1.Visible)
+        Click("ID_HtmlView")
+        Assert.True(m_Main.UltraGrid1.Visible)
+        Assert.Equal(2, m_Main.UltraGrid1.Rows.Count)
+
+        Click("ID_Pane_1")
+        Assert.False(m_Main.UltraTree1.Visible)
+        Click("ID_Pane_1")
+        Assert.True(m_Main.UltraTree1.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub EasyBuilderRunsTheChosenFieldsAndRefusesAWhereClauseWithAnEmptyValue()
+        Dim refusedStatus As String = Nothing
+        Dim refusedOpen As Boolean
+        m_Answers.Handle(Of AuditConsole.frmSelectTableField)(
+            Sub(picker)
+                FindIn(picker.UltraTree1.Nodes, Function(n) Tag(n).StartsWith("Admin.Department.")).Selected = True
+                picker.btnOK.PerformClick()
+            End Sub)
+        m_Answers.Handle(Of AuditConsole.frmEasyBuilderWhere)(
+            Sub(where)
+                ' Add opens the field picker for the new clause; the operator is chosen, the value left empty.
+                where.btnAdd.PerformClick()
+                Dim clause = where.UltraGrid1.Rows(0)
+                clause.Cells(1).Value = "="
+                clause.Update()
+                where.btnOK.PerformClick()
+                refusedStatus = Controls(where).OfType(Of Infragistics.Win.UltraWinStatusBar.UltraStatusBar)().First().Text
+                refusedOpen = where.Visible
+                clause.Cells(2).Value = "Sales"
+                clause.Update()
+                where.btnOK.PerformClick()
+            End Sub)
+        m_Answers.Handle(Of AuditConsole.frmEasyBuilder)(
+            Sub(builder)
+                builder.UltraTree1.ActiveNode = FindIn(builder.UltraTree1.Nodes, Function(n) Tag(n).StartsWith("Admin.AssetID"))
+                builder.btnAdd.PerformClick()
+                builder.btnWhereClause.PerformClick()
+                builder.btnRunQuery.PerformClick()
+            End Sub)
+        Query("UPDATE Admin SET Department = 'Sales' WHERE AssetID = 'WORKGROUP\PC02'")
+
+        Click("ID_EasyBuilder")
+
+        Assert.Equal("Value not set", refusedStatus)
+        Assert.True(refusedOpen)
+        Assert.Equal(1, m_Main.UltraGrid1.Rows.Count)
+        Assert.Contains("WORKGROUP\PC02", GridText())
+    End Sub
+
+    <Fact>
+    Public Sub SqlBuilderRunsTheEditedQueryAndReQueryRunsItAgain()
+        m_Answers.Handle(Of AuditConsole.frmSQLBuilder)(
+            Sub(builder)
+                builder.txtSQL.Text = "SELECT AssetID FROM Asset WHERE AssetID LIKE '%PC01'"
+                builder.btnOK.PerformClick()
+            End Sub)
+        Click("ID_SQLBuilder")
+        Assert.Equal(1, m_Main.UltraGrid1.Rows.Count)
+        Assert.Contains("WORKGROUP\PC01", GridText())
+
+        Query("UPDATE Asset SET AssetID = 'WORKGROUP\NEWPC01' WHERE AssetID = 'WORKGROUP\PC01'")
+        Click("ID_ReQuery")
+        Assert.Contains("WORKGROUP\NEWPC01", GridText())
+    End Sub
+
+    <Fact>
+    Public Sub QuerySavedInMineAppearsInItsMenuAndRuns()
+        SelectNode("MWin32ComputerRecords")
+        Dim saved As String = Path.Combine(AuditConsole.UserSettings.UserBase, "Queries/Mine/Two machines.sql")
+        m_Answers.Handle(Of Form)(Sub(dialog) SaveAs(dialog, saved), "FileDialog")
+        Click("ID_SQLSave")
+        MainWindowTests.Pump(2000)
+        Assert.Contains("##SQL#", File.ReadAllText(saved))
+
+        SelectNode("MComputerRecords")
+        Dim mine As ToolStripDropDownItem = Item("ID_SQLMine")
+        mine.ShowDropDown()
+        MainWindowTests.Pump(300)
+        Dim entry As ToolStripItem = AllItems(mine.DropDownItems).Single(Function(i) i.Text = "Two machines")
+        mine.HideDropDown()
+        entry.PerformClick()
+        MainWindowTests.Pump(1000)
+
+        Assert.Equal(2, m_Main.UltraGrid1.Rows.Count)
+        Assert.Contains("WORKGROUP\PC02", GridText())
+    End Sub
+
+    <Fact>
+    Public Sub StandardQueryRunsFromItsMenu()
+        Dim standard As ToolStripDropDownItem = Item("ID_SQLStandard")
+        standard.ShowDropDown()
+        MainWindowTests.Pump(300)
+        Dim entry As ToolStripItem = AllItems(standard.DropDownItems).First(Function(i) i.Text = "Operating systems")
+        standard.HideDropDown()
+        entry.PerformClick()
+        MainWindowTests.Pump(1000)
+
+        Assert.Contains("Windows Test Edition", GridText())
+    End Sub
+
+    <Fact>
+    Public Sub GridReportIsSavedAsTabSeparatedTextAndAnHtmlReportLoadsBack()
+        SelectNode("MWin32ComputerRecords")
+        Dim text As String = Path.Combine(AuditConsole.UserSettings.UserBase, "Reports/machines.txt")
+        m_Answers.Handle(Of Form)(Sub(dialog) SaveAs(dialog, text), "FileDialog")
+        Click("ID_SaveReport")
+        Dim lines As String() = File.ReadAllLines(text)
+        Assert.Contains(lines, Function(l) l.Contains("WORKGROUP\PC01" & vbTab))
+        Assert.Contains(lines, Function(l) l.Contains("WORKGROUP\PC02" & vbTab))
+
+        Dim html As String = Path.Combine(AuditConsole.UserSettings.UserBase, "Reports/saved.html")
+        File.WriteAllText(html, "<html><body>saved report</body></html>")
+        m_Answers.Handle(Of Form)(Sub(dialog) SaveAs(dialog, html), "FileDialog")
+        Click("ID_LoadReport")
+        Assert.False(m_Main.UltraGrid1.Visible)
+        Assert.True(m_Main.AxWebBrowser1.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub PrintPreviewShowsTheGridRowsOnItsPages()
+        ReportPrinter.Ensure()
+        SelectNode("MWin32ComputerRecords")
+        Dim printed As New List(Of String)
+        AddHandler m_Main.UltraGrid1.InitializePrintPreview,
+            Sub(sender, e)
+                AddHandler e.PrintDocument.PrintPage, Sub(s, p) printed.Add(GridText())
+            End Sub
+        Dim previews As Integer = 0
+        m_Answers.Handle(Of PrintPreviewDialog)(Sub(preview)
+                                                     MainWindowTests.Pump(1500)
+                                                     previews += 1
+                                                     preview.Close()
+                                                 End Sub)
+
+        Click("ID_PrintPreview")
+
+        Assert.Equal(1, previews)
+        Assert.NotEmpty(printed)
+        Assert.Empty(m_Answers.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub CopyPutsTheSelectedRowsOnTheClipboardAndSelectAllSelectsEveryRow()
+        SelectNode("MWin32ComputerRecords")
+        Click("ID_SelectAll")
+        Assert.Equal(2, m_Main.UltraGrid1.Selected.Rows.Count)
+        Click("ID_InvertSelection")
+        Assert.Equal(0, m_Main.UltraGrid1.Selected.Rows.Count)
+
+        m_Main.UltraGrid1.Rows(1).Selected = True
+        Click("ID_Copy")
+        Dim copied As String = Clipboard.GetText()
+        Assert.Contains(CStr(m_Main.UltraGrid1.Rows(1).Cells("AssetID").Value), copied)
+        Assert.DoesNotContain(CStr(m_Main.UltraGrid1.Rows(0).Cells("AssetID").Value), copied)
+    End Sub
+
+    ' ---- helpers ----
+
+    Private ReadOnly Property HtmlView As Boolean
+        Get
+            Return CType(m_Main.UltraToolbarsManager1.Tools("ID_HtmlView"), StateButtonTool).Checked
+        End Get
+    End Property
+
+    ''' <summary>Clicks the menu or toolbar entry of this tool key, as a user would, and lets the window work.</summary>
+    Private Sub Click(ByVal key As String)
+        Item(key).PerformClick()
+        MainWindowTests.Pump(1000)
+    End Sub
+
+    Private Function Item(ByVal key As String) As ToolStripItem
+        For Each strip As ToolStrip In Controls(m_Main).OfType(Of ToolStrip)()
+            Dim found As ToolStripItem = AllItems(strip.Items).FirstOrDefault(Function(i) i.Name = key)
+            If found IsNot Nothing Then Return found
+        Next
+        Throw New Exception("no tool " & key)
+    End Function
+
+    Private Shared Function AllItems(ByVal items As ToolStripItemCollection) As List(Of ToolStripItem)
+        Dim all As New List(Of ToolStripItem)
+        For Each i As ToolStripItem In items
+            all.Add(i)
+            If TypeOf i Is ToolStripDropDownItem Then all.AddRange(AllItems(DirectCast(i, ToolStripDropDownItem).DropDownItems))
+        Next
+        Return all
+    End Function
+
+    Private Shared Function Controls(ByVal parent As Control) As List(Of Control)
+        Dim all As New List(Of Control) From {parent}
+        For Each child As Control In parent.Controls
+            all.AddRange(Controls(child))
+        Next
+        Return all
+    End Function
+
+    Private Shared Function Tag(ByVal n As UltraTreeNode) As String
+        Return If(TypeOf n.Tag Is String, CStr(n.Tag), "")
+    End Function
+
+    Private Function FindNode(ByVal match As Func(Of UltraTreeNode, Boolean)) As UltraTreeNode
+        Return FindIn(m_Main.UltraTree1.Nodes, match)
+    End Function
+
+    Private Shared Function FindIn(ByVal nodes As TreeNodesCollection, ByVal match As Func(Of UltraTreeNode, Boolean)) As UltraTreeNode
+        For Each n As UltraTreeNode In nodes
+            If match(n) Then Return n
+            Dim found As UltraTreeNode = FindIn(n.Nodes, match)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Selects the tree node with this tag, as a click on it does.</summary>
+    Private Sub SelectNode(ByVal nodeTag As String, Optional ByVal wait As Integer = 1500)
+        Dim node As UltraTreeNode = FindNode(Function(n) Tag(n) = nodeTag)
+        Assert.True(node IsNot Nothing, "no node " & nodeTag)
+        m_Main.UltraTree1.SelectedNodes.Clear()
+        node.Selected = True
+        MainWindowTests.Pump(wait)
+    End Sub
+
+    Private Function GridText() As String
+        Dim text As New Text.StringBuilder
+        For Each row As Infragistics.Win.UltraWinGrid.UltraGridRow In m_Main.UltraGrid1.Rows
+            For Each cell As Infragistics.Win.UltraWinGrid.UltraGridCell In row.Cells
+                text.Append(cell.Text).Append("|")
+            Next
+            text.AppendLine()
+        Next
+        Return text.ToString()
+    End Function
+
+    ''' <summary>Types a value into the card row of this field and leaves the row, which commits it.</summary>
+    Private Sub EditCard(ByVal field As String, ByVal value As String)
+        Dim row = m_Main.UltraGrid1.Rows.Single(Function(r) r.Cells(0).Text = field)
+        row.Cells(1).Value = value
+        row.Update()
+        MainWindowTests.Pump(500)
+    End Sub
+
+    Private Sub Search(ByVal text As String)
+        CType(m_Main.UltraToolbarsManager1.Tools("ID_SearchCriteria"), TextBoxTool).Text = text
+        Click("ID_Search")
+    End Sub
+
+    ''' <summary>ReportDialogs Mono's file dialog: the file name typed into its name box, then its accept button.</summary>
+    Private Shared Sub SaveAs(ByVal dialog As Form, ByVal fileName As String)
+        Dim box As ComboBox = Controls(dialog).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+        box.Text = fileName
+        Controls(dialog).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save" OrElse b.Text.Replace("&", "") = "Open").PerformClick()
+    End Sub
+
+    Private Shared Function Query(ByVal sql As String) As String
+        Dim db As New AuditConsole.DBAccess
+        db.ConnectionString = AuditConsole.UserSettings.DataBaseConnection
+        Try
+            If sql.StartsWith("UPDATE") Then Return db.ExecuteNonQuery(sql)
+            Return db.ExecuteScalar(sql)
+        Finally
+            db.Shutdown()
+        End Try
+    End Function
+
+    ''' <summary>An agent's audit of one Windows machine, made into an .inv file by the codec the console uses.</summary>
+    Private Shared Function WriteInv(ByVal folder As String, ByVal assetID As String, ByVal memory As String, ByVal serial As String) As String
+        Dim name As String = Path.Combine(folder, assetID.Replace("\", "_"))
+        File.WriteAllText(name & ".xml", "<?xml version=""1.0"" ?><galnoFen><Source>RemoteAudit</Source><AuditMachine><HardwareAudit>" &
+            "<Admin><AssetID>" & assetID & "</AssetID><AssetType>Win32</AssetType><AuditDateTime>3 Feb 2025 10:20:30</AuditDateTime><NetworkAudit>1</NetworkAudit></Admin>" &
+            "<Win32_ComputerSystem><PC_Name>" & assetID & "</PC_Name><PC_TotalPhysicalMemory>" & memory & "</PC_TotalPhysicalMemory></Win32_ComputerSystem>" &
+            "<Win32_OperatingSystem><Caption>Windows Test Edition</Caption><SerialNumber>" & serial & "</SerialNumber><CSDVersion>Service Pack 1</CSDVersion></Win32_OperatingSystem>" &
+            "</HardwareAudit><SoftwareAudit></SoftwareAudit></AuditMachine></galnoFen>")
+        Assert.True(New LZW.Codec().Compress(name & ".xml", name & ".inv"))
+        File.Delete(name & ".xml")
+        Return name & ".inv"
+    End Function
+
+    Private Shared Sub Import(ByVal inv As String)
+        Dim db As New AuditConsole.DBAccess
+        db.ConnectionString = AuditConsole.UserSettings.DataBaseConnection
+        Dim loader As New AuditConsole.LoadAsset(Nothing, inv, db, Nothing)
+        db.BeginTransaction()
+        loader.LoadINVFile()
+        db.Commit()
+        db.Shutdown()
+    End Sub
+End Class
+
+''' <summary>
+''' ReportDialogs the dialogs a test meets: messages (their text kept) and the demo's About are closed with OK;
+''' a dialog a test has a handler for is handed to it on its own window thread.
+''' </summary>
+Friend Class ReportDialogs
+    Implements IDisposable
+
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly m_Handlers As New List(Of Tuple(Of Type, String, Action(Of Form)))
+    Private ReadOnly m_Seen As New HashSet(Of Form)
+    Private m_Running As Boolean = True
+    Private ReadOnly m_Thread As Thread
+
+    Public Sub New()
+        m_Thread = New Thread(AddressOf Watch)
+        m_Thread.IsBackground = True
+        m_Thread.Start()
+    End Sub
+
+    ''' <summary>Hands each new visible form of type T (whose type name holds nameContains) to the handler.</summary>
+    Public Sub Handle(Of T As Form)(ByVal handler As Action(Of T), Optional ByVal nameContains As String = "")
+        SyncLock m_Handlers
+            m_Handlers.Add(Tuple.Create(GetType(T), nameContains, New Action(Of Form)(Sub(f) handler(DirectCast(f, T)))))
+        End SyncLock
+    End Sub
+
+    Private Sub Watch()
+        While m_Running
+            Dim forms As Form()
+            Try
+                forms = Application.OpenForms.Cast(Of Form).ToArray()
+            Catch ex As InvalidOperationException
+                Continue While
+            End Try
+            SyncLock m_Seen
+                m_Seen.RemoveWhere(Function(f) Not f.Visible)
+            End SyncLock
+            For Each f As Form In forms
+                If Not f.Visible OrElse Not f.IsHandleCreated Then Continue For
+                SyncLock m_Seen
+                    If m_Seen.Contains(f) Then Continue For
+                End SyncLock
+                Dim answer As Action = Nothing
+                If TypeOf f Is AuditConsole.frmShowMessage Then
+                    answer = Sub()
+                                 SyncLock Messages
+                                     Messages.Add(String.Join(" ", LabelTexts(f)))
+                                 End SyncLock
+                                 f.DialogResult = DialogResult.OK
+                             End Sub
+                ElseIf TypeOf f Is AuditConsole.frmAbout Then
+                    answer = Sub() f.DialogResult = DialogResult.OK
+                Else
+                    SyncLock m_Handlers
+                        For Each h In m_Handlers
+                            If h.Item1.IsInstanceOfType(f) AndAlso f.GetType().FullName.Contains(h.Item2) AndAlso f.Modal Then
+                                Dim run As Action(Of Form) = h.Item3
+                                answer = Sub() run(f)
+                                Exit For
+                            End If
+                        Next
+                    End SyncLock
+                End If
+                If answer IsNot Nothing Then
+                    SyncLock m_Seen
+                        m_Seen.Add(f)
+                    End SyncLock
+                    f.BeginInvoke(answer)
+                End If
+            Next
+            Thread.Sleep(100)
+        End While
+    End Sub
+
+    Private Shared Function LabelTexts(ByVal parent As Control) As List(Of String)
+        Dim texts As New List(Of String)
+        For Each c As Control In parent.Controls
+            If TypeOf c Is Label Then texts.Add(c.Text)
+            texts.AddRange(LabelTexts(c))
+        Next
+        Return texts
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Running = False
+        m_Thread.Join()
+    End Sub
+End Class
+
+''' <summary>The printer the print tests need: stubs/Printer/start.sh (CUPS with a PDF queue) when none is installed.</summary>
+Friend Module ReportPrinter
+    Public Sub Ensure()
+        If Drawing.Printing.PrinterSettings.InstalledPrinters.Count > 0 Then Return
+        Dim script As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/Printer/start.sh"))
+        Using p As Process = Process.Start(New ProcessStartInfo("bash", """" & script & """") With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+    End Sub
+End Module
