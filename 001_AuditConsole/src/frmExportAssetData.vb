@@ -65,7 +65,7 @@ Partial Public Class frmExportAssetData
     ''' and skipped, and the loop carries on.
     ''' </summary>
     Private Sub WorkerThread()
-        ' Lets this thread set the labels, progress bar and DialogResult directly.
+        ' Lets this thread set DialogResult directly.
         CheckForIllegalCrossThreadCalls = False
         Try
 
@@ -107,9 +107,13 @@ Partial Public Class frmExportAssetData
                 m_AssetID = CStr(dr(0))
                 m_AssetType = CStr(dr(1))
                 m_AID = CInt(dr(2))
-                lblAssetInProgress.Text = m_AssetID
-                ' With three rows the first asset shows "1 of 3" and the last "3 of 3".
-                lblStatus.Text = (numDone + 1).ToString & " of " & dt.Rows.Count.ToString
+                ' With three rows the first asset shows "1 of 3" and the last "3 of 3". The labels are
+                ' set on the UI thread: under Mono a control drawn from this thread corrupts the display.
+                Dim Status As String = (numDone + 1).ToString & " of " & dt.Rows.Count.ToString
+                Me.Invoke(New MethodInvoker(Sub()
+                                                lblAssetInProgress.Text = m_AssetID
+                                                lblStatus.Text = Status
+                                            End Sub))
 
                 ' do AID into memory string
                 Dim mstream As New MemoryStream
@@ -187,6 +191,11 @@ Partial Public Class frmExportAssetData
 
     Private Sub m_AssetToXML_StatChanged(ByVal sender As Object, ByVal e As AssetToXMLEventArgs) Handles m_AssetToXML.StatChanged
         Try
+            ' Raised on the export thread: the bar is set on the UI thread, as the labels are.
+            If Me.InvokeRequired Then
+                Me.Invoke(New AssetToXMLEventHandler(AddressOf m_AssetToXML_StatChanged), New Object() {sender, e})
+                Exit Sub
+            End If
             ' Maximum is set before Value so the new value fits: if the old Maximum was 100 and
             ' the event is 150 of 200, setting Value first would be out of range.
             UltraProgressBar1.Maximum = e.MaxProgress

@@ -1050,14 +1050,14 @@ Partial Public Class frmMain
                     End If
                 Case "ID_MSAccess"
                     ' The external program is launched only when its path is configured and the
-                    ' open database is Jet. Both the program path and the database path are
-                    ' wrapped in double quotes so paths with spaces stay one argument.
+                    ' open database is Jet. The database path is wrapped in double quotes so a
+                    ' path with spaces stays one argument; the program path is the file to start.
                     If m_MSAccessPath.Length > 0 AndAlso m_db.IsJet Then
                         Dim i As New ProcessStartInfo
                         Dim p As Process
                         Trace.WriteLine("frmMain.Cmds AccessPath '" & m_MSAccessPath & "'")
                         Trace.WriteLine("frmMain.Cmds JetPath '" & m_db.JetPath & "'")
-                        i.FileName = """" & m_MSAccessPath & """"
+                        i.FileName = m_MSAccessPath
                         i.Arguments = """" & m_db.JetPath & """"
                         i.CreateNoWindow = True
                         i.ErrorDialog = False

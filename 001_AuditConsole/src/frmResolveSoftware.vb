@@ -117,7 +117,9 @@ Public Class frmResolveSoftware
     End Sub
 
     Private Sub SetStartStopButtons()
-        If (m_StartResolve Or m_IsRunning) = True Then
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New MethodInvoker(AddressOf SetStartStopButtons))
+        ElseIf (m_StartResolve Or m_IsRunning) = True Then
             btnStart.Enabled = False
             If m_StopResolve = True Then
                 btnStop.Enabled = False
@@ -202,16 +204,16 @@ Public Class frmResolveSoftware
 
                     Try
                         ' Load a resolved file
-                        m_panel1.Text = "Running"
+                        SetStatus(m_panel1, "Running")
                         m_IsRunning = True
-                        txtResolvedSoFar.Value = ""
-                        txtTotalToResolve.Value = ""
+                        SetCount(txtResolvedSoFar, "")
+                        SetCount(txtTotalToResolve, "")
 
                         Trace.WriteLine(cMyClass & "ResolveThread Load resolve file '" & m_ResolveFileToLoad & "'")
 
                         If File.Exists(m_ResolveFileToLoad) = True Then
                             doc = New XmlDocument
-                            m_panel2.Text = "Loading resolve file"
+                            SetStatus(m_panel2, "Loading resolve file")
                             doc.Load(m_ResolveFileToLoad)
 
                             ' Parse the results back into the database
@@ -229,10 +231,10 @@ Public Class frmResolveSoftware
                 ' Do not do any proceesing till signaled
                 If m_StartResolve Then
                     Dim Name As String
-                    m_panel1.Text = "Running"
+                    SetStatus(m_panel1, "Running")
                     m_IsRunning = True
-                    txtResolvedSoFar.Value = ""
-                    txtTotalToResolve.Value = ""
+                    SetCount(txtResolvedSoFar, "")
+                    SetCount(txtTotalToResolve, "")
                     m_Count = 0
                     ' Use our machine name
                     Name = System.Environment.MachineName
@@ -243,13 +245,13 @@ Public Class frmResolveSoftware
                     If m_Audit.Result.Length > 0 Then
                         ' Audit failed
                         Trace.WriteLine(cMyClass & "ResolveThread Audit failed")
-                        m_panel2.Text = "Audit failed"
+                        SetStatus(m_panel2, "Audit failed")
                     Else
                         If m_StopResolve = False Then
-                            m_panel2.Text = "Check internet connection"
+                            SetStatus(m_panel2, "Check internet connection")
                             Call IdentifySoftwareViaWeb()
                         End If
-                        m_panel2.Text = ""
+                        SetStatus(m_panel2, "")
                     End If
 
                 End If
@@ -259,14 +261,14 @@ Public Class frmResolveSoftware
                 ' On exit of the processing reset controls
                 m_StartResolve = False
                 m_StopResolve = False
-                UltraProgressBar1.Value = 0
+                SetProgress(0)
                 SetStartStopButtons()
                 If m_HideOnComplete Then
                     m_HideOnComplete = False
                     Call HideOnComplete()
                 End If
 
-                m_panel1.Text = "Waiting for start"
+                SetStatus(m_panel1, "Waiting for start")
                 Trace.WriteLine(cMyClass & "ResolveThread waiting for signal", "V")
 
                 ' Wait to start again
@@ -287,6 +289,43 @@ Public Class frmResolveSoftware
         Else
             Me.DialogResult = DialogResult.OK
             Me.Hide()
+        End If
+    End Sub
+
+    ' The worker thread's control updates, each made on the thread that owns the dialog
+    Private Delegate Sub SetStatusInvoke(ByVal Panel As StatusBarPanel, ByVal Text As String)
+    Private Delegate Sub SetCountInvoke(ByVal Box As Infragistics.Win.UltraWinEditors.UltraTextEditor, ByVal Value As Object)
+    Private Delegate Sub SetProgressInvoke(ByVal Value As Integer)
+
+    Private Sub SetStatus(ByVal Panel As StatusBarPanel, ByVal Text As String)
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New SetStatusInvoke(AddressOf SetStatus), New Object() {Panel, Text})
+        Else
+            Panel.Text = Text
+        End If
+    End Sub
+
+    Private Sub SetCount(ByVal Box As Infragistics.Win.UltraWinEditors.UltraTextEditor, ByVal Value As Object)
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New SetCountInvoke(AddressOf SetCount), New Object() {Box, Value})
+        Else
+            Box.Value = Value
+        End If
+    End Sub
+
+    Private Sub SetProgress(ByVal Value As Integer)
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New SetProgressInvoke(AddressOf SetProgress), New Object() {Value})
+        Else
+            UltraProgressBar1.Value = Value
+        End If
+    End Sub
+
+    Private Sub SetProgressMaximum(ByVal Maximum As Integer)
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New SetProgressInvoke(AddressOf SetProgressMaximum), New Object() {Maximum})
+        Else
+            UltraProgressBar1.Maximum = Maximum
         End If
     End Sub
 
@@ -584,19 +623,19 @@ Public Class frmResolveSoftware
             SectionCount = 0
             SkipCount = 0
             FailedSend = False
-            UltraProgressBar1.Value = 0
-            UltraProgressBar1.Maximum = dt.Rows.Count
-            txtTotalToResolve.Value = dt.Rows.Count
-            txtResolvedSoFar.Value = m_Count
+            SetProgress(0)
+            SetProgressMaximum(dt.Rows.Count)
+            SetCount(txtTotalToResolve, dt.Rows.Count)
+            SetCount(txtResolvedSoFar, m_Count)
             If dt.Rows.Count = 0 Then
-                m_panel2.Text = "No software needs resolving"
+                SetStatus(m_panel2, "No software needs resolving")
                 Exit Sub
             End If
 
             For Each row As DataRow In dt.Rows
 
                 If m_StopResolve = True Then
-                    m_panel2.Text = "Stop requested"
+                    SetStatus(m_panel2, "Stop requested")
                     Trace.WriteLine(cMyClass & "IdentifySoftwareViaWeb Stop requested")
                     Exit Sub
                 End If
@@ -698,7 +737,7 @@ Public Class frmResolveSoftware
                     MaxPerSection = FilesRemaining
                     If MaxPerSection > cMaxFilesPerUpload Then MaxPerSection = cMaxFilesPerUpload
                 End If
-                UltraProgressBar1.Value = NewCount + SkipCount
+                SetProgress(NewCount + SkipCount)
                 System.Threading.Thread.Sleep(0)
             Next
 
@@ -709,7 +748,7 @@ Public Class frmResolveSoftware
                 root = Nothing
                 FilesRemaining = FilesRemaining - SectionCount
             End If
-            m_panel2.Text = "Complete"
+            SetStatus(m_panel2, "Complete")
 
             If FailedSend = False Then
                 Trace.WriteLine(cMyClass & "IdentifySoftwareViaWeb Manual resolve")
@@ -988,11 +1027,11 @@ Public Class frmResolveSoftware
         Try
 
             Nodes = doc.SelectNodes("MatchedSoftware/Software")
-            m_panel2.Text = "Parsing results"
+            SetStatus(m_panel2, "Parsing results")
             If UseProgressBar Then
-                UltraProgressBar1.Value = 0
-                UltraProgressBar1.Maximum = Nodes.Count
-                txtTotalToResolve.Value = Nodes.Count
+                SetProgress(0)
+                SetProgressMaximum(Nodes.Count)
+                SetCount(txtTotalToResolve, Nodes.Count)
             End If
 
             For Each CurrentChild In Nodes
@@ -1053,7 +1092,7 @@ Public Class frmResolveSoftware
                 Next
 
                 m_Count += 1
-                txtResolvedSoFar.Value = m_Count
+                SetCount(txtResolvedSoFar, m_Count)
                 If UpdateSWRecord(Manufacturer, Package, MajorVersion, MinorVersion, Identifying, _
                                   FileName, Size, Magic) = False Then
                     Trace.WriteLine(cMyClass & "ParseResults Failed to Add SW Record")
@@ -1061,7 +1100,7 @@ Public Class frmResolveSoftware
                 Else
                     Count = Count + 1
                     If UseProgressBar Then
-                        UltraProgressBar1.Value = Count
+                        SetProgress(Count)
                     End If
                 End If
             Next
@@ -1190,10 +1229,10 @@ Public Class frmResolveSoftware
             NumToCheck = db.ExecuteScalar(SQL)
             Trace.WriteLine(cMyClass & "UpdatePAID NumToCheck = " & NumToCheck)
 
-            m_panel2.Text = "Forming list of items to resolve"
+            SetStatus(m_panel2, "Forming list of items to resolve")
 
-            UltraProgressBar1.Value = 0
-            UltraProgressBar1.Maximum = NumToCheck
+            SetProgress(0)
+            SetProgressMaximum(NumToCheck)
 
             SQL = "SELECT [AID],[FileName],[Size],[Magic] FROM SWSignatureData"
 
@@ -1217,7 +1256,7 @@ Public Class frmResolveSoftware
 
                 ' Loop updating the progress bar
                 LoopCount += 1
-                UltraProgressBar1.Value = LoopCount
+                SetProgress(LoopCount)
 
             Next
 
@@ -1242,7 +1281,7 @@ Public Class frmResolveSoftware
         Try
             Trace.WriteLine(cMyClass & "DownLoadResults " & LoadRef)
 
-            m_panel2.Text = "Getting master dictionary response"
+            SetStatus(m_panel2, "Getting master dictionary response")
 
             Dim myRequest As HttpWebRequest = _
             DirectCast(WebRequest.Create(My.Settings.AuditConsole_WebSite & "console/xml/" & LoadRef), HttpWebRequest)
@@ -1289,7 +1328,7 @@ Public Class frmResolveSoftware
                 Exit Function
             End If
 
-            m_panel2.Text = "Sending request to master dictionary"
+            SetStatus(m_panel2, "Sending request to master dictionary")
 
             ' Send file to the server to be resolved
             Dim myRequest As HttpWebRequest = _
@@ -1352,7 +1391,7 @@ Public Class frmResolveSoftware
                 Exit Function
             End If
 
-            m_panel2.Text = "Master dictionary resolving request"
+            SetStatus(m_panel2, "Master dictionary resolving request")
 
             ResultRef = ""
 
@@ -1420,7 +1459,7 @@ Public Class frmResolveSoftware
                 Exit Function
             End If
 
-            m_panel2.Text = "Manual resolve"
+            SetStatus(m_panel2, "Manual resolve")
 
             ' Now request he web server to insert the manual SW entries
             Dim myRequest As HttpWebRequest = _

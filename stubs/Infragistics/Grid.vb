@@ -397,14 +397,13 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             Return Nothing
         End Function
 
-        ' Activates the cell's row (BeforeRowActivate), then raises BeforeCellActivate: the row stays
-        ' active when a handler cancels the cell, as in the grid; False when it cancels.
+        ' Raises BeforeCellActivate (and BeforeRowActivate); False when a handler cancels.
         Friend Function ActivateCell(ByVal cell As UltraGridCell) As Boolean
             If cell Is m_activeCell Then Return True
-            ActivateRow(cell.Row)
             Dim e As New CancelableCellEventArgs(cell)
             RaiseEvent BeforeCellActivate(Me, e)
             If e.Cancel Then Return False
+            ActivateRow(cell.Row)
             m_activeCell = cell
             Return True
         End Function
@@ -449,6 +448,8 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             If row Is Nothing Then Return True
             If colIndex >= 0 AndAlso colIndex < row.Band.Columns.Count Then
                 If Not ActivateCell(row.Cells(colIndex)) Then
+                    ' A click on a cell whose activation is cancelled still activates its row.
+                    ActivateRow(row)
                     PushCurrentCell()
                     Return False
                 End If
@@ -1285,11 +1286,12 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             Return sf
         End Function
 
-        ' Page header or footer: a stretched picture or aligned text, with an optional border.
+        ' Page header or footer: a stretched background picture, aligned text over it, an optional border.
         Private Sub DrawBand(ByVal g As Graphics, ByVal r As Rectangle, ByVal text As String, ByVal ap As Infragistics.Win.Appearance, ByVal border As UIElementBorderStyle)
             If ap IsNot Nothing AndAlso ap.ImageBackground IsNot Nothing Then
                 g.DrawImage(ap.ImageBackground, r)
-            ElseIf Not String.IsNullOrEmpty(text) Then
+            End If
+            If Not String.IsNullOrEmpty(text) Then
                 Dim size As Single = 10
                 If ap IsNot Nothing AndAlso ap.FontData IsNot Nothing AndAlso ap.FontData.SizeInPoints > 0 Then size = ap.FontData.SizeInPoints
                 Dim sf As StringFormat = CellFormat(If(ap Is Nothing, HAlign.Left, ap.TextHAlign))

@@ -46,7 +46,7 @@ Public Class AgentTests
                        Answers.With(Of frmAgentConfig)(Sub(c)
                                                            listing = c.lstAudit.Items.Cast(Of Object).Select(Function(i) CStr(i)).ToArray()
                                                            c.btnClose.PerformClick()
-                                                       End Sub))
+                                                       End Sub, Function(c) c.lstAudit.Items.Count > 0))
 
         Assert.Contains("Hardware Frequency = Daily", listing)
         Assert.Contains("EnableQuestionnaire = True", listing)

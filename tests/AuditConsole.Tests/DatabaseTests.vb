@@ -62,18 +62,18 @@ Public Class DatabaseTests
     <Fact>
     Public Sub AFailingStatementIsTriedFourTimesThenReportedAsNoResult()
         Dim db As DBAccess = OpenNewDatabase()
-        Assert.Equal("1", db.ExecuteNonQuery("INSERT INTO LicenseTypes (LicenseType) VALUES ('Site')"))
+        Assert.Equal("1", db.ExecuteNonQuery("INSERT INTO LicenseTypes (LicenseType) VALUES ('Campus')"))
 
-        ' Jet's keys ignore case, so 'SITE' breaks the key: four tries 500 ms apart, then "" and no exception.
+        ' Jet's keys ignore case, so 'CAMPUS' breaks the key: four tries 500 ms apart, then "" and no exception.
         Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
-        Assert.Equal("", db.ExecuteNonQuery("INSERT INTO LicenseTypes (LicenseType) VALUES ('SITE')"))
+        Assert.Equal("", db.ExecuteNonQuery("INSERT INTO LicenseTypes (LicenseType) VALUES ('CAMPUS')"))
         Assert.True(watch.ElapsedMilliseconds >= 1900, "retried for " & watch.ElapsedMilliseconds & " ms")
 
-        Assert.Null(db.ExecuteScalar("SELECT LicenseType FROM LicenseTypes WHERE LicenseType = 'Volume'"))
+        Assert.Null(db.ExecuteScalar("SELECT LicenseType FROM LicenseTypes WHERE LicenseType = 'Nothing like it'"))
         Dim dt As New DataTable
         db.FillDataTable("SELECT * FROM NoSuchTable", dt)
         Assert.Equal(0, dt.Rows.Count)
-        Assert.Equal("1", db.ExecuteScalar("SELECT COUNT(*) FROM LicenseTypes"))
+        Assert.Equal("1", db.ExecuteScalar("SELECT COUNT(*) FROM LicenseTypes WHERE LicenseType = 'campus'"))
         db.Shutdown()
     End Sub
 
@@ -319,10 +319,14 @@ Public Class DatabaseTests
             Sub()
                 Dialogs.CloseEach(Of frmAbout)(Sub()
                                                    main.Show()
-                                                   MainWindowTests.Pump(4000)
-                                                   action(main)
+                                                   Try
+                                                       MainWindowTests.Pump(4000)
+                                                       action(main)
+                                                   Finally
+                                                       If main.Visible Then main.Close()
+                                                       MainWindowTests.Pump(500)
+                                                   End Try
                                                End Sub)
-                If main.Visible Then main.Close()
             End Sub)
     End Sub
 

@@ -248,6 +248,11 @@ Public Class DictionaryTests
     Private Shared Sub WithMainWindow(ByVal action As Action(Of AuditConsole.frmMain))
         AuditConsole.UserSettings.FirstTimeAppRun = False
         AuditConsole.UserSettings.SelfAuditNetworkScan = False
+        ' No node left selected by an earlier run (the Easy builder's would open its dialog); the
+        ' settings the window saves as it closes are put back.
+        AuditConsole.UserSettings.SelectedAssetTreeTag = ""
+        Dim config As String = CR.CR.GetConfigFile()
+        Dim original As String = File.ReadAllText(config)
         Dim main As New AuditConsole.frmMain
         Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(
             Sub() Dialogs.CloseEach(Of AuditConsole.frmAbout)(Sub()
@@ -258,6 +263,7 @@ Public Class DictionaryTests
             action(main)
         Finally
             Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() main.Close())
+            File.WriteAllText(config, original)
         End Try
     End Sub
 

@@ -14,11 +14,7 @@ Public Class OptionsTests
                                               If TypeOf f Is T AndAlso f.Visible AndAlso Not answered.Contains(f) Then
                                                   answered.Add(f)
                                                   f.BeginInvoke(Sub()
-                                                                    Try 'DBGX
                                                                         respond(DirectCast(f, T))
-                                                                    Catch ex As Exception 'DBGX
-                                                                        File.AppendAllText("/tmp/opt37/ex.txt", ex.ToString()) 'DBGX
-                                                                    End Try 'DBGX
                                                                 End Sub)
                                               End If
                                           Next
@@ -35,6 +31,12 @@ Public Class OptionsTests
         End Try
         Return answered.Count
     End Function
+
+    ''' <summary>Shows the dialog and, once it has loaded and shows, does what a user does in it.</summary>
+    Private Shared Sub ShowAndAnswer(Of T As Form)(ByVal dialog As T, ByVal respond As Action(Of T))
+        AddHandler dialog.Shown, Sub() dialog.BeginInvoke(Sub() respond(dialog))
+        dialog.ShowDialog()
+    End Sub
 
     ''' <summary>The settings file is rewritten by the code under test; it is put back afterwards.</summary>
     Private Shared Sub KeepingSettingsFile(ByVal action As Action)
@@ -63,6 +65,7 @@ Public Class OptionsTests
     Private Shared Function StartMain() As AuditConsole.frmMain
         AuditConsole.UserSettings.FirstTimeAppRun = False
         AuditConsole.UserSettings.SelfAuditNetworkScan = False
+        AuditConsole.UserSettings.SelectedAssetTreeTag = ""   ' no node's dialog of an earlier run
         Dim main As New AuditConsole.frmMain
         main.Left = AuditConsole.UserSettings.Console_XPos
         main.Top = AuditConsole.UserSettings.Console_YPos
@@ -88,9 +91,9 @@ Public Class OptionsTests
             Sub()
                 Dim logFile As String = Path.Combine(TestDatabase.LoadSettings(), "trace.log")
                 Dim options As New AuditConsole.frmOptions
-                Answer(Of AuditConsole.frmOptions)(Sub() options.ShowDialog(),
+                ShowAndAnswer(options,
                     Sub(f)
-                        f.ColorGrid.ActiveCell = f.ColorGrid.Rows(2).Cells(2)   ' a click on the scheme's name
+                        f.ColorGrid.Rows(2).Activate()   ' the scheme chosen
                         f.lstTraceLevel.SelectedIndex = TraceLevel.Info
                         f.txtLogFileName.Text = logFile
                         f.chkKeepAutoImportLog.Checked = False
@@ -140,20 +143,12 @@ Public Class OptionsTests
     <Fact>
     Public Sub FieldChosenForTrackingRecordsItsChangeOnTheNextImport()
         TestDatabase.NewJetDatabase()
-        AuditConsole.UserSettings.TraceFile = "/tmp/opt37/fc.log" 'DBGX
-        AuditConsole.Utils.TraceLevelChange(TraceLevel.Verbose) 'DBGX
         Dim db As New AuditConsole.DBAccess
         db.ConnectionString = AuditConsole.UserSettings.DataBaseConnection
         Dim changes As New AuditConsole.frmChanges
         changes.db = db
-        Answer(Of AuditConsole.frmChanges)(Sub() changes.ShowDialog(),
+        ShowAndAnswer(changes,
             Sub(f)
-                For Each r As Infragistics.Win.UltraWinTree.UltraTreeNode In f.UltraTree1.Nodes.All 'DBGX
-                    File.AppendAllText("/tmp/opt37/ex.txt", r.Text & " " & r.Nodes.All.Length & vbLf) 'DBGX
-                    For Each t As Infragistics.Win.UltraWinTree.UltraTreeNode In r.Nodes.All 'DBGX
-                        File.AppendAllText("/tmp/opt37/ex.txt", "  " & t.Text & " " & t.Nodes.All.Length & vbLf) 'DBGX
-                    Next 'DBGX
-                Next 'DBGX
                 Dim field = f.UltraTree1.Nodes.All.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)().
                     SelectMany(Function(n) n.Nodes.All.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)()).
                     SelectMany(Function(n) n.Nodes.All.Cast(Of Infragistics.Win.UltraWinTree.UltraTreeNode)()).
@@ -168,6 +163,7 @@ Public Class OptionsTests
         Assert.Equal("1", Query("SELECT COUNT(*) FROM ctlUpdates WHERE TableName = 'Win32_ComputerSystem' AND ColumnName = 'PC_Model' AND Description = 'Model changed'"))
 
         Dim folder As String = Path.GetDirectoryName(AuditConsole.UserSettings.DataBaseConnection.Split("'"c)(3))
+        Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() AuditConsole.Utils.SetLicenceDetails())   ' the demo's limit, as at the start
         Import(WriteInv(folder, "OldModel"))
         Import(WriteInv(folder, "NewModel"))
 
@@ -223,7 +219,7 @@ Public Class OptionsTests
         Dim licence As New AuditConsole.frmLicence
         Answer(Of AuditConsole.frmShowMessage)(
             Sub()
-                Answer(Of AuditConsole.frmLicence)(Sub() licence.ShowDialog(),
+                ShowAndAnswer(licence,
                     Sub(f)
                         f.txtLicencePath.Text = licenceFile
                         f.btnUpdate.PerformClick()
@@ -253,7 +249,7 @@ Public Class OptionsTests
         about.db = db
         Dim links As New List(Of String)
         Dim logged As Integer = Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(
-            Sub() Answer(Of AuditConsole.frmAbout)(Sub() about.ShowDialog(),
+            Sub() ShowAndAnswer(about,
                 Sub(f)
                     For Each label As LinkLabel In {f.lnkBuy, f.lnkSupport}
                         For Each link As LinkLabel.Link In label.Links

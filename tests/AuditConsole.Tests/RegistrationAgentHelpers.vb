@@ -23,8 +23,10 @@ Public Class WebServicesServer
         Next
         Directory.CreateDirectory(Store)
         Dim port As Integer = FreePort()
+        Dim exe As String = ServerExe()
+        If Not File.Exists(exe) Then Throw New FileNotFoundException("The web services stand-in is not built (dotnet build stubs/WebServices/WebServices.vbproj)", exe)
         Dim listening As New ManualResetEvent(False)
-        Dim info As New ProcessStartInfo("mono", """" & ServerExe() & """ " & port & " """ & Store & """")
+        Dim info As New ProcessStartInfo("mono", """" & exe & """ " & port & " """ & Store & """")
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
         m_Server = Process.Start(info)
@@ -32,7 +34,10 @@ Public Class WebServicesServer
                                                     If e.Data IsNot Nothing AndAlso e.Data.Contains("listening") Then listening.Set()
                                                 End Sub
         m_Server.BeginOutputReadLine()
-        If Not listening.WaitOne(30000) Then
+        Dim until As Date = Date.Now.AddSeconds(30)
+        While Not listening.WaitOne(200) AndAlso Not m_Server.HasExited AndAlso Date.Now < until
+        End While
+        If Not listening.WaitOne(0) Then
             [Stop]()
             Throw New InvalidOperationException("The web services stand-in did not start")
         End If
@@ -179,9 +184,10 @@ Public Module Answers
         Return answered.Count
     End Function
 
-    ''' <summary>The user's work in a dialog of type T.</summary>
-    Public Function [With](Of T As Form)(ByVal act As Action(Of T)) As Reply
-        Return New Reply With {.Fits = Function(f) TypeOf f Is T, .Act = Sub(f) act(DirectCast(f, T))}
+    ''' <summary>The user's work in a dialog of type T, once it is ready for it (shown, or as ready says).</summary>
+    Public Function [With](Of T As Form)(ByVal act As Action(Of T), Optional ByVal ready As Func(Of T, Boolean) = Nothing) As Reply
+        Return New Reply With {.Fits = Function(f) TypeOf f Is T AndAlso (ready Is Nothing OrElse ready(DirectCast(f, T))),
+                               .Act = Sub(f) act(DirectCast(f, T))}
     End Function
 
     ''' <summary>A dialog of type T closed with this result, as its OK or Cancel button does.</summary>

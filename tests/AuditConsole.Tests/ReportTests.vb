@@ -21,7 +21,7 @@ Public Class ReportTests
         AuditConsole.UserSettings.SelfAuditNetworkScan = False
         m_Main = New AuditConsole.frmMain
         m_Main.Show()
-        MainWindowTests.Pump(4000)
+        WaitFor(Function() FindNode(Function(n) Tag(n) = "MComputerRecords" AndAlso n.Text.Contains("( 2 )")) IsNot Nothing)
         ' The grid view: reports then show their rows in the window, not only in the HTML file.
         If HtmlView Then Click("ID_HtmlView")
         m_Answers.Messages.Clear()
@@ -41,9 +41,8 @@ Public Class ReportTests
         Assert.Null(FindNode(Function(n) n.Text = "OFFICE"))
 
         Click("ID_TreeRefresh")
-        MainWindowTests.Pump(3000)
 
-        Assert.NotNull(FindNode(Function(n) n.Text = "OFFICE"))
+        WaitFor(Function() FindNode(Function(n) n.Text = "OFFICE") IsNot Nothing)
         Assert.Contains("( 3 )", FindNode(Function(n) Tag(n) = "MComputerRecords").Text)
     End Sub
 
@@ -283,6 +282,15 @@ Public Class ReportTests
         End Get
     End Property
 
+    ''' <summary>Runs the window's messages until the condition holds (30 s at most).</summary>
+    Private Shared Sub WaitFor(ByVal done As Func(Of Boolean))
+        Dim until As Date = Date.Now.AddSeconds(30)
+        While Not done()
+            Assert.True(Date.Now < until, "timed out")
+            MainWindowTests.Pump(100)
+        End While
+    End Sub
+
     ''' <summary>Clicks the menu or toolbar entry of this tool key, as a user would, and lets the window work.</summary>
     Private Sub Click(ByVal key As String)
         Item(key).PerformClick()
@@ -387,7 +395,7 @@ Public Class ReportTests
         Dim name As String = Path.Combine(folder, assetID.Replace("\", "_"))
         File.WriteAllText(name & ".xml", "<?xml version=""1.0"" ?><galnoFen><Source>RemoteAudit</Source><AuditMachine><HardwareAudit>" &
             "<Admin><AssetID>" & assetID & "</AssetID><AssetType>Win32</AssetType><AuditDateTime>3 Feb 2025 10:20:30</AuditDateTime><NetworkAudit>1</NetworkAudit></Admin>" &
-            "<Win32_ComputerSystem><PC_Name>" & assetID & "</PC_Name><PC_TotalPhysicalMemory>" & memory & "</PC_TotalPhysicalMemory></Win32_ComputerSystem>" &
+            "<Win32_ComputerSystem><PC_Name>" & assetID.Split("\"c)(1) & "</PC_Name><PC_Domain>" & assetID.Split("\"c)(0) & "</PC_Domain><PC_TotalPhysicalMemory>" & memory & "</PC_TotalPhysicalMemory></Win32_ComputerSystem>" &
             "<Win32_OperatingSystem><Caption>Windows Test Edition</Caption><SerialNumber>" & serial & "</SerialNumber><CSDVersion>Service Pack 1</CSDVersion></Win32_OperatingSystem>" &
             "</HardwareAudit><SoftwareAudit></SoftwareAudit></AuditMachine></galnoFen>")
         Assert.True(New LZW.Codec().Compress(name & ".xml", name & ".inv"))

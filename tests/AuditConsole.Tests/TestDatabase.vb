@@ -6,7 +6,11 @@ Imports System.Windows.Forms
 ' The console's settings and a new database, made the way the console itself makes them.
 Public Module TestDatabase
     ''' <summary>Loads the settings as the console does at its start, with the tests' folder as the program folder and a new user folder.</summary>
+    Private ReadOnly m_ShippedSettings As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AuditConsole.settings.shipped.xml"))
+
     Public Function LoadSettings() As String
+        ' Each test starts from the settings file as it ships, whatever an earlier test saved.
+        File.WriteAllText(CR.CR.GetConfigFile(), m_ShippedSettings)
         Dim userFolder As String = Path.Combine(Path.GetTempPath(), "auditcon" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(userFolder, "Queries/Mine"))
         AuditConsole.UserSettings.LoadUserSettings()
