@@ -117,7 +117,7 @@ Public Class frmResolveSoftware
     End Sub
 
     Private Sub SetStartStopButtons()
-        If Me.InvokeRequired Then
+        If Me.IsHandleCreated AndAlso Me.InvokeRequired Then
             Me.BeginInvoke(New MethodInvoker(AddressOf SetStartStopButtons))
         ElseIf (m_StartResolve Or m_IsRunning) = True Then
             btnStart.Enabled = False
@@ -292,13 +292,14 @@ Public Class frmResolveSoftware
         End If
     End Sub
 
-    ' The worker thread's control updates, each made on the thread that owns the dialog
+    ' The worker thread's control updates, each made on the thread that owns the dialog while it has
+    ' a window (Mono keeps InvokeRequired True after the closed dialog's window is gone)
     Private Delegate Sub SetStatusInvoke(ByVal Panel As StatusBarPanel, ByVal Text As String)
     Private Delegate Sub SetCountInvoke(ByVal Box As Infragistics.Win.UltraWinEditors.UltraTextEditor, ByVal Value As Object)
     Private Delegate Sub SetProgressInvoke(ByVal Value As Integer)
 
     Private Sub SetStatus(ByVal Panel As StatusBarPanel, ByVal Text As String)
-        If Me.InvokeRequired Then
+        If Me.IsHandleCreated AndAlso Me.InvokeRequired Then
             Me.BeginInvoke(New SetStatusInvoke(AddressOf SetStatus), New Object() {Panel, Text})
         Else
             Panel.Text = Text
@@ -306,7 +307,7 @@ Public Class frmResolveSoftware
     End Sub
 
     Private Sub SetCount(ByVal Box As Infragistics.Win.UltraWinEditors.UltraTextEditor, ByVal Value As Object)
-        If Me.InvokeRequired Then
+        If Me.IsHandleCreated AndAlso Me.InvokeRequired Then
             Me.BeginInvoke(New SetCountInvoke(AddressOf SetCount), New Object() {Box, Value})
         Else
             Box.Value = Value
@@ -314,7 +315,7 @@ Public Class frmResolveSoftware
     End Sub
 
     Private Sub SetProgress(ByVal Value As Integer)
-        If Me.InvokeRequired Then
+        If Me.IsHandleCreated AndAlso Me.InvokeRequired Then
             Me.BeginInvoke(New SetProgressInvoke(AddressOf SetProgress), New Object() {Value})
         Else
             UltraProgressBar1.Value = Value
@@ -322,7 +323,7 @@ Public Class frmResolveSoftware
     End Sub
 
     Private Sub SetProgressMaximum(ByVal Maximum As Integer)
-        If Me.InvokeRequired Then
+        If Me.IsHandleCreated AndAlso Me.InvokeRequired Then
             Me.BeginInvoke(New SetProgressInvoke(AddressOf SetProgressMaximum), New Object() {Maximum})
         Else
             UltraProgressBar1.Maximum = Maximum
