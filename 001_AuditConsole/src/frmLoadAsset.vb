@@ -172,6 +172,12 @@ Partial Public Class frmLoadAsset
 
     Private Sub ThreadComplete()
         Trace.WriteLine("frmLoadAsset.ThreadComplete")
+        ' The loader calls this on its own thread: the licence message is modal, so it runs on the UI
+        ' thread (a dialog shown from the loader thread under Mono can wait forever).
+        If Me.InvokeRequired Then
+            Me.Invoke(New MethodInvoker(AddressOf ThreadComplete))
+            Exit Sub
+        End If
         ' Abort stays the result for both a cancel and a loader that reports a Result message;
         ' only the success branch changes it to OK.
         Dim ResultCode As DialogResult = DialogResult.Abort

@@ -171,19 +171,24 @@ Public Class DatabaseTests
         Dim v6 As String = Path.Combine(AuditConsole.UserSettings.UserBase, "v6.mdb")
         Dim v6Connection As String = MakeV6Database(v6)
 
+        ' The demo's asset limit, as the console sets it at its start.
+        Dialogs.CloseEach(Of frmShowMessage)(Sub() Utils.SetLicenceDetails())
+
         ' As Tools > Database tools > Import galnoFen v6 database runs it.
         Dim status As New frmImportgalnoFenDataStatus()
         Dim db1 As New DBAccess
         db1.ConnectionString = destination
         status.dest_db = db1
         status.SourceConnectionString = v6Connection
-        Assert.Equal(DialogResult.OK, status.ShowDialog())
+        Dim result As DialogResult
+        Assert.Equal(0, Dialogs.CloseEach(Of frmShowMessage)(Sub() result = status.ShowDialog()))
+        Assert.Equal(DialogResult.OK, result)
         db1.Shutdown()
 
         Dim db As New DBAccess
         db.ConnectionString = destination
         Assert.Equal("Win32", db.ExecuteScalar("SELECT AssetType FROM Asset WHERE AssetID = 'OLDPC01'"))
-        Assert.Equal("Contoso", db.ExecuteScalar("SELECT Company FROM SWPackage WHERE CryPackage = 'Writer'"))
+        Assert.Equal("Contoso", db.ExecuteScalar("SELECT Company FROM SWPackage WHERE CryPackage = '" & Utils.EnDeCrypt("Writer") & "'"))
         Assert.Equal("10", db.ExecuteScalar("SELECT NumLicenses FROM LicenseMapper WHERE LicenseSerialNum = 'SN-1'"))
         Assert.Equal("File_match", db.ExecuteScalar("SELECT MapperType FROM LicenseMapperDetails"))
         db.Shutdown()

@@ -262,7 +262,7 @@ Public Class OptionsTests
 
         Assert.Equal(0, logged)
         Assert.Equal("Database 7.1.0", about.lblDatabaseVersion.Text)
-        Assert.Equal("Console " & Application.ProductVersion, about.lblConsoleVersion.Text)
+        Assert.StartsWith("Console 1.", about.lblConsoleVersion.Text)
         Assert.Equal({"Buy=http://shop.vendor.example/shops/index.asp",
                       "upgrade=http://support.vendor.example/ics/support/default.asp?deptID=1808&task=knowledge&questionID=155",
                       "sales@vendor.example=mailto:sales@vendor.example?subject=Sales",

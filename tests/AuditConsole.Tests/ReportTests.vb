@@ -13,18 +13,26 @@ Public Class ReportTests
 
     Public Sub New()
         TestDatabase.NewJetDatabase()
+        ' The demo licence and its asset limit, set as the console does before it loads anything.
+        AuditConsole.Utils.SetLicenceDetails()
         Dim folder As String = Path.Combine(Path.GetTempPath(), "reports" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
         Import(WriteInv(folder, "WORKGROUP\PC01", "1024", "11111-OEM"))
         Import(WriteInv(folder, "WORKGROUP\PC02", "2048", "22222-OEM"))
+        Assert.Equal("2", Query("SELECT COUNT(*) FROM Win32_OperatingSystem WHERE Caption = 'Windows Test Edition'"))
         AuditConsole.UserSettings.FirstTimeAppRun = False
         AuditConsole.UserSettings.SelfAuditNetworkScan = False
         m_Main = New AuditConsole.frmMain
-        m_Main.Show()
-        WaitFor(Function() FindNode(Function(n) Tag(n) = "MComputerRecords" AndAlso n.Text.Contains("( 2 )")) IsNot Nothing)
-        ' The grid view: reports then show their rows in the window, not only in the HTML file.
-        If HtmlView Then Click("ID_HtmlView")
-        m_Answers.Messages.Clear()
+        Try
+            m_Main.Show()
+            WaitFor(Function() FindNode(Function(n) Tag(n) = "MComputerRecords" AndAlso n.Text.Contains("( 2 )")) IsNot Nothing)
+            ' The grid view: reports then show their rows in the window, not only in the HTML file.
+            If HtmlView Then Click("ID_HtmlView")
+            m_Answers.Messages.Clear()
+        Catch
+            Dispose()
+            Throw
+        End Try
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -63,13 +71,16 @@ Public Class ReportTests
         Dim aid As String = Query("SELECT AID FROM Asset WHERE AssetID = 'WORKGROUP\PC01'")
         SelectNode("A" & aid & ",Admin")
         EditCard("Department", "Sales")
-        Assert.Equal("Sales", Query("SELECT Department FROM Admin WHERE AID = " & aid))
+        Assert.Equal("Sales", Query("SELECT DeptID FROM Admin WHERE AID = " & aid))
 
         SelectNode("A" & aid & ",UserDefined")
-        Assert.Equal("0", Query("SELECT COUNT(*) FROM UserDefined WHERE AID = " & aid))
-        Dim field As String = m_Main.UltraGrid1.Rows(0).Cells(0).Text
-        EditCard(field, "Asset tag 7")
-        Assert.Equal("1", Query("SELECT COUNT(*) FROM UserDefined WHERE AID = " & aid))
+        EditCard(m_Main.UltraGrid1.Rows(0).Cells(0).Text, "Asset tag 7")
+        Dim stored As New DataTable
+        Dim db As New AuditConsole.DBAccess
+        db.ConnectionString = AuditConsole.UserSettings.DataBaseConnection
+        db.FillDataTable("SELECT * FROM UserDefined WHERE AID = " & aid, stored)
+        db.Shutdown()
+        Assert.Contains("Asset tag 7", stored.Rows(0).ItemArray)
     End Sub
 
     <Fact>
@@ -133,7 +144,7 @@ Public Class ReportTests
         Dim refusedOpen As Boolean
         m_Answers.Handle(Of AuditConsole.frmSelectTableField)(
             Sub(picker)
-                FindIn(picker.UltraTree1.Nodes, Function(n) Tag(n).StartsWith("Admin.Department.")).Selected = True
+                FindIn(picker.UltraTree1.Nodes, Function(n) Tag(n).StartsWith("Admin.DeptID.")).Selected = True
                 picker.btnOK.PerformClick()
             End Sub)
         m_Answers.Handle(Of AuditConsole.frmEasyBuilderWhere)(
@@ -157,7 +168,7 @@ Public Class ReportTests
                 builder.btnWhereClause.PerformClick()
                 builder.btnRunQuery.PerformClick()
             End Sub)
-        Query("UPDATE Admin SET Department = 'Sales' WHERE AssetID = 'WORKGROUP\PC02'")
+        Query("UPDATE Admin SET DeptID = 'Sales' WHERE AssetID = 'WORKGROUP\PC02'")
 
         Click("ID_EasyBuilder")
 
@@ -184,20 +195,41 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub ChangedFieldLabelHeadsTheColumnOfTheReRunQuery()
+        m_Answers.Handle(Of AuditConsole.frmSQLBuilder)(
+            Sub(builder)
+                builder.txtSQL.Text = "SELECT Admin.[PrimaryLogin] FROM Admin"
+                builder.btnOK.PerformClick()
+            End Sub)
+        Click("ID_SQLBuilder")
+        Assert.Equal("Primary login", m_Main.UltraGrid1.DisplayLayout.Bands(0).Columns(0).Header.Caption)
+
+        m_Answers.Handle(Of AuditConsole.frmTableFieldMapper)(
+            Sub(mapper)
+                Dim row = mapper.UltraGrid1.Rows.First(Function(r) r.Cells(0).Text.Contains("PrimaryLogin"))
+                row.Cells(1).Value = "Logged-in user"
+                row.Update()
+                mapper.btnOK.PerformClick()
+            End Sub)
+        Click("ID_ChangeFieldLabels")
+
+        Assert.Equal("Logged-in user", m_Main.UltraGrid1.DisplayLayout.Bands(0).Columns(0).Header.Caption)
+    End Sub
+
+    <Fact>
     Public Sub QuerySavedInMineAppearsInItsMenuAndRuns()
         SelectNode("MWin32ComputerRecords")
         Dim saved As String = Path.Combine(AuditConsole.UserSettings.UserBase, "Queries/Mine/Two machines.sql")
-        m_Answers.Handle(Of Form)(Sub(dialog) SaveAs(dialog, saved), "FileDialog")
+        m_Answers.Handle(Of Form)(Sub(dialog) SaveAs(dialog, saved), "DialogForm")
         Click("ID_SQLSave")
         MainWindowTests.Pump(2000)
         Assert.Contains("##SQL#", File.ReadAllText(saved))
 
         SelectNode("MComputerRecords")
         Dim mine As ToolStripDropDownItem = Item("ID_SQLMine")
-        mine.ShowDropDown()
+        Open(mine)
         MainWindowTests.Pump(300)
         Dim entry As ToolStripItem = AllItems(mine.DropDownItems).Single(Function(i) i.Text = "Two machines")
-        mine.HideDropDown()
         entry.PerformClick()
         MainWindowTests.Pump(1000)
 
@@ -208,10 +240,9 @@ Public Class ReportTests
     <Fact>
     Public Sub StandardQueryRunsFromItsMenu()
         Dim standard As ToolStripDropDownItem = Item("ID_SQLStandard")
-        standard.ShowDropDown()
+        Open(standard)
         MainWindowTests.Pump(300)
         Dim entry As ToolStripItem = AllItems(standard.DropDownItems).First(Function(i) i.Text = "Operating systems")
-        standard.HideDropDown()
         entry.PerformClick()
         MainWindowTests.Pump(1000)
 
@@ -222,7 +253,7 @@ Public Class ReportTests
     Public Sub GridReportIsSavedAsTabSeparatedTextAndAnHtmlReportLoadsBack()
         SelectNode("MWin32ComputerRecords")
         Dim text As String = Path.Combine(AuditConsole.UserSettings.UserBase, "Reports/machines.txt")
-        m_Answers.Handle(Of Form)(Sub(dialog) SaveAs(dialog, text), "FileDialog")
+        m_Answers.Handle(Of Form)(Sub(dialog) SaveAs(dialog, text), "DialogForm")
         Click("ID_SaveReport")
         Dim lines As String() = File.ReadAllLines(text)
         Assert.Contains(lines, Function(l) l.Contains("WORKGROUP\PC01" & vbTab))
@@ -230,7 +261,7 @@ Public Class ReportTests
 
         Dim html As String = Path.Combine(AuditConsole.UserSettings.UserBase, "Reports/saved.html")
         File.WriteAllText(html, "<html><body>saved report</body></html>")
-        m_Answers.Handle(Of Form)(Sub(dialog) SaveAs(dialog, html), "FileDialog")
+        m_Answers.Handle(Of Form)(Sub(dialog) SaveAs(dialog, html), "DialogForm")
         Click("ID_LoadReport")
         Assert.False(m_Main.UltraGrid1.Visible)
         Assert.True(m_Main.AxWebBrowser1.Visible)
@@ -295,6 +326,12 @@ Public Class ReportTests
     Private Sub Click(ByVal key As String)
         Item(key).PerformClick()
         MainWindowTests.Pump(1000)
+    End Sub
+
+    ''' <summary>Opens the menu and the menus it lies in, as a user opening Reports, then its sub menu, does.</summary>
+    Private Shared Sub Open(ByVal menu As ToolStripDropDownItem)
+        If TypeOf menu.OwnerItem Is ToolStripDropDownItem Then Open(DirectCast(menu.OwnerItem, ToolStripDropDownItem))
+        menu.ShowDropDown()
     End Sub
 
     Private Function Item(ByVal key As String) As ToolStripItem
@@ -374,7 +411,7 @@ Public Class ReportTests
 
     ''' <summary>ReportDialogs Mono's file dialog: the file name typed into its name box, then its accept button.</summary>
     Private Shared Sub SaveAs(ByVal dialog As Form, ByVal fileName As String)
-        Dim box As ComboBox = Controls(dialog).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+        Dim box As ComboBox = Controls(dialog).OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
         box.Text = fileName
         Controls(dialog).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save" OrElse b.Text.Replace("&", "") = "Open").PerformClick()
     End Sub
@@ -436,6 +473,7 @@ Friend Class ReportDialogs
     ''' <summary>Hands each new visible form of type T (whose type name holds nameContains) to the handler.</summary>
     Public Sub Handle(Of T As Form)(ByVal handler As Action(Of T), Optional ByVal nameContains As String = "")
         SyncLock m_Handlers
+            m_Handlers.RemoveAll(Function(h) h.Item1 Is GetType(T) AndAlso h.Item2 = nameContains)
             m_Handlers.Add(Tuple.Create(GetType(T), nameContains, New Action(Of Form)(Sub(f) handler(DirectCast(f, T)))))
         End SyncLock
     End Sub
