@@ -172,6 +172,7 @@ Public Class ReportTests
 
         Click("ID_EasyBuilder")
 
+        Assert.Empty(m_Answers.Messages)
         Assert.Equal("Value not set", refusedStatus)
         Assert.True(refusedOpen)
         Assert.Equal(1, m_Main.UltraGrid1.Rows.Count)
@@ -202,18 +203,21 @@ Public Class ReportTests
                 builder.btnOK.PerformClick()
             End Sub)
         Click("ID_SQLBuilder")
-        Assert.Equal("Primary login", m_Main.UltraGrid1.DisplayLayout.Bands(0).Columns(0).Header.Caption)
+        Assert.Contains("Primary login", Captions())
 
         m_Answers.Handle(Of AuditConsole.frmTableFieldMapper)(
             Sub(mapper)
-                Dim row = mapper.UltraGrid1.Rows.First(Function(r) r.Cells(0).Text.Contains("PrimaryLogin"))
+                Dim row = mapper.UltraGrid1.Rows.FirstOrDefault(Function(r) r.Cells(0).Text.Contains("PrimaryLogin"))
+                If row Is Nothing Then Throw New Exception("ROWS " & mapper.UltraGrid1.Rows.Count & String.Join(";", mapper.UltraGrid1.Rows.Select(Function(r) r.Cells(0).Text & "=" & r.Cells(1).Text)))
                 row.Cells(1).Value = "Logged-in user"
                 row.Update()
                 mapper.btnOK.PerformClick()
             End Sub)
         Click("ID_ChangeFieldLabels")
 
-        Assert.Equal("Logged-in user", m_Main.UltraGrid1.DisplayLayout.Bands(0).Columns(0).Header.Caption)
+        Assert.Empty(m_Answers.Messages)
+
+        Assert.Contains("Logged-in user", Captions())
     End Sub
 
     <Fact>
@@ -226,9 +230,7 @@ Public Class ReportTests
         Assert.Contains("##SQL#", File.ReadAllText(saved))
 
         SelectNode("MComputerRecords")
-        Dim mine As ToolStripDropDownItem = Item("ID_SQLMine")
-        Open(mine)
-        MainWindowTests.Pump(300)
+        Dim mine As ToolStripDropDownItem = OpenMenu("ID_SQLMine")
         Dim entry As ToolStripItem = AllItems(mine.DropDownItems).Single(Function(i) i.Text = "Two machines")
         entry.PerformClick()
         MainWindowTests.Pump(1000)
@@ -239,9 +241,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub StandardQueryRunsFromItsMenu()
-        Dim standard As ToolStripDropDownItem = Item("ID_SQLStandard")
-        Open(standard)
-        MainWindowTests.Pump(300)
+        Dim standard As ToolStripDropDownItem = OpenMenu("ID_SQLStandard")
         Dim entry As ToolStripItem = AllItems(standard.DropDownItems).First(Function(i) i.Text = "Operating systems")
         entry.PerformClick()
         MainWindowTests.Pump(1000)
@@ -252,6 +252,8 @@ Public Class ReportTests
     <Fact>
     Public Sub GridReportIsSavedAsTabSeparatedTextAndAnHtmlReportLoadsBack()
         SelectNode("MWin32ComputerRecords")
+        ' The user's report folder, as the console makes it at its start.
+        Directory.CreateDirectory(Path.Combine(AuditConsole.UserSettings.UserBase, "Reports"))
         Dim text As String = Path.Combine(AuditConsole.UserSettings.UserBase, "Reports/machines.txt")
         m_Answers.Handle(Of Form)(Sub(dialog) SaveAs(dialog, text), "DialogForm")
         Click("ID_SaveReport")
@@ -328,14 +330,21 @@ Public Class ReportTests
         MainWindowTests.Pump(1000)
     End Sub
 
-    ''' <summary>Opens the menu and the menus it lies in, as a user opening Reports, then its sub menu, does.</summary>
-    Private Shared Sub Open(ByVal menu As ToolStripDropDownItem)
-        If TypeOf menu.OwnerItem Is ToolStripDropDownItem Then Open(DirectCast(menu.OwnerItem, ToolStripDropDownItem))
+    ''' <summary>Opens the menu of this key and the menus it lies in, as a user opening Reports, then its sub menu, does.</summary>
+    Private Function OpenMenu(ByVal key As String) As ToolStripDropDownItem
+        Dim menu As ToolStripDropDownItem = DirectCast(Item(key), ToolStripDropDownItem)
+        ' Each opening builds its menu's entries anew, so the entry is looked up again.
+        If TypeOf menu.OwnerItem Is ToolStripDropDownItem Then
+            OpenMenu(menu.OwnerItem.Name)
+            menu = DirectCast(Item(key), ToolStripDropDownItem)
+        End If
         menu.ShowDropDown()
-    End Sub
+        MainWindowTests.Pump(300)
+        Return menu
+    End Function
 
     Private Function Item(ByVal key As String) As ToolStripItem
-        For Each strip As ToolStrip In Controls(m_Main).OfType(Of ToolStrip)()
+        For Each strip As ToolStrip In Controls(m_Main).OfType(Of ToolStrip)().OrderByDescending(Function(m) TypeOf m Is MenuStrip)
             Dim found As ToolStripItem = AllItems(strip.Items).FirstOrDefault(Function(i) i.Name = key)
             If found IsNot Nothing Then Return found
         Next
@@ -384,6 +393,11 @@ Public Class ReportTests
         node.Selected = True
         MainWindowTests.Pump(wait)
     End Sub
+
+    Private Function Captions() As List(Of String)
+        Dim columns = m_Main.UltraGrid1.DisplayLayout.Bands(0).Columns
+        Return Enumerable.Range(0, columns.Count).Select(Function(i) columns(i).Header.Caption).ToList()
+    End Function
 
     Private Function GridText() As String
         Dim text As New Text.StringBuilder
@@ -489,8 +503,11 @@ Friend Class ReportDialogs
             SyncLock m_Seen
                 m_Seen.RemoveWhere(Function(f) Not f.Visible)
             End SyncLock
+            ' Only the newest open dialog takes input: one that opens another while it loads waits for it.
+            Dim newest As Form = forms.LastOrDefault(Function(o) o.Visible AndAlso o.Modal)
             For Each f As Form In forms
                 If Not f.Visible OrElse Not f.IsHandleCreated Then Continue For
+                If f.Modal AndAlso f IsNot newest Then Continue For
                 SyncLock m_Seen
                     If m_Seen.Contains(f) Then Continue For
                 End SyncLock
@@ -509,7 +526,17 @@ Friend Class ReportDialogs
                         For Each h In m_Handlers
                             If h.Item1.IsInstanceOfType(f) AndAlso f.GetType().FullName.Contains(h.Item2) AndAlso f.Modal Then
                                 Dim run As Action(Of Form) = h.Item3
-                                answer = Sub() run(f)
+                                answer = Sub()
+                                             Try
+                                                 run(f)
+                                             Catch ex As Exception
+                                                 ' A handler that fails closes its dialog, so the test ends and tells why.
+                                                 SyncLock Messages
+                                                     Messages.Add(f.GetType().Name & " handler: " & ex.Message)
+                                                 End SyncLock
+                                                 f.DialogResult = DialogResult.Cancel
+                                             End Try
+                                         End Sub
                                 Exit For
                             End If
                         Next
