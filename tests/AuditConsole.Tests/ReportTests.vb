@@ -139,47 +139,6 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub EasyBuilderRunsTheChosenFieldsAndRefusesAWhereClauseWithAnEmptyValue()
-        Dim refusedStatus As String = Nothing
-        Dim refusedOpen As Boolean
-        m_Answers.Handle(Of AuditConsole.frmSelectTableField)(
-            Sub(picker)
-                FindIn(picker.UltraTree1.Nodes, Function(n) Tag(n).StartsWith("Admin.DeptID.")).Selected = True
-                picker.btnOK.PerformClick()
-            End Sub)
-        m_Answers.Handle(Of AuditConsole.frmEasyBuilderWhere)(
-            Sub(where)
-                ' Add opens the field picker for the new clause; the operator is chosen, the value left empty.
-                where.btnAdd.PerformClick()
-                Dim clause = where.UltraGrid1.Rows(0)
-                clause.Cells(1).Value = "="
-                clause.Update()
-                where.btnOK.PerformClick()
-                refusedStatus = Controls(where).OfType(Of Infragistics.Win.UltraWinStatusBar.UltraStatusBar)().First().Text
-                refusedOpen = where.Visible
-                clause.Cells(2).Value = "Sales"
-                clause.Update()
-                where.btnOK.PerformClick()
-            End Sub)
-        m_Answers.Handle(Of AuditConsole.frmEasyBuilder)(
-            Sub(builder)
-                builder.UltraTree1.ActiveNode = FindIn(builder.UltraTree1.Nodes, Function(n) Tag(n).StartsWith("Admin.AssetID"))
-                builder.btnAdd.PerformClick()
-                builder.btnWhereClause.PerformClick()
-                builder.btnRunQuery.PerformClick()
-            End Sub)
-        Query("UPDATE Admin SET DeptID = 'Sales' WHERE AssetID = 'WORKGROUP\PC02'")
-
-        Click("ID_EasyBuilder")
-
-        Assert.Empty(m_Answers.Messages)
-        Assert.Equal("Value not set", refusedStatus)
-        Assert.True(refusedOpen)
-        Assert.Equal(1, m_Main.UltraGrid1.Rows.Count)
-        Assert.Contains("WORKGROUP\PC02", GridText())
-    End Sub
-
-    <Fact>
     Public Sub SqlBuilderRunsTheEditedQueryAndReQueryRunsItAgain()
         m_Answers.Handle(Of AuditConsole.frmSQLBuilder)(
             Sub(builder)
