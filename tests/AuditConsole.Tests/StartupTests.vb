@@ -23,6 +23,8 @@ Public Class StartupTests
     <Fact>
     Public Sub WithoutALicenceTheConsoleRunsAsTheDemo()
         Dim exceeded As Boolean
+        ' As at the start, before a main window owns the console's messages.
+        AuditConsole.Utils.ConsoleWindow_hWnd = Nothing
         Dim shown As Integer = Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() exceeded = AuditConsole.Utils.SetLicenceDetails())
 
         Assert.True(exceeded)
