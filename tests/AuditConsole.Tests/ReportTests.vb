@@ -138,6 +138,28 @@ Public Class ReportTests
         Assert.True(m_Main.UltraTree1.Visible)
     End Sub
 
+    ' A where clause whose value is left empty is refused: the dialog stays open and says what is missing.
+    <Fact>
+    Public Sub EasyBuilderWhereRefusesAClauseWithAnEmptyValue()
+        Dim where As New WhereDialog
+        Dim status As String = Nothing, stillOpen As Boolean
+        where.TreeNodes = m_Main.UltraTree1.Nodes
+        m_Answers.Handle(Of WhereDialog)(
+            Sub(shown)
+                Dim clause = shown.dtWhere.Rows.Add("Admin.DeptID", "=", "", CInt(AuditConsole.DBAccess.Data_Types.typeString).ToString)
+                shown.PressOK()
+                status = Controls(shown).OfType(Of Infragistics.Win.UltraWinStatusBar.UltraStatusBar)().First().Text
+                stillOpen = shown.Visible
+                clause.Item(2) = "Sales"
+                shown.PressOK()
+            End Sub)
+
+        Assert.Equal(DialogResult.OK, where.ShowDialog())
+        Assert.Empty(m_Answers.Messages)
+        Assert.Equal("Value not set", status)
+        Assert.True(stillOpen)
+    End Sub
+
     <Fact>
     Public Sub SqlBuilderRunsTheEditedQueryAndReQueryRunsItAgain()
         m_Answers.Handle(Of AuditConsole.frmSQLBuilder)(
@@ -166,8 +188,12 @@ Public Class ReportTests
 
         m_Answers.Handle(Of AuditConsole.frmTableFieldMapper)(
             Sub(mapper)
-                Dim row = mapper.UltraGrid1.Rows.FirstOrDefault(Function(r) r.Cells(0).Text.Contains("PrimaryLogin"))
-                If row Is Nothing Then Throw New Exception("ROWS " & mapper.UltraGrid1.Rows.Count & String.Join(";", mapper.UltraGrid1.Rows.Select(Function(r) r.Cells(0).Text & "=" & r.Cells(1).Text)))
+                ' The dialog reads the current labels while it loads.
+                Dim until As Date = Date.Now.AddSeconds(10)
+                While mapper.UltraGrid1.Rows.Count = 0 AndAlso Date.Now < until
+                    MainWindowTests.Pump(100)
+                End While
+                Dim row = mapper.UltraGrid1.Rows.First(Function(r) r.Cells(0).Text.Contains("PrimaryLogin"))
                 row.Cells(1).Value = "Logged-in user"
                 row.Update()
                 mapper.btnOK.PerformClick()
@@ -537,3 +563,12 @@ Friend Module ReportPrinter
         End Using
     End Sub
 End Module
+
+''' <summary>The easy builder's where dialog; its OK is pressed through the dialog's own handler, as the button does when enabled.</summary>
+Friend Class WhereDialog
+    Inherits AuditConsole.frmEasyBuilderWhere
+
+    Public Sub PressOK()
+        btnOK_Click(btnOK, EventArgs.Empty)
+    End Sub
+End Class
