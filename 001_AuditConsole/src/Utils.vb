@@ -998,11 +998,13 @@ Module Utils
 			Trace.WriteLine("Utils.CompactWorkerThread Err " & ex.Message)
 		End Try
 		' Using a thread should stop the Anti Virus think this is an acces database infection thingy.
-		m_frmCompactingProgress.ShowDone()
+		' The dialog is updated and closed on its own thread: window calls from this worker thread
+		' are unsafe (the same pattern hung the v6 import under Mono).
+		m_frmCompactingProgress.BeginInvoke(New MethodInvoker(AddressOf m_frmCompactingProgress.ShowDone))
 		' Keeps the "done" state visible for two seconds before the dialog closes and RunMainForm
 		' continues.
 		System.Threading.Thread.Sleep(2000)
-		m_frmCompactingProgress.Close()
+		m_frmCompactingProgress.BeginInvoke(New MethodInvoker(AddressOf m_frmCompactingProgress.Close))
 	End Sub
 
 #End Region
@@ -1136,7 +1138,9 @@ Module Utils
 		' Create empty Jet database in background command to avoid AV birthmark issues !!
 		Dim createdb As New ProcessStartInfo
 		createdb.FileName = IO.Path.Combine(UserSettings.AppBase, "JetUtils.exe")
-		createdb.Arguments = "CreateJetDBFile," & FilePath & "," & OverWriteDBFile
+		' Mono's process start reads a backslash as an escape and drops it, so the path goes with
+		' forward slashes, which Windows reads the same.
+		createdb.Arguments = "CreateJetDBFile," & FilePath.Replace("\", "/") & "," & OverWriteDBFile
 		createdb.CreateNoWindow = True
 		createdb.ErrorDialog = False
 		Dim Result As Process = Nothing
@@ -1179,7 +1183,7 @@ Module Utils
 		' Remake Jet database links in background command to avoid AV birthmark issues !!
 		Dim MakePassword As New ProcessStartInfo
 		MakePassword.FileName = IO.Path.Combine(UserSettings.AppBase, "JetUtils.exe")
-		MakePassword.Arguments = "ReMakeJetDBLinks," & LinkMaster & "," & LinkFileName
+		MakePassword.Arguments = "ReMakeJetDBLinks," & LinkMaster.Replace("\", "/") & "," & LinkFileName.Replace("\", "/")
 		MakePassword.CreateNoWindow = True
 		MakePassword.ErrorDialog = False
 		Dim Result As Process = Nothing

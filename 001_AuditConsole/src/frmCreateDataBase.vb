@@ -182,6 +182,8 @@ Partial Public Class frmCreateDataBase
 
 	Private Sub NoteProgress(ByVal sender As System.Object, ByVal e As CreateDBEventArgs) Handles m_CreateDB.StatChanged
 		Try
+			' Raised on the worker thread: the bar is moved on the form's own thread.
+			If InvokeRequired Then BeginInvoke(New CreateDBEventHandler(AddressOf NoteProgress), sender, e) : Return
 			' Any exception while setting the value, such as a progress outside the bar's range,
 			' is swallowed so that progress reporting cannot disturb the build.
 			ProgressBar1.Value = e.Progress

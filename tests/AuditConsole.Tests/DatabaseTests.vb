@@ -100,6 +100,19 @@ Public Class DatabaseTests
                     Assert.Contains("Initial Catalog='Audit2'", AuditConsole.UserSettings.DataBaseConnection)
                     Assert.Equal("UpToDate", Utils.GetUpgradeFile(Utils.GetDBVersion(AuditConsole.UserSettings.DataBaseConnection)))
 
+                    ' A bare Jet file name goes in the user's databases folder, a path the console
+                    ' joins with backslashes and hands to JetUtils.
+                    Directory.CreateDirectory(Path.Combine(folder, AuditConsole.UserSettings.DatabasesFolder))
+                    Answer(Of frmOpenDatabase)(Sub() Click(main, "ID_New"),
+                                               Sub(dlg)
+                                                   dlg.DBTypeSelected = frmOpenDatabase.dbType.Jet
+                                                   dlg.JetFileName = "second.mdb"
+                                                   dlg.btnOpen.PerformClick()
+                                               End Sub)
+                    Assert.Contains("\second.mdb'", AuditConsole.UserSettings.DataBaseConnection)
+                    Assert.Equal("UpToDate", Utils.GetUpgradeFile(Utils.GetDBVersion(AuditConsole.UserSettings.DataBaseConnection)))
+                    Assert.True(File.Exists(Path.Combine(folder, AuditConsole.UserSettings.DatabasesFolder, "second_Software.mdb")))
+
                     Answer(Of frmOpenDatabase)(Sub() Click(main, "ID_Open"),
                                                Sub(dlg)
                                                    dlg.DBTypeSelected = frmOpenDatabase.dbType.Jet
@@ -127,35 +140,69 @@ Public Class DatabaseTests
                                                dlg.JetFileName = file
                                                dlg.btnOpen.PerformClick()
                                            End Sub)
-                Assert.Equal("7.0.9", Utils.GetDBVersion(connection))
+                Assert.Equal("UpToDate", Utils.GetUpgradeFile(Utils.GetDBVersion(connection)))
                 Assert.True(main.Visible)
 
+                SetVersion(connection, 5)
                 Click(main, "ID_UpgradeV7Database")
                 Assert.Equal("UpToDate", Utils.GetUpgradeFile(Utils.GetDBVersion(connection)))
             End Sub)
     End Sub
 
     <Fact>
-    Public Sub CompactFromTheToolsMenuClosesTheConsoleAndTheCompactedDatabaseOpens()
+    Public Sub CompactFromTheToolsMenuRestartsTheConsoleOnTheCompactedDatabase()
         Dim connection As String = TestDatabase.NewJetDatabase()
         Dim file As String = Path.Combine(AuditConsole.UserSettings.UserBase, "audit.mdb")
         Dim db As New DBAccess
         db.ConnectionString = connection
         db.ExecuteNonQuery("INSERT INTO Asset (AssetID, AssetType) VALUES ('KEEP', 'Win32')")
         db.Shutdown()
+        AuditConsole.UserSettings.FirstTimeAppRun = False
+        AuditConsole.UserSettings.SelfAuditNetworkScan = False
 
-        Dim main As frmMain = Nothing
-        WithMainWindow(Sub(m)
-                           main = m
-                           Dialogs.CloseEach(Of frmCompactAndRepairJet)(Sub() Click(m, "ID_CompactAndRepairJetDatabase"))
-                       End Sub)
-        Assert.Equal(file, main.CompactJetDBPath)
-        Assert.False(main.Visible)
+        ' As the console's start runs it: the first main window asks for compaction and closes,
+        ' the compaction runs under its progress dialog, and a second main window opens.
+        Dim mains As New List(Of frmMain)
+        Dim running As Boolean = True
+        Dim watcher As New Thread(Sub()
+                                      Dim until As Date = Date.Now.AddSeconds(90)
+                                      While running
+                                          For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                              Dim m As frmMain = TryCast(f, frmMain)
+                                              If m IsNot Nothing AndAlso m.Visible AndAlso Not mains.Contains(m) Then
+                                                  mains.Add(m)
+                                                  Thread.Sleep(4000)
+                                                  If mains.Count = 1 Then
+                                                      m.BeginInvoke(Sub() MainWindowTests.MenuItem(m, "ID_CompactAndRepairJetDatabase").PerformClick())
+                                                  Else
+                                                      m.BeginInvoke(Sub() m.Close())
+                                                  End If
+                                              ElseIf Date.Now > until Then
+                                                  ' A hung step ends the test, not the run.
+                                                  f.BeginInvoke(Sub() f.Close())
+                                              End If
+                                          Next
+                                          Thread.Sleep(200)
+                                      End While
+                                  End Sub)
+        watcher.IsBackground = True
+        watcher.Start()
+        Try
+            Dialogs.CloseEach(Of frmShowMessage)(
+                Sub()
+                    Dialogs.CloseEach(Of frmAbout)(
+                        Sub()
+                            Dialogs.CloseEach(Of frmCompactAndRepairJet)(
+                                Sub() GetType(frmMain).Assembly.GetType("AuditConsole.Utils").GetMethod("RunMainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, New Object() {Nothing, False}))
+                        End Sub)
+                End Sub)
+        Finally
+            running = False
+            watcher.Join()
+        End Try
 
-        ' What RunMainForm's compaction worker then does with that path.
-        Assert.True(Utils.CompactJetDataBase(file, file & "_NEW"))
-        Directory.Move(file, file & "_OLD")
-        Directory.Move(file & "_NEW", file)
+        Assert.Equal(2, mains.Count)
+        Assert.True(IO.File.Exists(file & "_OLD"))
         Assert.Equal("UpToDate", Utils.GetUpgradeFile(Utils.GetDBVersion(connection)))
         db = New DBAccess
         db.ConnectionString = connection
