@@ -725,7 +725,7 @@ Partial Public Class frmMain
                                     Trace.WriteLine("frmMain.Cmds Refresh Dictionary -> " & frm.DialogResult.ToString)
                                     ' The software dictionary node is set as the node to select,
                                     ' so TreeRefresh lands the user on the updated records.
-                                    m_NodeToSelectOnTreeRefresh = UltraTree1.GetNodeByKey("MSoftwareDictionaryRecords")
+                                    m_NodeToSelectOnTreeRefresh = UltraTree1.GetNodeByKey("3")
                                     Call TreeRefresh()
                                 End If
                             Else

@@ -295,24 +295,33 @@ Public Class DictionaryTests
         Return db
     End Function
 
-    ''' <summary>Support > Load resolve file: the resolver loads the file on its own thread.</summary>
+    ''' <summary>Support > Load resolve file: the resolver loads the file on its own thread while its dialog shows the
+    ''' counts (the dialog has its window already, as the main window's resolver has after an earlier run).</summary>
     Private Shared Sub LoadResolveFile(ByVal db As AuditConsole.DBAccess, ByVal xml As String)
         Dim file As String = Path.Combine(AuditConsole.UserSettings.UserBase, "resolve" & Guid.NewGuid().ToString("N") & ".xml")
         IO.File.WriteAllText(file, xml)
         Dim doc As New XmlDocument
         doc.LoadXml(xml)
-        Dim expected As Integer = CInt(db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData")) + doc.SelectNodes("MatchedSoftware/Software").Count
+        Dim loaded As Integer = doc.SelectNodes("MatchedSoftware/Software").Count
+        Dim expected As Integer = CInt(db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData")) + loaded
         Dim resolver As New AuditConsole.frmResolveSoftware
         resolver.db = db
         Try
-            Assert.Null(resolver.LoadResolveFile(file))
-            Dim until As Date = Date.Now.AddSeconds(20)
-            While CInt(db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData")) < expected AndAlso Date.Now < until
-                Threading.Thread.Sleep(100)
-            End While
+            OnTheDialogsThread(resolver, Sub()
+                                             resolver.Show()
+                                             Assert.Null(resolver.LoadResolveFile(file))
+                                             Dim until As Date = Date.Now.AddSeconds(20)
+                                             While (CInt(db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData")) < expected OrElse resolver.IsRunning()) AndAlso Date.Now < until
+                                                 MainWindowTests.Pump(100)
+                                             End While
+                                             MainWindowTests.Pump(200)
+                                         End Sub)
             Assert.Equal(expected, CInt(db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData")))
+            Assert.Equal(CStr(loaded), resolver.txtTotalToResolve.Text)
+            Assert.Equal(CStr(loaded), resolver.txtResolvedSoFar.Text)
         Finally
             resolver.Shutdown()
+            resolver.Close()
         End Try
     End Sub
 
@@ -320,9 +329,57 @@ Public Class DictionaryTests
     Private Shared Function Refresh(ByVal db As AuditConsole.DBAccess) As DialogResult
         Using frm As New AuditConsole.frmRefreshDictionary
             frm.db = db
-            Return frm.ShowDialog()
+            Dim result As DialogResult
+            OnTheDialogsThread(frm, Sub() result = frm.ShowDialog())
+            Return result
         End Using
     End Function
+
+    ''' <summary>Runs the action, refusing access to a control from a thread other than its own while the dialog shows
+    ''' (Mono checks it when asked), and fails on any error the console logged meanwhile: a worker that touches the
+    ''' dialog's controls (the dialog is then closed, so that the test fails rather than waits).</summary>
+    Private Shared Sub OnTheDialogsThread(ByVal dialog As Form, ByVal action As Action)
+        Dim errors As New ErrorListener(Sub() If dialog.IsHandleCreated Then dialog.BeginInvoke(Sub() dialog.DialogResult = DialogResult.Abort))
+        Dim wasChecked As Boolean = Control.CheckForIllegalCrossThreadCalls
+        Dim check As EventHandler = Sub() Control.CheckForIllegalCrossThreadCalls = dialog.Visible
+        AddHandler dialog.VisibleChanged, check
+        Trace.Listeners.Add(errors)
+        Try
+            Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(action)
+        Finally
+            RemoveHandler dialog.VisibleChanged, check
+            Control.CheckForIllegalCrossThreadCalls = wasChecked
+            Trace.Listeners.Remove(errors)
+        End Try
+        Assert.Equal("", errors.Errors.ToString())
+    End Sub
+
+    ''' <summary>Keeps the message of each error the console's LogError traces.</summary>
+    Private NotInheritable Class ErrorListener
+        Inherits TraceListener
+        Public ReadOnly Errors As New Text.StringBuilder
+        Private ReadOnly m_OnError As Action
+        Private m_Next As Boolean
+
+        Public Sub New(ByVal onError As Action)
+            m_OnError = onError
+        End Sub
+
+        Public Overrides Sub Write(ByVal message As String)
+        End Sub
+
+        Public Overrides Sub WriteLine(ByVal message As String)
+            SyncLock Errors
+                If message.EndsWith("*** ERROR ***") Then
+                    m_Next = True
+                ElseIf m_Next AndAlso message.Length > 0 Then
+                    Errors.AppendLine(message)
+                    m_Next = False
+                    m_OnError()
+                End If
+            End SyncLock
+        End Sub
+    End Class
 
     ''' <summary>Edit > Add record > Software dictionary: ticks the file's row (in identifying mode the package dialog is answered by fill and OK) and updates.</summary>
     Private Shared Function Teach(ByVal db As AuditConsole.DBAccess, ByVal identifying As Boolean, ByVal fileName As String, ByVal fill As Action(Of AuditConsole.frmAddSoftwareDictionaryRecord)) As DialogResult
