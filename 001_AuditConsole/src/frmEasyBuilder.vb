@@ -519,7 +519,7 @@ Public Class frmEasyBuilder
     ''' Each activation widens the form by one pixel. That raises Resize, which reruns the layout in
     ''' frmEasyBuilder_Resize.
     ''' </summary>
-    Private Sub frmEasyBuilder_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub frmEasyBuilder_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated, MyBase.Shown
         Me.Width += 1
     End Sub
 

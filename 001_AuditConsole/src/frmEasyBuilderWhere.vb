@@ -121,7 +121,7 @@ Public Class frmEasyBuilderWhere
 		End Try
 	End Sub
 
-	Private Sub frmEasyBuilderWhere_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+	Private Sub frmEasyBuilderWhere_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated, MyBase.VisibleChanged
 		Try
 			Trace.WriteLine(cMyClass & "frmEasyBuilderWhere_Activated")
 

@@ -46,6 +46,7 @@ Namespace Global.Infragistics.Win.UltraWinGrid
         Private ReadOnly m_selected As Selected
         Private ReadOnly m_views As New List(Of GridView)()
         Private ReadOnly m_dirty As New List(Of UltraGridRow)()
+        Private ReadOnly m_inserted As New List(Of UltraGridRow)()
         Private ReadOnly m_textLabel As New Label()
         Friend ReadOnly SelectedList As New List(Of UltraGridRow)()
         Private m_dataSource As Object
@@ -234,6 +235,7 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             m_rows = New RowsCollection(Me, m_layout.Bands(0), view, Nothing)
             SelectedList.Clear()
             m_dirty.Clear()
+            m_inserted.Clear()
             m_activeRow = Nothing
             m_activeCell = Nothing
             m_anchor = Nothing
@@ -400,10 +402,11 @@ Namespace Global.Infragistics.Win.UltraWinGrid
         ' Raises BeforeCellActivate (and BeforeRowActivate); False when a handler cancels.
         Friend Function ActivateCell(ByVal cell As UltraGridCell) As Boolean
             If cell Is m_activeCell Then Return True
+            ' The cell's row is active before its cell, as a click on another row's cell does.
+            ActivateRow(cell.Row)
             Dim e As New CancelableCellEventArgs(cell)
             RaiseEvent BeforeCellActivate(Me, e)
             If e.Cancel Then Return False
-            ActivateRow(cell.Row)
             m_activeCell = cell
             Return True
         End Function
@@ -555,20 +558,29 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             If Not m_dirty.Remove(row) Then Return
             Try
                 If row.DataRow.HasVersion(DataRowVersion.Proposed) Then row.DataRow.EndEdit()
+                ' A new row is still the view's pending row until its view item ends its edit.
+                If row.DataRow.RowState = DataRowState.Detached AndAlso row.Index >= 0 Then row.View(row.Index).EndEdit()
             Catch ex As Exception
                 RaiseError(ex.Message, ErrorType.Data, row, Nothing)
             End Try
-            RaiseEvent AfterRowUpdate(Me, New RowEventArgs(row))
+            If m_inserted.Remove(row) Then
+                RaiseEvent AfterRowInsert(Me, New RowEventArgs(row))
+            Else
+                RaiseEvent AfterRowUpdate(Me, New RowEventArgs(row))
+            End If
         End Sub
 
-        Friend Function CommitRow(ByVal row As UltraGridRow) As Boolean
+        ' keepEditing: a cell being typed in stays in edit mode after the commit (Row.Update while the user types).
+        Friend Function CommitRow(ByVal row As UltraGridRow, Optional ByVal keepEditing As Boolean = False) As Boolean
             Dim v As GridView = ViewOf(row)
+            Dim editing As Boolean = False
             Try
-                If v IsNot Nothing AndAlso v.IsCurrentCellInEditMode AndAlso v.CurrentCell IsNot Nothing AndAlso v.CurrentCell.RowIndex = row.Index Then v.EndEdit()
+                If v IsNot Nothing AndAlso v.IsCurrentCellInEditMode AndAlso v.CurrentCell IsNot Nothing AndAlso v.CurrentCell.RowIndex = row.Index Then editing = v.EndEdit() AndAlso keepEditing
             Catch ex As Exception
             End Try
             If Not BeforeCommit(row) Then Return False
             AfterCommit(row)
+            If editing AndAlso v.BeginEdit(False) AndAlso TypeOf v.EditingControl Is TextBox Then DirectCast(v.EditingControl, TextBox).Select(v.EditingControl.Text.Length, 0)
             Return True
         End Function
 
@@ -592,9 +604,10 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             RaiseEvent AfterCellListCloseUp(Me, New CellEventArgs(cell))
         End Sub
 
-        Friend Sub RaiseRowInsert(ByVal row As UltraGridRow)
+        ' A row made by the add-row: its commit raises AfterRowInsert instead of AfterRowUpdate.
+        Friend Sub MarkInserted(ByVal row As UltraGridRow)
             MarkDirty(row)
-            RaiseEvent AfterRowInsert(Me, New RowEventArgs(row))
+            m_inserted.Add(row)
         End Sub
 
         Friend Sub RaiseSortChange(ByVal band As UltraGridBand)
@@ -696,6 +709,8 @@ Namespace Global.Infragistics.Win.UltraWinGrid
         Private m_lastChar As Char
         Private m_lastTick As Integer
         Private m_editOld As Object
+        ' 1 while the add-row's first edit makes its data row, 2 while Mono makes it.
+        Private m_adding As Integer
         Private ReadOnly m_hooked As New List(Of Control)()
 
         Friend Sub New(ByVal grid As UltraGrid, ByVal band As UltraGridBand, ByVal rows As RowsCollection, ByVal level As Integer)
@@ -851,6 +866,19 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             End If
         End Sub
 
+        ' Mono draws a check box cell ticked only for a True value, so a number (1, -1) showed blank:
+        ' the box is drawn here from the value the cell holds, or is being edited to.
+        Protected Overrides Sub OnCellPainting(ByVal e As DataGridViewCellPaintingEventArgs)
+            MyBase.OnCellPainting(e)
+            If e.Handled OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse Not TypeOf Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn Then Return
+            Dim cb As DataGridViewCheckBoxCell = DirectCast(Rows(e.RowIndex).Cells(e.ColumnIndex), DataGridViewCheckBoxCell)
+            Dim ticked As Boolean = UltraGridCell.ToBool(If(cb.IsInEditMode AndAlso cb.EditingCellValueChanged, cb.EditingCellFormattedValue, e.Value))
+            e.Paint(e.ClipBounds, e.PaintParts And Not DataGridViewPaintParts.ContentForeground)
+            Dim p As New Point(e.CellBounds.X + (e.CellBounds.Width - 13) \ 2, e.CellBounds.Y + (e.CellBounds.Height - 13) \ 2)
+            CheckBoxRenderer.DrawCheckBox(e.Graphics, p, If(ticked, VisualStyles.CheckBoxState.CheckedNormal, VisualStyles.CheckBoxState.UncheckedNormal))
+            e.Handled = True
+        End Sub
+
         Protected Overrides Sub OnCellParsing(ByVal e As DataGridViewCellParsingEventArgs)
             MyBase.OnCellParsing(e)
             If e.ColumnIndex < 0 OrElse e.ColumnIndex >= Band.Columns.Count Then Return
@@ -936,6 +964,27 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             End Try
         End Sub
 
+        ' Commits the new row; the current cell stays where the user left it (a commit moves it).
+        Private Sub CommitAdded()
+            Dim cell As Point = CurrentCellAddress
+            Grid.UpdateData()
+            If cell.Y >= 0 AndAlso cell.Y < RowCount AndAlso cell.X >= 0 AndAlso CurrentCellAddress <> cell Then CurrentCell = Rows(cell.Y).Cells(cell.X)
+        End Sub
+
+        ' Tab out of a cell of the new row: Mono ends the row's edit inside its own move to the next
+        ' cell and loses its place; end the edit first, then move to the next cell of that row.
+        Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+            If keyData <> Keys.Tab OrElse Not IsCurrentCellInEditMode OrElse CurrentCell.RowIndex <> NewRowIndex Then Return MyBase.ProcessDialogKey(keyData)
+            Dim r As Integer = CurrentCell.RowIndex
+            Dim c As Integer = CurrentCell.ColumnIndex + 1
+            EndEdit()
+            While c < ColumnCount AndAlso Not Columns(c).Visible
+                c += 1
+            End While
+            If c < ColumnCount AndAlso r < Rows_.Count Then CurrentCell = Rows(r).Cells(c)
+            Return True
+        End Function
+
         Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
             Grid.ForwardKeyDown(e)
             If e.Handled Then Return
@@ -954,9 +1003,27 @@ Namespace Global.Infragistics.Win.UltraWinGrid
         End Sub
 
         Protected Overrides Sub OnCellBeginEdit(ByVal e As DataGridViewCellCancelEventArgs)
+            If e.RowIndex = NewRowIndex AndAlso e.RowIndex >= Rows_.Count AndAlso m_adding = 0 Then
+                ' The first edit of the add-row: make its data row, then edit that row instead.
+                e.Cancel = True
+                m_adding = 1
+                Try
+                    OnUserAddedRow(New DataGridViewRowEventArgs(Rows(e.RowIndex)))
+                Finally
+                    m_adding = 0
+                End Try
+                BeginEdit(True)
+                Return
+            End If
             m_editReady = False
             m_editOld = Nothing
             If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then m_editOld = Rows(e.RowIndex).Cells(e.ColumnIndex).Value
+            If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 AndAlso TypeOf Rows(e.RowIndex).Cells(e.ColumnIndex) Is DataGridViewCheckBoxCell Then
+                ' Mono toggles a check box from a True/False value alone: it starts from the cell's own.
+                Dim cb As DataGridViewCheckBoxCell = DirectCast(Rows(e.RowIndex).Cells(e.ColumnIndex), DataGridViewCheckBoxCell)
+                cb.EditingCellFormattedValue = UltraGridCell.ToBool(cb.Value)
+                cb.EditingCellValueChanged = True
+            End If
             MyBase.OnCellBeginEdit(e)
             Dim row As UltraGridRow = RowAt(e.RowIndex)
             If row Is Nothing OrElse e.ColumnIndex < 0 OrElse e.ColumnIndex >= Band.Columns.Count Then Return
@@ -1034,10 +1101,20 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             End If
         End Sub
 
+        ' Mono makes the data row as soon as the add-row is entered; a real add-row makes it only
+        ' when the user starts editing it (OnCellBeginEdit) and inserts it when it is
+        ' committed. Mono ends the new row's edit by entering the add-row again: that commits it,
+        ' once Mono has finished moving the current cell.
         Protected Overrides Sub OnUserAddedRow(ByVal e As DataGridViewRowEventArgs)
+            If m_adding = 2 Then Return
+            If m_adding = 0 Then
+                If IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf CommitAdded))
+                Return
+            End If
+            m_adding = 2
             MyBase.OnUserAddedRow(e)
-            Dim row As UltraGridRow = RowAt(e.Row.Index - 1)
-            If row IsNot Nothing Then Grid.RaiseRowInsert(row)
+            Dim row As UltraGridRow = RowAt(Rows_.Count - 1)
+            If row IsNot Nothing Then Grid.MarkInserted(row)
         End Sub
 
         Protected Overrides Sub OnDataError(ByVal displayErrorDialogIfNoHandler As Boolean, ByVal e As DataGridViewDataErrorEventArgs)
@@ -1241,7 +1318,7 @@ Namespace Global.Infragistics.Win.UltraWinGrid
                             Case "C"
                                 Dim cr As New Rectangle(x, y, mb.Right - x, lh)
                                 g.FillRectangle(Brushes.Gainsboro, cr)
-                                g.DrawString(band.Header.Caption, bf, Brushes.Black, cr, CellFormat(HAlign.Left))
+                                DrawText(g, band.Header.Caption, bf, cr, CellFormat(HAlign.Left))
                             Case "H"
                                 DrawCells(g, band, Nothing, x, y, lh, bf, True)
                             Case Else
@@ -1263,15 +1340,29 @@ Namespace Global.Infragistics.Win.UltraWinGrid
                 Dim r As New Rectangle(x, y, w, lh)
                 If header Then
                     g.FillRectangle(Brushes.LightGray, r)
-                    g.DrawString(c.Header.Caption, f, Brushes.Black, r, CellFormat(HAlign.Left))
+                    DrawText(g, c.Header.Caption, f, r, CellFormat(HAlign.Left))
                 Else
                     Dim al As HAlign = HAlign.Left
                     If c.HasCellAppearance Then al = c.CellAppearance.TextHAlign
-                    g.DrawString(row.Cells(c.Index).Text, f, Brushes.Black, r, CellFormat(al))
+                    DrawText(g, row.Cells(c.Index).Text, f, r, CellFormat(al))
                 End If
                 g.DrawRectangle(Pens.Gray, r)
                 x += w
             Next
+        End Sub
+
+        ' Mono's printer graphics place text in other units than lines and fills, so text laid out in a
+        ' rectangle was lost: it goes as a filled outline, which keeps to the page's units.
+        Private Shared Sub DrawText(ByVal g As Graphics, ByVal text As String, ByVal f As Font, ByVal r As Rectangle, ByVal sf As StringFormat)
+            If String.IsNullOrEmpty(text) Then Return
+            Dim em As Single = f.GetHeight(g) * f.FontFamily.GetEmHeight(f.Style) / f.FontFamily.GetLineSpacing(f.Style)
+            Using p As New Drawing2D.GraphicsPath()
+                p.AddString(text, f.FontFamily, CInt(f.Style), em, New RectangleF(r.X, r.Y, r.Width, r.Height), sf)
+                Dim clip As Region = g.Clip
+                g.IntersectClip(r)
+                g.FillPath(Brushes.Black, p)
+                g.Clip = clip
+            End Using
         End Sub
 
         Private Shared Function CellFormat(ByVal al As HAlign) As StringFormat
@@ -1302,7 +1393,7 @@ Namespace Global.Infragistics.Win.UltraWinGrid
                     Case Else : sf.LineAlignment = StringAlignment.Center
                 End Select
                 Using f As New Font(m_grid.Font.FontFamily, size)
-                    g.DrawString(text, f, Brushes.Black, r, sf)
+                    DrawText(g, text, f, r, sf)
                 End Using
             End If
             If border <> UIElementBorderStyle.None AndAlso border <> UIElementBorderStyle.Default Then g.DrawRectangle(Pens.Black, r)
@@ -2312,7 +2403,7 @@ Namespace Global.Infragistics.Win.UltraWinGrid
         End Property
         Public Function [Update]() As Boolean
             If Grid Is Nothing Then Return False
-            Return Grid.CommitRow(Me)
+            Return Grid.CommitRow(Me, True)
         End Function
         Public ReadOnly Property [Cells] As CellsCollection
             Get

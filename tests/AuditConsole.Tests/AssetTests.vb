@@ -40,6 +40,55 @@ Public Class AssetTests
     End Sub
 
     <Fact>
+    Public Sub AddRowMakesItsRecordAtTheFirstEditAndSavesItWhenTheEditEnds()
+        WithMainWindow(Sub(main, db)
+                           Cmds(main, "ID_AddGeneralEquipment")
+                           Dim grid As DataGridView = FindGrid(main.UltraGrid1)
+                           Dim view As DataView = CType(grid.DataSource, DataView)
+                           grid.CurrentCell = grid.Rows(grid.NewRowIndex).Cells("AssetID")
+                           PumpUntil(Function() False, 300)
+                           Assert.Equal(0, view.Count)
+
+                           grid.BeginEdit(True)
+                           Assert.True(grid.IsCurrentCellInEditMode)
+                           Assert.Equal(1, view.Count)
+                           grid.EditingControl.Text = "Printer1"
+                           grid.EndEdit()
+                           PumpUntil(Function() db.ExecuteScalar("SELECT COUNT(*) FROM Asset WHERE AssetType = 'GenEqpt'").ToString() = "1", 3000)
+
+                           Assert.Equal("Printer1", db.ExecuteScalar("SELECT AssetID FROM Asset WHERE AssetType = 'GenEqpt'").ToString())
+                           Assert.Equal(1, view.Count)
+                           Assert.Equal(1, CType(Field(main, "nNodeGen"), UltraTreeNode).Nodes.Count)
+                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub GroupRulesFillTheGroupWithTheAssetsTheyMatch()
+        WithMainWindow(Sub(main, db)
+                           Cmds(main, "ID_CreateNewGroup")
+                           Dim grp As Integer = GroupId(db, "New group")
+                           Dim rules As New AuditConsole.frmAddAssetsToGroup
+                           rules.db = db
+                           rules.GroupID = grp
+                           ' Add starts each clause with empty text in every column; the picker then sets the type as text.
+                           Assert.Equal(GetType(String), rules.dtWhere.Columns("Type").DataType)
+                           rules.dtWhere.Rows.Add("Asset.AssetID", "LIKE", "01", CInt(AuditConsole.DBAccess.Data_Types.typeString).ToString())
+                           Invoke(rules, "btnOK_Click", Nothing, EventArgs.Empty)
+                           Assert.Equal(DialogResult.OK, rules.DialogResult)
+
+                           Dim node As AuditConsole.NodeUserGroup = main.UltraTree1.Nodes("UMyGroups").Nodes(String.Format("Grp{0}", grp))
+                           node.Load()
+                           Dim records As AuditConsole.NodeComputerRecords = node.Nodes(0)
+                           Assert.Equal("Computer records ( 1 )", records.Text)
+                           Dim windows As AuditConsole.NodeComputerType = records.Nodes(String.Format("Grp{0}MWin32ComputerRecords", grp))
+                           windows.Refresh()
+                           Assert.Equal(1, windows.AssetCount)
+                           Assert.Equal("PC01", windows.Nodes(0).Text)
+                           rules.Dispose()
+                       End Sub)
+    End Sub
+
+    <Fact>
     Public Sub DeleteAssetRemovesItsRowsAndGroupLinks()
         WithMainWindow(Sub(main, db)
                            Dim aid As Integer = CInt(db.ExecuteScalar("SELECT AID FROM Asset WHERE AssetID = 'PC01'"))
@@ -168,6 +217,16 @@ Public Class AssetTests
     Private Shared Function AddComputer(ByVal db As AuditConsole.DBAccess, ByVal assetID As String, ByVal assetType As String) As Integer
         Assert.Equal("", AuditConsole.Utils.ManualAddAsset(db, assetID, assetType, "", "", "", "", "", "", "", ""))
         Return CInt(db.ExecuteScalar("SELECT AID FROM Asset WHERE AssetID = '" & assetID & "'"))
+    End Function
+
+    ''' <summary>The grid control that shows the main grid's rows.</summary>
+    Private Shared Function FindGrid(ByVal parent As Control) As DataGridView
+        For Each c As Control In parent.Controls
+            If TypeOf c Is DataGridView AndAlso c.Visible Then Return c
+            Dim inner As DataGridView = FindGrid(c)
+            If inner IsNot Nothing Then Return inner
+        Next
+        Return Nothing
     End Function
 
     Private Shared Function GroupId(ByVal db As AuditConsole.DBAccess, ByVal title As String) As Integer

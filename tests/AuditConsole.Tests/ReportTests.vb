@@ -160,6 +160,59 @@ Public Class ReportTests
         Assert.True(stillOpen)
     End Sub
 
+    ' The easy builder from its menu, as a user: a field picked in its tree, a where clause made in its own
+    ' dialog (its field from the picker, its value typed), refused while the value is empty, then the query run.
+    <Fact>
+    Public Sub EasyBuilderRunsTheChosenFieldsWithAWhereClauseTypedInItsOwnDialog()
+        Query("UPDATE Admin SET DeptID = 'Sales' WHERE AssetID = 'WORKGROUP\PC02'")
+        Dim status As String = Nothing, okWhileEmpty As Boolean = True, stillOpen As Boolean
+        m_Answers.Handle(Of AuditConsole.frmSelectTableField)(
+            Sub(picker)
+                PickNode(picker.UltraTree1, "Admin.[DeptID].")
+                picker.btnOK.PerformClick()
+            End Sub)
+        m_Answers.Handle(Of AuditConsole.frmEasyBuilderWhere)(
+            Sub(where)
+                ' Add opens the field picker for the new clause; the operator is chosen, the value typed and rubbed out.
+                where.btnAdd.PerformClick()
+                Dim clause = where.UltraGrid1.Rows(0)
+                clause.Cells(1).Value = "="
+                TypeInto(where.UltraGrid1, clause.Cells(2), "x")
+                Controls(where.UltraGrid1).OfType(Of TextBox)().First(Function(t) t.Visible).Text = ""
+                status = Controls(where).OfType(Of Infragistics.Win.UltraWinStatusBar.UltraStatusBar)().First().Text
+                okWhileEmpty = where.btnOK.Enabled
+                where.btnOK.PerformClick()
+                stillOpen = where.Visible
+                TypeInto(where.UltraGrid1, clause.Cells(2), "Sales")
+                where.btnOK.PerformClick()
+            End Sub)
+        m_Answers.Handle(Of AuditConsole.frmEasyBuilder)(
+            Sub(builder)
+                ' The builder shows while its load still waits for the schema loader; its status text is set once
+                ' the loader is done, and till then it is handed over again later.
+                If builder.StatusBar1.Text = "" Then
+                    m_Answers.Again(builder)
+                    Return
+                End If
+                PickNode(builder.UltraTree1, "Admin.[AssetID].")
+                builder.btnAdd.PerformClick()
+                builder.btnWhereClause.PerformClick()
+                builder.btnRunQuery.PerformClick()
+            End Sub)
+
+        ' A dialog that waits for input it never gets is closed, so the test fails instead of hanging.
+        Using guard As New Threading.Timer(Sub() m_Answers.CloseAll(), Nothing, 60000, Timeout.Infinite)
+            Click("ID_EasyBuilder")
+        End Using
+
+        Assert.Empty(m_Answers.Messages)
+        Assert.Equal("Value not set", status)
+        Assert.False(okWhileEmpty)
+        Assert.True(stillOpen)
+        Assert.Contains("WORKGROUP\PC02|", GridText())
+        Assert.DoesNotContain("WORKGROUP\PC01", GridText())
+    End Sub
+
     <Fact>
     Public Sub SqlBuilderRunsTheEditedQueryAndReQueryRunsItAgain()
         m_Answers.Handle(Of AuditConsole.frmSQLBuilder)(
@@ -188,9 +241,9 @@ Public Class ReportTests
 
         m_Answers.Handle(Of AuditConsole.frmTableFieldMapper)(
             Sub(mapper)
-                ' The dialog reads the current labels while it loads.
-                Dim until As Date = Date.Now.AddSeconds(10)
-                While mapper.UltraGrid1.Rows.Count = 0 AndAlso Date.Now < until
+                ' The dialog reads the current labels once its schema tree is loaded.
+                Dim until As Date = Date.Now.AddSeconds(40)
+                While Not mapper.UltraGrid1.Rows.Any(Function(r) r.Cells(0).Text.Contains("PrimaryLogin")) AndAlso Date.Now < until
                     MainWindowTests.Pump(100)
                 End While
                 Dim row = mapper.UltraGrid1.Rows.First(Function(r) r.Cells(0).Text.Contains("PrimaryLogin"))
@@ -403,6 +456,31 @@ Public Class ReportTests
         MainWindowTests.Pump(500)
     End Sub
 
+    ''' <summary>Clicks the node of the dialog's field tree whose tag starts so, which makes it the active, selected node.</summary>
+    Private Shared Sub PickNode(ByVal tree As UltraTree, ByVal tagStart As String)
+        ' The builder's tree is filled by its schema loader, which may still be at work when the builder shows.
+        Dim node As UltraTreeNode = Nothing
+        WaitFor(Function()
+                    node = FindIn(tree.Nodes, Function(n) Tag(n).StartsWith(tagStart))
+                    Return node IsNot Nothing
+                End Function)
+        tree.ActiveNode = node
+        node.Selected = True
+    End Sub
+
+    ''' <summary>Types into a grid cell as a user does: the cell entered, then one key at a time into its editor.</summary>
+    Private Shared Sub TypeInto(ByVal grid As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal cell As Infragistics.Win.UltraWinGrid.UltraGridCell, ByVal text As String)
+        grid.ActiveCell = cell
+        grid.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.EnterEditMode)
+        For Each key As Char In text
+            ' An edit that ended after a key loses the keys after it, as the user's typing would be lost.
+            Dim editor As TextBox = Controls(grid).OfType(Of TextBox)().FirstOrDefault(Function(t) t.Visible)
+            If editor Is Nothing Then Return
+            editor.SelectedText = key
+            MainWindowTests.Pump(50)
+        Next
+    End Sub
+
     Private Sub Search(ByVal text As String)
         CType(m_Main.UltraToolbarsManager1.Tools("ID_SearchCriteria"), TextBoxTool).Text = text
         Click("ID_Search")
@@ -536,6 +614,24 @@ Friend Class ReportDialogs
             Next
             Thread.Sleep(100)
         End While
+    End Sub
+
+    ''' <summary>Hands this dialog to its handler again when it is next the newest.</summary>
+    Public Sub Again(ByVal dialog As Form)
+        SyncLock m_Seen
+            m_Seen.Remove(dialog)
+        End SyncLock
+    End Sub
+
+    ''' <summary>Closes every open dialog, newest first, and says so in Messages: a guard against a dialog that waits for ever.</summary>
+    Public Sub CloseAll()
+        Dim open As Form() = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal).Reverse().ToArray()
+        SyncLock Messages
+            If open.Length > 0 Then Messages.Add("timed out: " & String.Join(", ", open.Select(Function(f) f.GetType().Name)))
+        End SyncLock
+        For Each f As Form In open
+            f.BeginInvoke(New Action(Sub() f.DialogResult = DialogResult.Cancel))
+        Next
     End Sub
 
     Private Shared Function LabelTexts(ByVal parent As Control) As List(Of String)

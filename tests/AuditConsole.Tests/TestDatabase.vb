@@ -30,6 +30,8 @@ Public Module TestDatabase
         create.Connection = connection
         Assert.Equal(DialogResult.OK, create.ShowDialog())
         AuditConsole.UserSettings.DataBaseConnection = connection
+        ' The asset count of the licence check is the new database's: none yet.
+        AuditConsole.Utils.CurrentAssetTotal = 0
         Return connection
     End Function
 End Module
