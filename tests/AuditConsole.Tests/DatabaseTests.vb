@@ -390,14 +390,26 @@ Public Class DatabaseTests
 
     ''' <summary>Answers the first form of type T opened during the action on its own thread, as a user filling it in.</summary>
     Private Shared Sub Answer(Of T As Form)(ByVal action As Action, ByVal respond As Action(Of T))
+        ' 0 waiting, 1 sent, 2 answered. The answer goes once the dialog takes input (its modal loop
+        ' has begun, as a user's click would); a dialog still up and enabled seconds later, its click
+        ' lost, is answered again.
         Dim answered As Integer = 0
+        Dim sentAt As Date = Date.MinValue
         Dim running As Boolean = True
         Dim watcher As New Thread(Sub()
-                                      While running AndAlso answered = 0
+                                      While running
                                           For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                              If TypeOf f Is T AndAlso f.Visible Then
+                                              If TypeOf f Is T AndAlso f.Visible AndAlso f.Enabled AndAlso (answered = 0 OrElse (answered = 2 AndAlso Date.Now > sentAt.AddSeconds(5))) Then
                                                   answered = 1
-                                                  f.BeginInvoke(Sub() respond(DirectCast(f, T)))
+                                                  f.BeginInvoke(Sub()
+                                                                    If f.Visible AndAlso f.Enabled Then
+                                                                        answered = 2
+                                                                        sentAt = Date.Now
+                                                                        respond(DirectCast(f, T))
+                                                                    Else
+                                                                        answered = 0
+                                                                    End If
+                                                                End Sub)
                                                   Exit For
                                               End If
                                           Next
@@ -412,7 +424,7 @@ Public Class DatabaseTests
             running = False
             watcher.Join()
         End Try
-        Assert.Equal(1, answered)
+        Assert.Equal(2, answered)
     End Sub
 
     ''' <summary>Runs JetUtils from the console's folder as the README says, and returns its exit code.</summary>
