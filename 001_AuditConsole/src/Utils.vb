@@ -492,8 +492,9 @@ Module Utils
 					' The worker reads m_JetDatabaseToCompact and m_frmCompactingProgress, so both
 					' must be set before it uses them. It closes the progress dialog when it
 					' finishes.
-					CompactThread.Start()
 					m_frmCompactingProgress = New frmCompactingJetDB
+					' Started once the dialog shows, as the worker updates and closes it through its window.
+					AddHandler m_frmCompactingProgress.Shown, Sub() CompactThread.Start()
 					' Modal, so the loop waits here until the worker thread closes the dialog, and
 					' then reopens the main form.
 					m_frmCompactingProgress.ShowDialog()

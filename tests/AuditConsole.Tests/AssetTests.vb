@@ -109,7 +109,7 @@ Public Class AssetTests
     <Fact>
     Public Sub DeleteAllAssetsEmptiesTheAssetTable()
         WithMainWindow(Sub(main, db)
-                           Respond(Sub() Cmds(main, "ID_DeleteAllAssets"), DialogResult.Yes)
+                           Respond(Sub() Invoke(main, "Cmds", "ID_DeleteAllAssets"), DialogResult.Yes)
                            PumpUntil(Function() db.ExecuteScalar("SELECT COUNT(*) FROM Asset").ToString() = "0", 10000)
 
                            Assert.Equal("0", db.ExecuteScalar("SELECT COUNT(*) FROM Asset").ToString())
@@ -131,7 +131,7 @@ Public Class AssetTests
                            Invoke(main, "UltraTree1_AfterLabelEdit", main.UltraTree1, Nothing)
                            Assert.Equal("Servers", db.ExecuteScalar("SELECT Title FROM UserGroups WHERE GroupID = " & second).ToString())
 
-                           Respond(Sub() Cmds(main, "ID_DeleteGroup"))
+                           Cmds(main, "ID_DeleteGroup")
                            Assert.Equal("0", db.ExecuteScalar("SELECT COUNT(*) FROM UserGroups WHERE GroupID = " & second).ToString())
                            Assert.Equal(1, myGroups.Nodes.Count)
                            Assert.Equal("New group", myGroups.Nodes(0).Text)

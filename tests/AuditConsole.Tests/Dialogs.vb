@@ -1,6 +1,8 @@
 Imports System.Threading
 Imports System.Windows.Forms
 
+<Assembly: DialogWatchdog>
+
 ' Answers the modal dialogs the console shows during a test, the way a user would close them.
 Public Module Dialogs
     ''' <summary>Closes every form of type T that opens within the given time, and returns how many it closed.</summary>
@@ -30,3 +32,32 @@ Public Module Dialogs
         Return closed
     End Function
 End Module
+
+''' <summary>
+''' Ends a test that waits on a dialog no one answers: once a test has run four minutes, each modal
+''' dialog still open is cancelled (every half minute), so that the test fails instead of hanging the run.
+''' </summary>
+Public NotInheritable Class DialogWatchdogAttribute
+    Inherits Xunit.Sdk.BeforeAfterTestAttribute
+
+    Private m_Timer As Threading.Timer
+
+    Public Overrides Sub Before(ByVal methodUnderTest As Reflection.MethodInfo)
+        m_Timer = New Threading.Timer(Sub() CancelOpenDialogs(methodUnderTest.Name), Nothing, TimeSpan.FromMinutes(4), TimeSpan.FromSeconds(30))
+    End Sub
+
+    Public Overrides Sub After(ByVal methodUnderTest As Reflection.MethodInfo)
+        m_Timer.Dispose()
+    End Sub
+
+    Private Shared Sub CancelOpenDialogs(ByVal test As String)
+        Try
+            For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.Visible AndAlso o.Modal).Reverse().ToArray()
+                Console.WriteLine("{0}: {1} still open after four minutes, cancelled", test, f.GetType().Name)
+                f.BeginInvoke(New Action(Sub() f.DialogResult = DialogResult.Cancel))
+            Next
+        Catch ex As InvalidOperationException
+            ' The open forms changed while they were read: tried again at the next tick.
+        End Try
+    End Sub
+End Class

@@ -154,7 +154,9 @@ Public Class ReportTests
                 shown.PressOK()
             End Sub)
 
-        Assert.Equal(DialogResult.OK, where.ShowDialog())
+        Dim result As DialogResult
+        Guarded(Sub() result = where.ShowDialog())
+        Assert.Equal(DialogResult.OK, result)
         Assert.Empty(m_Answers.Messages)
         Assert.Equal("Value not set", status)
         Assert.True(stillOpen)
@@ -200,10 +202,7 @@ Public Class ReportTests
                 builder.btnRunQuery.PerformClick()
             End Sub)
 
-        ' A dialog that waits for input it never gets is closed, so the test fails instead of hanging.
-        Using guard As New Threading.Timer(Sub() m_Answers.CloseAll(), Nothing, 60000, Timeout.Infinite)
-            Click("ID_EasyBuilder")
-        End Using
+        Guarded(Sub() Click("ID_EasyBuilder"))
 
         Assert.Empty(m_Answers.Messages)
         Assert.Equal("Value not set", status)
@@ -454,6 +453,13 @@ Public Class ReportTests
         row.Cells(1).Value = value
         row.Update()
         MainWindowTests.Pump(500)
+    End Sub
+
+    ''' <summary>Runs the action; a dialog that waits for input it never gets is closed after a minute, so the test fails instead of hanging.</summary>
+    Private Sub Guarded(ByVal action As Action)
+        Using guard As New Threading.Timer(Sub() m_Answers.CloseAll(), Nothing, 60000, Timeout.Infinite)
+            action()
+        End Using
     End Sub
 
     ''' <summary>Clicks the node of the dialog's field tree whose tag starts so, which makes it the active, selected node.</summary>
