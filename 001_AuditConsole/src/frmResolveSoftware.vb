@@ -294,40 +294,28 @@ Public Class frmResolveSoftware
 
     ' The worker thread's control updates, each made on the thread that owns the dialog while it has
     ' a window (Mono keeps InvokeRequired True after the closed dialog's window is gone)
-    Private Delegate Sub SetStatusInvoke(ByVal Panel As StatusBarPanel, ByVal Text As String)
-    Private Delegate Sub SetCountInvoke(ByVal Box As Infragistics.Win.UltraWinEditors.UltraTextEditor, ByVal Value As Object)
-    Private Delegate Sub SetProgressInvoke(ByVal Value As Integer)
+    Private Sub OnDialogThread(ByVal Update As MethodInvoker)
+        If Me.IsHandleCreated AndAlso Me.InvokeRequired Then
+            Me.BeginInvoke(Update)
+        Else
+            Update()
+        End If
+    End Sub
 
     Private Sub SetStatus(ByVal Panel As StatusBarPanel, ByVal Text As String)
-        If Me.IsHandleCreated AndAlso Me.InvokeRequired Then
-            Me.BeginInvoke(New SetStatusInvoke(AddressOf SetStatus), New Object() {Panel, Text})
-        Else
-            Panel.Text = Text
-        End If
+        OnDialogThread(Sub() Panel.Text = Text)
     End Sub
 
     Private Sub SetCount(ByVal Box As Infragistics.Win.UltraWinEditors.UltraTextEditor, ByVal Value As Object)
-        If Me.IsHandleCreated AndAlso Me.InvokeRequired Then
-            Me.BeginInvoke(New SetCountInvoke(AddressOf SetCount), New Object() {Box, Value})
-        Else
-            Box.Value = Value
-        End If
+        OnDialogThread(Sub() Box.Value = Value)
     End Sub
 
     Private Sub SetProgress(ByVal Value As Integer)
-        If Me.IsHandleCreated AndAlso Me.InvokeRequired Then
-            Me.BeginInvoke(New SetProgressInvoke(AddressOf SetProgress), New Object() {Value})
-        Else
-            UltraProgressBar1.Value = Value
-        End If
+        OnDialogThread(Sub() UltraProgressBar1.Value = Value)
     End Sub
 
     Private Sub SetProgressMaximum(ByVal Maximum As Integer)
-        If Me.IsHandleCreated AndAlso Me.InvokeRequired Then
-            Me.BeginInvoke(New SetProgressInvoke(AddressOf SetProgressMaximum), New Object() {Maximum})
-        Else
-            UltraProgressBar1.Maximum = Maximum
-        End If
+        OnDialogThread(Sub() UltraProgressBar1.Maximum = Maximum)
     End Sub
 
     Private Function AddDocHeader(ByRef doc As XmlDocument) As XmlNode

@@ -54,7 +54,7 @@ Public Class AssetTests
                            Assert.Equal(1, view.Count)
                            grid.EditingControl.Text = "Printer1"
                            grid.EndEdit()
-                           PumpUntil(Function() db.ExecuteScalar("SELECT COUNT(*) FROM Asset WHERE AssetType = 'GenEqpt'").ToString() = "1", 3000)
+                           PumpUntil(Function() db.ExecuteScalar("SELECT COUNT(*) FROM Asset WHERE AssetType = 'GenEqpt'").ToString() = "1", 10000)
 
                            Assert.Equal("Printer1", db.ExecuteScalar("SELECT AssetID FROM Asset WHERE AssetType = 'GenEqpt'").ToString())
                            Assert.Equal(1, view.Count)

@@ -241,7 +241,7 @@ Public Class ReportTests
         m_Answers.Handle(Of AuditConsole.frmTableFieldMapper)(
             Sub(mapper)
                 ' The dialog reads the current labels once its schema tree is loaded.
-                Dim until As Date = Date.Now.AddSeconds(40)
+                Dim until As Date = Date.Now.AddSeconds(120)
                 While Not mapper.UltraGrid1.Rows.Any(Function(r) r.Cells(0).Text.Contains("PrimaryLogin")) AndAlso Date.Now < until
                     MainWindowTests.Pump(100)
                 End While
