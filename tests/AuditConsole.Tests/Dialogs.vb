@@ -31,6 +31,15 @@ Public Module Dialogs
         End Try
         Return closed
     End Function
+
+    ''' <summary>Cancels every open modal dialog, newest first, and returns their type names.</summary>
+    Public Function CancelOpenDialogs() As String()
+        Dim open As Form() = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal).Reverse().ToArray()
+        For Each f As Form In open
+            f.BeginInvoke(New Action(Sub() f.DialogResult = DialogResult.Cancel))
+        Next
+        Return open.Select(Function(f) f.GetType().Name).ToArray()
+    End Function
 End Module
 
 ''' <summary>
@@ -43,18 +52,17 @@ Public NotInheritable Class DialogWatchdogAttribute
     Private m_Timer As Threading.Timer
 
     Public Overrides Sub Before(ByVal methodUnderTest As Reflection.MethodInfo)
-        m_Timer = New Threading.Timer(Sub() CancelOpenDialogs(methodUnderTest.Name), Nothing, TimeSpan.FromMinutes(4), TimeSpan.FromSeconds(30))
+        m_Timer = New Threading.Timer(Sub() CancelFor(methodUnderTest.Name), Nothing, TimeSpan.FromMinutes(4), TimeSpan.FromSeconds(30))
     End Sub
 
     Public Overrides Sub After(ByVal methodUnderTest As Reflection.MethodInfo)
         m_Timer.Dispose()
     End Sub
 
-    Private Shared Sub CancelOpenDialogs(ByVal test As String)
+    Private Shared Sub CancelFor(ByVal test As String)
         Try
-            For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(o) o.Visible AndAlso o.Modal).Reverse().ToArray()
-                Console.WriteLine("{0}: {1} still open after four minutes, cancelled", test, f.GetType().Name)
-                f.BeginInvoke(New Action(Sub() f.DialogResult = DialogResult.Cancel))
+            For Each name As String In Dialogs.CancelOpenDialogs()
+                Console.WriteLine("{0}: {1} still open after four minutes, cancelled", test, name)
             Next
         Catch ex As InvalidOperationException
             ' The open forms changed while they were read: tried again at the next tick.

@@ -631,13 +631,10 @@ Friend Class ReportDialogs
 
     ''' <summary>Closes every open dialog, newest first, and says so in Messages: a guard against a dialog that waits for ever.</summary>
     Public Sub CloseAll()
-        Dim open As Form() = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal).Reverse().ToArray()
+        Dim open As String() = Dialogs.CancelOpenDialogs()
         SyncLock Messages
-            If open.Length > 0 Then Messages.Add("timed out: " & String.Join(", ", open.Select(Function(f) f.GetType().Name)))
+            If open.Length > 0 Then Messages.Add("timed out: " & String.Join(", ", open))
         End SyncLock
-        For Each f As Form In open
-            f.BeginInvoke(New Action(Sub() f.DialogResult = DialogResult.Cancel))
-        Next
     End Sub
 
     Private Shared Function LabelTexts(ByVal parent As Control) As List(Of String)
