@@ -1,5 +1,5 @@
 ' Stand-in for System.Data.OleDb.OleDbDataAdapter: Fill adds the rows of its SELECT to a DataTable,
-' adding the columns it lacks with the types the Jet provider would report.
+' adding the columns it lacks with the types the Jet provider would report, and leaves them Unchanged.
 Imports System.Collections.Generic
 
 Namespace Global.System.Data.OleDb
@@ -67,6 +67,7 @@ Namespace Global.System.Data.OleDb
                         newRow(columns(i)) = JetSql.ConvertValue(row(i), columns(i).DataType)
                     Next
                     dataTable.Rows.Add(newRow)
+                    newRow.AcceptChanges()
                 Next
                 dataTable.EndLoadData()
                 Return rows.Count

@@ -12,9 +12,10 @@ Public Class DictionaryTests
         "<SoftwareAudit>" & cWord & "<Win32_RegisteredPackage><RegisteredName>Word</RegisteredName><Version>11</Version><Creator>Microsoft</Creator></Win32_RegisteredPackage></SoftwareAudit></AuditMachine>" &
         "<AuditMachine><HardwareAudit><Admin><AssetID>PC02</AssetID><AssetType>Win32</AssetType></Admin></HardwareAudit>" &
         "<SoftwareAudit>" & cWord &
-        "<Win32FilesFound><Win32FilesFoundFileName>NOTEPAD.EXE</Win32FilesFoundFileName><Win32FilesFoundSize>69120</Win32FilesFoundSize><Win32FilesFoundMagic>8802</Win32FilesFoundMagic><Win32FilesFoundFilePath>C:\WINDOWS\NOTEPAD.EXE</Win32FilesFoundFilePath></Win32FilesFound>" &
-        "</SoftwareAudit></AuditMachine>" &
+        cNotepad & "</SoftwareAudit></AuditMachine>" &
         "</galnoFen>"
+    Private Const cNotepad As String =
+        "<Win32FilesFound><Win32FilesFoundFileName>NOTEPAD.EXE</Win32FilesFoundFileName><Win32FilesFoundSize>69120</Win32FilesFoundSize><Win32FilesFoundMagic>8802</Win32FilesFoundMagic><Win32FilesFoundFilePath>C:\WINDOWS\NOTEPAD.EXE</Win32FilesFoundFilePath></Win32FilesFound>"
     Private Const cWord As String =
         "<Win32FilesFound><Win32FilesFoundFileName>WINWORD.EXE</Win32FilesFoundFileName><Win32FilesFoundSize>12047064</Win32FilesFoundSize><Win32FilesFoundMagic>1179927</Win32FilesFoundMagic><Win32FilesFoundFilePath>C:\Office\WINWORD.EXE</Win32FilesFoundFilePath></Win32FilesFound>"
 
@@ -34,6 +35,21 @@ Public Class DictionaryTests
         Assert.Equal("2", db.ExecuteScalar("SELECT COUNT(*) FROM SWLicenceCounts WHERE SWLicPackage = 'Microsoft Office Word'"))
         Assert.Equal("2", db.ExecuteScalar("SELECT COUNT(*) FROM Win32FilesFound WHERE Win32FilesFoundPAID > 0 AND Win32FilesFoundIdentifying = 1"))
         Assert.Equal("0", db.ExecuteScalar("SELECT Win32FilesFoundPAID FROM Win32FilesFound WHERE Win32FilesFoundFileName = 'NOTEPAD.EXE'"))
+
+        ' Notepad and Calculator resolved, then PC02 audited again with CALC.EXE beside its two known files:
+        ' the refresh after that records the one package added and nothing else.
+        LoadResolveFile(db, cWordResolved.Replace("</MatchedSoftware>", "").Replace("Office Word", "Notepad").Replace("WINWORD", "NOTEPAD").Replace("12047064", "69120").Replace("1179927", "8802") &
+                        cWordResolved.Replace("<MatchedSoftware>", "").Replace("Office Word", "Calculator").Replace("WINWORD", "CALC"))
+        Assert.Equal(DialogResult.OK, Refresh(db))
+        Dim doc As New XmlDocument
+        doc.LoadXml("<galnoFen><AuditMachine><HardwareAudit><Admin><AssetID>PC02</AssetID><AssetType>Win32</AssetType></Admin></HardwareAudit>" &
+                    "<SoftwareAudit>" & cWord & cNotepad & cWord.Replace("WINWORD", "CALC") & "</SoftwareAudit></AuditMachine></galnoFen>")
+        Dim loader As New AuditConsole.LoadAsset(Nothing, doc, db, IntPtr.Zero)
+        loader.LoadFromXMLDoc()
+        Assert.Equal(DialogResult.OK, Refresh(db))
+        Dim changes As New DataTable
+        db.FillDataTable("SELECT Description, ColumnName FROM Changes WHERE TableName = 'Software'", changes)
+        Assert.Equal("Software added Microsoft Calculator", String.Join(", ", changes.Rows.Cast(Of DataRow)().Select(Function(r) r(0) & " " & r(1))))
     End Sub
 
     <Fact>
