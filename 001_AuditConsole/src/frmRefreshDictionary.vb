@@ -70,8 +70,8 @@ Partial Public Class frmRefreshDictionary
     End Sub
 
     ''' <summary>
-    ''' Starts the refresh of db on a worker thread; it ends in ThreadComplete. Returns False when no
-    ''' database is open.
+    ''' Starts the refresh of db on a worker thread once the dialog shows; it ends in ThreadComplete.
+    ''' Returns False when no database is open.
     ''' </summary>
     Private Function DoRefresh() As Boolean
         Trace.WriteLine(cMyClass & "DoRefresh")
@@ -79,7 +79,9 @@ Partial Public Class frmRefreshDictionary
         m_RefreshDictionary = New RefreshDictionary(AddressOf ThreadComplete, db)
         m_RefreshThread = New Threading.Thread(AddressOf m_RefreshDictionary.Start)
         m_RefreshThread.Name = "Refresh Dictionary"
-        m_RefreshThread.Start()
+        ' Started once the dialog shows: under Mono, Load runs while the dialog's window is still being
+        ' made, when InvokeRequired does not yet tell the worker's thread from the dialog's.
+        AddHandler Shown, Sub() m_RefreshThread.Start()
         Return True
     End Function
 
