@@ -608,7 +608,10 @@ Namespace Global.Infragistics.Win.UltraWinEditors
             AddHandler m_Spin.Spin, AddressOf OnSpin
             AddHandler m_Box.TextChanged, Sub(s, e) OnTextChanged(e)
             AddHandler m_Box.GotFocus, Sub(s, e) OnGotFocus(e)
-            AddHandler m_Box.LostFocus, Sub(s, e) OnLostFocus(e)
+            AddHandler m_Box.LostFocus, Sub(s, e)
+                                            If Value IsNot Nothing Then m_Box.Text = CStr(Value)
+                                            OnLostFocus(e)
+                                        End Sub
             AddHandler m_Box.KeyDown, Sub(s, e) OnKeyDown(e)
             AddHandler m_Box.KeyUp, Sub(s, e) OnKeyUp(e)
             AddHandler m_Box.KeyPress, AddressOf BoxKeyPress
@@ -643,12 +646,15 @@ Namespace Global.Infragistics.Win.UltraWinEditors
         Public Property [MinValue] As Object
         Public Property [PromptChar] As Char
 
-        ' The number shown (an Integer), or Nothing when the box is empty.
+        ' The number shown (an Integer) kept within MinValue and MaxValue, or Nothing when the box is
+        ' empty; leaving the box shows that value.
         Public Property [Value] As Object
             Get
                 Dim n As Integer
-                If Integer.TryParse(m_Box.Text.Trim(), n) Then Return n
-                Return Nothing
+                If Not Integer.TryParse(m_Box.Text.Trim(), n) Then Return Nothing
+                If MaxValue IsNot Nothing Then n = Math.Min(n, Convert.ToInt32(MaxValue))
+                If MinValue IsNot Nothing Then n = Math.Max(n, Convert.ToInt32(MinValue))
+                Return n
             End Get
             Set(ByVal value As Object)
                 m_Box.Text = If(value Is Nothing OrElse TypeOf value Is DBNull, "", Convert.ToString(value))

@@ -120,18 +120,24 @@ Public Class AuditTests
         ranges.Columns.Add("StartAddr")
         ranges.Columns.Add("EndAddr")
         ranges.Rows.Add("127.0.0.1", "127.0.0.3")
+        Dim messages As New List(Of String)
         Dim form As New AuditConsole.frmIPAddressToScan
         form.dtNetworkScanList = ranges
-        form.Show()
-        SetAddress(form, "txtStart", 127, 0, 1, 1)
-        SetAddress(form, "txtEnd", 127, 0, 1, 4)
-        Find(form, "btnAdd").PerformClick()
-        Find(form, "UltraGrid1").Rows(0).Selected = True
-        Find(form, "btnRemove").PerformClick()
-        Find(form, "btnOK").PerformClick()
-        form.Close()
+        Respond(Sub()
+                    form.Show()
+                    SetAddress(form, "txtStart", 127, 0, 1, 1)
+                    SetAddress(form, "txtEnd", 127, 0, 1, 4)
+                    ' 579 typed into the last octet: the editor keeps it at 255.
+                    Find(form, "txtEnd4").Controls(0).Text = "579"
+                    Find(form, "btnAdd").PerformClick()
+                    Find(form, "UltraGrid1").Rows(0).Selected = True
+                    Find(form, "btnRemove").PerformClick()
+                    Find(form, "btnOK").PerformClick()
+                    form.Close()
+                End Sub, Nothing, messages)
 
-        Assert.Equal(New String() {"127.0.1.1-127.0.1.4"}, ranges.Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString & "-" & r(1).ToString).ToArray())
+        Assert.Empty(messages)
+        Assert.Equal(New String() {"127.0.1.1-127.0.1.255"}, ranges.Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString & "-" & r(1).ToString).ToArray())
     End Sub
 
     <Fact>
