@@ -927,8 +927,10 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             End Try
         End Sub
 
+        ' Mono raises the click before MouseUp: a click whose activation was cancelled stops here too,
+        ' or its check box would toggle after the program's handler did.
         Protected Overrides Sub OnMouseClick(ByVal e As MouseEventArgs)
-            If e.Button <> MouseButtons.Left Then Return
+            If m_skipUp OrElse e.Button <> MouseButtons.Left Then Return
             m_inMouse = True
             Try
                 MyBase.OnMouseClick(e)

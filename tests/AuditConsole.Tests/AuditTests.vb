@@ -64,7 +64,9 @@ Public Class AuditTests
         Dim form As New AuditConsole.frmAuditAssets
         form.UpdateNetworkResource = found
         form.Show()
-        Find(form, "btnAll").PerformClick()
+        ' The user ticks each row's Audit? box.
+        Answers.ClickCell(Find(form, "UltraGrid1"), 0, 0)
+        Answers.ClickCell(Find(form, "UltraGrid1"), 1, 0)
         Find(form, "btnStart").PerformClick()
         PumpUntil(Function() form.lblStatus.Text = "Complete", 60000)
         Dim status As String() = CType(Find(form, "UltraGrid1").DataSource, DataSet).Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Status"))).ToArray()

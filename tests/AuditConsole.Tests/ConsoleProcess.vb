@@ -38,7 +38,7 @@ Public Module ConsoleProcess
         Next
     End Sub
 
-    Private Function XDoTool(ByVal arguments As String) As String
+    Public Function XDoTool(ByVal arguments As String) As String
         Dim info As New ProcessStartInfo("timeout", "30 xdotool " & arguments)
         info.UseShellExecute = False
         info.RedirectStandardOutput = True

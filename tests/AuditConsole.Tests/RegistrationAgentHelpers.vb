@@ -214,6 +214,19 @@ Public Module Answers
         view.EditingControl.Text = text
     End Sub
 
+    ''' <summary>A click on a cell of a grid, as the user clicks it (xdotool), run until the grid has taken the click.</summary>
+    Public Sub ClickCell(ByVal grid As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal row As Integer, ByVal column As Integer)
+        Dim view As DataGridView = Descendants(grid).OfType(Of DataGridView)().First()
+        Dim cell As Drawing.Rectangle = view.GetCellDisplayRectangle(column, row, False)
+        Dim at As Drawing.Point = view.PointToScreen(New Drawing.Point(cell.X + cell.Width \ 2, cell.Y + cell.Height \ 2))
+        Dim up As Boolean = False
+        Dim handler As MouseEventHandler = Sub(s, e) up = True
+        AddHandler grid.MouseUp, handler
+        ConsoleProcess.XDoTool("mousemove " & at.X & " " & at.Y & " click 1")
+        PumpUntil(Function() up, 10000)
+        RemoveHandler grid.MouseUp, handler
+    End Sub
+
     Public Function Descendants(ByVal parent As Control) As List(Of Control)
         Dim all As New List(Of Control)
         For Each child As Control In parent.Controls
