@@ -523,8 +523,8 @@ Namespace Global.Infragistics.Win.UltraWinGrid
         Friend Sub SetRowSelected(ByVal row As UltraGridRow, ByVal value As Boolean)
             Dim lst As New List(Of UltraGridRow)(SelectedList)
             If value Then
+                ' MaxSelectedRows limits the user's selection only: code adds the row to the others.
                 If lst.Contains(row) Then Return
-                If MaxSelectedRows(row.Band) = 1 Then lst.Clear()
                 lst.Add(row)
             Else
                 If Not lst.Remove(row) Then Return

@@ -17,6 +17,7 @@ Public Class AgentTests
         UserSettings.Agent_SaveFolder = ""
         Dim folder As String = Nothing
         Dim fields As String() = Nothing
+        Dim secondPage As String() = Nothing
         Dim wizard As New frmAgentBuilderWizard
         wizard.db = built.Db
         Answers.Answer(Sub() wizard.ShowDialog(),
@@ -26,12 +27,16 @@ Public Class AgentTests
                                                                   folder = w.txtAgentFolder.Text
                                                                   w.UltraTabControl1.Tabs(2).Selected = True
                                                                   fields = Labels(w.grdSelectedFields)
+                                                                  ' A click on the second page's name (column 1) shows that page's fields.
+                                                                  Answers.ClickCell(w.grdPages, 1, 1)
+                                                                  secondPage = Labels(w.grdSelectedFields)
                                                                   w.btnCancel.PerformClick()
                                                               End Sub))
         built.Db.Shutdown()
 
         Assert.Equal(built.Folder, folder)
         Assert.Equal({"Building", "Department"}, fields)
+        Assert.Contains("UDField01", secondPage)
     End Sub
 
     <Fact>
