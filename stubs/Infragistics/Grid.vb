@@ -523,8 +523,8 @@ Namespace Global.Infragistics.Win.UltraWinGrid
         Friend Sub SetRowSelected(ByVal row As UltraGridRow, ByVal value As Boolean)
             Dim lst As New List(Of UltraGridRow)(SelectedList)
             If value Then
+                ' MaxSelectedRows limits the user's selection only: code adds the row to the others.
                 If lst.Contains(row) Then Return
-                If MaxSelectedRows(row.Band) = 1 Then lst.Clear()
                 lst.Add(row)
             Else
                 If Not lst.Remove(row) Then Return
@@ -927,8 +927,10 @@ Namespace Global.Infragistics.Win.UltraWinGrid
             End Try
         End Sub
 
+        ' Mono raises the click before MouseUp: a click whose activation was cancelled stops here too,
+        ' or its check box would toggle after the program's handler did.
         Protected Overrides Sub OnMouseClick(ByVal e As MouseEventArgs)
-            If e.Button <> MouseButtons.Left Then Return
+            If m_skipUp OrElse e.Button <> MouseButtons.Left Then Return
             m_inMouse = True
             Try
                 MyBase.OnMouseClick(e)
