@@ -275,6 +275,9 @@ Partial Public Class frmMain
                 rNodeLinux.Text &= " ( " & SelectedRows.Length & " )"
             End If
 
+            ' refresh dictionary
+            RefreshDictionary()
+
             ' An asset key goes through GoToAssetNode and falls back to the Computer records node
             ' if that fails; otherwise the stored node, or failing that the same fallback node, is
             ' activated.
@@ -294,9 +297,6 @@ Partial Public Class frmMain
                 UltraTree1.ActiveNode.Selected = True
                 UltraTree1.ActiveNode.BringIntoView()
             End If
-
-            ' refresh dictionary
-            RefreshDictionary()
 
             ' License and operating system summaries are rebuilt on every refresh, unlike the
             ' query folders below.

@@ -209,6 +209,13 @@ Public Class DictionaryTests
         LoadResolveFile(db, cWordResolved)
         Refresh(db)
         WithMainWindow(Sub(main)
+                           ' A tree refresh that lands on Software dictionary records, as after a web resolve, counts the branches it rebuilt.
+                           GetType(AuditConsole.frmMain).GetField("m_NodeToSelectOnTreeRefresh", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(main, main.UltraTree1.GetNodeByKey("3"))
+                           Cmds(main, "ID_TreeRefresh")
+                           Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() MainWindowTests.Pump(4000))
+                           Dim totals = CType(GetType(AuditConsole.frmMain).GetField("m_CurrentDS", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(main), DataSet).Tables(0)
+                           Assert.Equal({1, 1}, totals.Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("Total"))).ToArray())
+
                            ' Software dictionary records > Software - file match.
                            Dim report = [Select](main, main.UltraTree1.GetNodeByKey("FileMatch"))
                            Assert.Equal("Microsoft Office Word", report.Rows(0)("Package Name"))
