@@ -62,9 +62,7 @@ Public Class frmUpgradeDatabaseAdvisor
                         'Compare
                         If strVers <> "7.1.0" Then
                             'If different , then add to labels
-                            lblCurrentVersion.Text = lblCurrentVersion.Text.Replace("x.x.x", strVers)
-                            ' Replace only finds the "x.x.x" placeholder on the first successful
-                            ' read, so later reads leave the labels unchanged.
+                            lblCurrentVersion.Text = "Current Version: " & strVers
                             lblLatestVersion.Text = lblLatestVersion.Text.Replace("x.x.x", "7.1.0")
                             'and flag for upgrade
                             m_UpdateRequired = True
@@ -110,7 +108,7 @@ Public Class frmUpgradeDatabaseAdvisor
                     strVers = CStr(rLoc(0)) & "." & CStr(rLoc(1)) & "." & CStr(rLoc(2))
 
                     'Add to labels
-                    lblCurrentVersion.Text = lblCurrentVersion.Text.Replace("x.x.x", strVers)
+                    lblCurrentVersion.Text = "Current Version: " & strVers
                     lblLatestVersion.Text = lblLatestVersion.Text.Replace("x.x.x", "7.1.0")
                 End If
 
