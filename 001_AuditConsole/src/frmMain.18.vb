@@ -593,7 +593,7 @@ Partial Public Class frmMain
             ' With autoConvert True, the text can also be read in other compatible formats. The
             ' copy flag of SetDataObject keeps the data on the clipboard after the application
             ' exits.
-            dt.SetData(DataFormats.Text, True, s)
+            dt.SetData(DataFormats.Text, True, s.ToString)
 
             Clipboard.SetDataObject(dt, True)
 

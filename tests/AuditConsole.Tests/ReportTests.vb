@@ -340,6 +340,7 @@ Public Class ReportTests
         m_Main.UltraGrid1.Rows(1).Selected = True
         Click("ID_Copy")
         Dim copied As String = Clipboard.GetText()
+        Assert.StartsWith(CStr(m_Main.UltraGrid1.Rows(1).Cells(0).Value) & vbTab, copied)
         Assert.Contains(CStr(m_Main.UltraGrid1.Rows(1).Cells("AssetID").Value), copied)
         Assert.DoesNotContain(CStr(m_Main.UltraGrid1.Rows(0).Cells("AssetID").Value), copied)
     End Sub
