@@ -35,8 +35,8 @@ Partial Public Class frmOpenDatabase
 
         'Add any initialization after the InitializeComponent() call
         m_InitComplete = True
-        ' Starts on the Access/Jet tab. The constructor does not call EnableDisableOpen, so
-        ' btnOpen keeps its designer state until one of the handlers below runs.
+        ' Starts on the Access/Jet tab. The Load handler sets btnOpen's state for the inputs the
+        ' caller has filled in by then.
         UltraTabControl1.Tabs(0).Selected = True
     End Sub
 
@@ -282,6 +282,7 @@ Partial Public Class frmOpenDatabase
 
     Private Sub frmOpenDatabase_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         System.Diagnostics.Trace.WriteLine("frmOpenDatabase.frmOpenDatabase_Load")
+        EnableDisableOpen()
     End Sub
 
     ''' <summary>
@@ -313,8 +314,8 @@ Partial Public Class frmOpenDatabase
     End Sub
 
     ''' <summary>
-    ''' Tab changes made through DBTypeSelected or the constructor don't pass through this handler,
-    ''' so the button keeps its previous state until another input handler runs.
+    ''' Tab changes made through DBTypeSelected or the constructor don't pass through this handler;
+    ''' the Load handler sets the button for those made before the dialog shows.
     ''' </summary>
     Private Sub UltraTabControl1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles UltraTabControl1.Click
         '**************************************************************

@@ -103,12 +103,15 @@ Public Class DatabaseTests
                     ' A bare Jet file name goes in the user's databases folder, a path the console
                     ' joins with backslashes and hands to JetUtils.
                     Directory.CreateDirectory(Path.Combine(folder, AuditConsole.UserSettings.DatabasesFolder))
+                    Dim createWithoutName As Boolean = True
                     Answer(Of frmOpenDatabase)(Sub() Click(main, "ID_New"),
                                                Sub(dlg)
+                                                   createWithoutName = createWithoutName AndAlso dlg.btnOpen.Enabled
                                                    dlg.DBTypeSelected = frmOpenDatabase.dbType.Jet
                                                    dlg.JetFileName = "second.mdb"
                                                    dlg.btnOpen.PerformClick()
                                                End Sub)
+                    Assert.False(createWithoutName)
                     Assert.Contains("\second.mdb'", AuditConsole.UserSettings.DataBaseConnection)
                     Assert.Equal("UpToDate", Utils.GetUpgradeFile(Utils.GetDBVersion(AuditConsole.UserSettings.DataBaseConnection)))
                     Assert.True(File.Exists(Path.Combine(folder, AuditConsole.UserSettings.DatabasesFolder, "second_Software.mdb")))
