@@ -2,8 +2,9 @@
 ' Audit Console calls: scopes, paths, connection options, WQL queries, searchers, the object
 ' collection, management objects and classes, their properties, StdRegProv method calls and the
 ' exception types. Mono leaves the real assembly unimplemented. Queries are answered for this
-' machine by Wmi.vb (classes) and StdRegProv.vb (registry); any other host fails at Connect the
-' way an unreachable Windows host does.
+' machine by Wmi.vb (classes) and StdRegProv.vb (registry); the host AUDIT_WMI_REMOTE names is a
+' remote Windows host that answers as this machine once given its user and password; any other
+' host fails at Connect the way an unreachable Windows host does.
 Imports System.Runtime.InteropServices
 
 Namespace System.Management
@@ -71,7 +72,7 @@ Namespace System.Management
         Public Property Impersonation As ImpersonationLevel = ImpersonationLevel.Impersonate
         Public Property EnablePrivileges As Boolean
         Public Property Username As String
-        Private m_Password As String
+        Friend m_Password As String
         Public WriteOnly Property Password As String
             Set(value As String)
                 m_Password = value
@@ -193,15 +194,22 @@ Namespace System.Management
         End Property
 
         ''' <summary>
-        ''' Connects to this machine's namespace. Any other host is unreachable: the same COM error
-        ''' as a Windows host whose RPC server does not answer, raised at once and with no traffic.
+        ''' Connects to this machine's namespace. The host AUDIT_WMI_REMOTE names refuses any other
+        ''' user and password, or none, as Windows does (access denied). Any other host is unreachable:
+        ''' the same COM error as a Windows host whose RPC server does not answer, raised at once and
+        ''' with no traffic.
         ''' </summary>
         Public Sub Connect()
-            If Not Wmi.IsThisMachine(Path.Server) Then
+            Dim remote As String() = Wmi.RemoteLogon(Path.Server)
+            If remote IsNot Nothing Then
+                If Not (String.Equals(Options.Username, remote(1), StringComparison.OrdinalIgnoreCase) AndAlso Options.m_Password = remote(2)) Then
+                    m_Connected = False
+                    Throw New UnauthorizedAccessException("Access is denied. (Exception from HRESULT: 0x80070005 (E_ACCESSDENIED))")
+                End If
+            ElseIf Not Wmi.IsThisMachine(Path.Server) Then
                 m_Connected = False
                 Throw New COMException("The RPC server is unavailable. (Exception from HRESULT: 0x800706BA)", &H800706BA)
-            End If
-            If Not String.IsNullOrEmpty(Options.Username) Then
+            ElseIf Not String.IsNullOrEmpty(Options.Username) Then
                 Throw New ManagementException(ManagementStatus.LocalCredentials, "User credentials cannot be used for local connections ")
             End If
             If Not Wmi.NamespaceExists(Path.NamespacePath) Then

@@ -116,6 +116,16 @@ Namespace System.Management
                 s.Equals(Environment.MachineName, StringComparison.OrdinalIgnoreCase)
         End Function
 
+        ''' <summary>
+        ''' The setting AUDIT_WMI_REMOTE, "host;user;password", when it names this server (and the
+        ''' server is not already this machine by name): that host's name, user and password.
+        ''' </summary>
+        Friend Function RemoteLogon(server As String) As String()
+            Dim v As String() = If(Environment.GetEnvironmentVariable("AUDIT_WMI_REMOTE"), "").Split(New Char() {";"c}, 3)
+            If v.Length < 3 OrElse IsThisMachine(server) OrElse Not v(0).Trim().Equals(server.Trim().TrimStart("\"c), StringComparison.OrdinalIgnoreCase) Then Return Nothing
+            Return v
+        End Function
+
         Private Function NamespaceKey(ns As String) As String
             Return If(ns, "").Trim().Trim("\"c).Replace("/", "\")
         End Function

@@ -52,6 +52,29 @@ Public Class AuditTests
     End Sub
 
     <Fact>
+    Public Sub AuditOfTheRemoteHostAsksForTheLogonAndLoadsThisMachine()
+        Dim host As String = "127.0.0." & New Random().Next(3, 255)
+        Dim asked As String = Nothing
+        Environment.SetEnvironmentVariable("AUDIT_WMI_REMOTE", host & ";auditor;s3cret")
+        Try
+            WithMainWindow(Sub(main) Cmds(main, "ID_AuditViaIpAddress", Sub(f)
+                                                                             AuditAddress(host)(f)
+                                                                             Dim logon = TryCast(f, AuditConsole.frmLogon)
+                                                                             If logon Is Nothing Then Return
+                                                                             asked = logon.lblRemoteSystem.Text
+                                                                             logon.txtUserID.Text = "auditor"
+                                                                             logon.txtPassword.Text = "s3cret"
+                                                                             logon.btnOK.PerformClick()
+                                                                         End Sub))
+        Finally
+            Environment.SetEnvironmentVariable("AUDIT_WMI_REMOTE", Nothing)
+        End Try
+
+        Assert.Equal(host, asked)
+        Assert.Equal("1", Scalar("SELECT COUNT(*) FROM Asset WHERE AssetID LIKE '%\" & ThisPC & "'"))
+    End Sub
+
+    <Fact>
     Public Sub BatchAuditLoadsThisMachineAndListsTheHostThatFails()
         TestDatabase.NewJetDatabase()
         Respond(Sub() AuditConsole.Utils.SetLicenceDetails(), Nothing)
