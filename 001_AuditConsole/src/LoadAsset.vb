@@ -424,6 +424,7 @@ exit_here:
         m_Result = ""
         m_AssetCount = 0
         m_InErrorCount = 0
+        m_AID = -1
 
         UpdateCount(LoadAssetType.LoadInvFile)
 

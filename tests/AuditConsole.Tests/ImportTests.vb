@@ -89,11 +89,11 @@ Public Class ImportTests
     <Fact>
     Public Sub ImportAuditDataFormImportsTheCheckedFilesAndMarksABadOne()
         NewDatabase()
-        Dim folder As String = NewFolder()
+        Dim folder As String = NewFolder(), later As String = NewFolder()
         WriteInv(folder, "WORKGROUP\PC01")
         WriteInv(folder, "WORKGROUP\PC02")
-        File.WriteAllText(Path.Combine(folder, "bad.inv"), "not an inventory")
-        AuditConsole.UserSettings.InvLocations = folder
+        File.WriteAllText(Path.Combine(later, "bad.inv"), "not an inventory")
+        AuditConsole.UserSettings.InvLocations = folder & ";" & later
         Dim form As New AuditConsole.frmInventoryUpdate
         Dim badRecords As Object = Nothing
         Dim driver As New Thread(Sub()
@@ -117,6 +117,7 @@ Public Class ImportTests
         Assert.Equal("Bad file", badRecords)
         Assert.Equal("2", Query("SELECT COUNT(*) FROM Asset"))
         Assert.Equal("0", Query("SELECT Successful FROM ImportHistory WHERE ImportFile LIKE '%bad.inv'"))
+        Assert.Equal("-1", Query("SELECT AID FROM ImportHistory WHERE ImportFile LIKE '%bad.inv'"))
         Assert.Equal("2", Query("SELECT COUNT(*) FROM ImportHistory WHERE Successful = 1"))
     End Sub
 
