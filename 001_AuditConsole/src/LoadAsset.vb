@@ -414,7 +414,6 @@ exit_here:
         Dim inputStream() As Byte
         Dim fsInputStream As IO.FileStream
         Dim sr As IO.StreamReader
-        Dim sw As IO.StreamWriter
         Dim NewMemoryStream As IO.MemoryStream
         Dim ZippedStream As IO.MemoryStream
         Dim LZWCompressor As LZW.Codec
@@ -595,9 +594,7 @@ exit_here:
                     NewMemoryStream = LZWCompressor.CompressMemoryStream(NewMemoryStream)
                     NewMemoryStream.Seek(0, IO.SeekOrigin.Begin)
 
-                    sw = New IO.StreamWriter(NewMemoryStream)
-                    sw.Write(m_InvToLoad)
-                    sw.Close()
+                    IO.File.WriteAllBytes(m_InvToLoad, NewMemoryStream.ToArray)
                 End If
             End If
 
