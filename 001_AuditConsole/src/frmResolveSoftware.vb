@@ -208,6 +208,7 @@ Public Class frmResolveSoftware
                         m_IsRunning = True
                         SetCount(txtResolvedSoFar, "")
                         SetCount(txtTotalToResolve, "")
+                        m_Count = 0
 
                         Trace.WriteLine(cMyClass & "ResolveThread Load resolve file '" & m_ResolveFileToLoad & "'")
 

@@ -309,12 +309,16 @@ Public Class DictionaryTests
         Try
             OnTheDialogsThread(resolver, Sub()
                                              resolver.Show()
-                                             Assert.Null(resolver.LoadResolveFile(file))
-                                             Dim until As Date = Date.Now.AddSeconds(20)
-                                             While (CInt(db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData")) < expected OrElse resolver.IsRunning()) AndAlso Date.Now < until
-                                                 MainWindowTests.Pump(100)
-                                             End While
-                                             MainWindowTests.Pump(200)
+                                             ' then again, its files gone from the dictionary, as a second use of the menu: the count is this file's alone
+                                             For Each pass As Integer In {1, 2}
+                                                 If pass = 2 Then db.ExecuteNonQuery("DELETE FROM SWSignatureData")
+                                                 Assert.Null(resolver.LoadResolveFile(file))
+                                                 Dim until As Date = Date.Now.AddSeconds(20)
+                                                 While (CInt(db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData")) < expected OrElse resolver.IsRunning()) AndAlso Date.Now < until
+                                                     MainWindowTests.Pump(100)
+                                                 End While
+                                                 MainWindowTests.Pump(200)
+                                             Next
                                          End Sub)
             Assert.Equal(expected, CInt(db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData")))
             Assert.Equal(CStr(loaded), resolver.txtTotalToResolve.Text)
