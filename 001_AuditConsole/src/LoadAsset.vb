@@ -414,7 +414,6 @@ exit_here:
         Dim inputStream() As Byte
         Dim fsInputStream As IO.FileStream
         Dim sr As IO.StreamReader
-        Dim sw As IO.StreamWriter
         Dim NewMemoryStream As IO.MemoryStream
         Dim ZippedStream As IO.MemoryStream
         Dim LZWCompressor As LZW.Codec
@@ -424,6 +423,7 @@ exit_here:
         m_Result = ""
         m_AssetCount = 0
         m_InErrorCount = 0
+        m_AID = -1
 
         UpdateCount(LoadAssetType.LoadInvFile)
 
@@ -594,9 +594,7 @@ exit_here:
                     NewMemoryStream = LZWCompressor.CompressMemoryStream(NewMemoryStream)
                     NewMemoryStream.Seek(0, IO.SeekOrigin.Begin)
 
-                    sw = New IO.StreamWriter(NewMemoryStream)
-                    sw.Write(m_InvToLoad)
-                    sw.Close()
+                    IO.File.WriteAllBytes(m_InvToLoad, NewMemoryStream.ToArray)
                 End If
             End If
 
