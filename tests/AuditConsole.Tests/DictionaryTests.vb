@@ -61,7 +61,7 @@ Public Class DictionaryTests
         Assert.True(cleared)
         Assert.Equal("0", db.ExecuteScalar("SELECT COUNT(*) FROM SWSignatureData"))
 
-        LoadResolveFile(db, cWordResolved)
+        LoadResolveFile(db, cWordResolved, twice:=True)
 
         ' Package and file names are kept in their EnDeCrypt form.
         Assert.Equal(AuditConsole.Utils.EnDeCrypt("Microsoft Office Word"), db.ExecuteScalar("SELECT CryPackage FROM SWPackage WHERE MajorVersion = '11'"))
@@ -319,8 +319,9 @@ Public Class DictionaryTests
     End Function
 
     ''' <summary>Support > Load resolve file: the resolver loads the file on its own thread while its dialog shows the
-    ''' counts (the dialog has its window already, as the main window's resolver has after an earlier run).</summary>
-    Private Shared Sub LoadResolveFile(ByVal db As AuditConsole.DBAccess, ByVal xml As String)
+    ''' counts (the dialog has its window already, as the main window's resolver has after an earlier run). With twice, on an
+    ''' empty dictionary, it loads the file again once its files are gone, as a second use of the menu: the count is this file's alone.</summary>
+    Private Shared Sub LoadResolveFile(ByVal db As AuditConsole.DBAccess, ByVal xml As String, Optional ByVal twice As Boolean = False)
         Dim file As String = Path.Combine(AuditConsole.UserSettings.UserBase, "resolve" & Guid.NewGuid().ToString("N") & ".xml")
         IO.File.WriteAllText(file, xml)
         Dim doc As New XmlDocument
@@ -332,8 +333,7 @@ Public Class DictionaryTests
         Try
             OnTheDialogsThread(resolver, Sub()
                                              resolver.Show()
-                                             ' then again, its files gone from the dictionary, as a second use of the menu: the count is this file's alone
-                                             For Each pass As Integer In {1, 2}
+                                             For Each pass As Integer In If(twice, {1, 2}, {1})
                                                  If pass = 2 Then db.ExecuteNonQuery("DELETE FROM SWSignatureData")
                                                  Assert.Null(resolver.LoadResolveFile(file))
                                                  Dim until As Date = Date.Now.AddSeconds(20)
