@@ -277,11 +277,7 @@ Public Class DictionaryTests
         Dim config As String = CR.CR.GetConfigFile()
         Dim original As String = File.ReadAllText(config)
         Dim main As New AuditConsole.frmMain
-        Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(
-            Sub() Dialogs.CloseEach(Of AuditConsole.frmAbout)(Sub()
-                                                                  main.Show()
-                                                                  MainWindowTests.Pump(4000)
-                                                              End Sub))
+        Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() MainWindowTests.ShowPastTheAbout(main))
         Try
             action(main)
         Finally

@@ -12,10 +12,7 @@ Public Class MainWindowTests
         Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(
             Sub()
                 ' The start-up work, which shows the demo's About once, runs first.
-                Dialogs.CloseEach(Of AuditConsole.frmAbout)(Sub()
-                                                                main.Show()
-                                                                Pump(4000)
-                                                            End Sub)
+                ShowPastTheAbout(main)
                 aboutFromMenu = Dialogs.CloseEach(Of AuditConsole.frmAbout)(Sub()
                                                                                 MenuItem(main, "ID_About").PerformClick()
                                                                                 Pump(1000)
@@ -24,6 +21,18 @@ Public Class MainWindowTests
             End Sub)
 
         Assert.Equal(1, aboutFromMenu)
+    End Sub
+
+    ''' <summary>Shows the main window and runs its messages until its start-up work has shown the demo's About once
+    ''' (closed as a user would), or a minute has passed; then three seconds more, for the tree it builds after.</summary>
+    Friend Shared Sub ShowPastTheAbout(ByVal main As Form)
+        Dim until As Date = Date.Now.AddSeconds(60)
+        While Dialogs.CloseEach(Of AuditConsole.frmAbout)(Sub()
+                                                              main.Show()
+                                                              Pump(500)
+                                                          End Sub) = 0 AndAlso Date.Now < until
+        End While
+        Pump(3000)
     End Sub
 
     ''' <summary>Runs the window's messages for a while, as the console's message loop would.</summary>

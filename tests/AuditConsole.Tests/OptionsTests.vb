@@ -71,10 +71,7 @@ Public Class OptionsTests
         main.Top = AuditConsole.UserSettings.Console_YPos
         main.Height = AuditConsole.UserSettings.Console_Height
         main.Width = AuditConsole.UserSettings.Console_Width
-        Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() Dialogs.CloseEach(Of AuditConsole.frmAbout)(Sub()
-                                                                                                                main.Show()
-                                                                                                                MainWindowTests.Pump(4000)
-                                                                                                            End Sub))
+        Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() MainWindowTests.ShowPastTheAbout(main))
         Return main
     End Function
 
