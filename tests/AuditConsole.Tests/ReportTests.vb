@@ -240,17 +240,18 @@ Public Class ReportTests
 
         m_Answers.Handle(Of AuditConsole.frmTableFieldMapper)(
             Sub(mapper)
-                ' The dialog reads the current labels once its schema tree is loaded.
-                Dim until As Date = Date.Now.AddSeconds(120)
-                While Not mapper.UltraGrid1.Rows.Any(Function(r) r.Cells(0).Text.Contains("PrimaryLogin")) AndAlso Date.Now < until
-                    MainWindowTests.Pump(100)
-                End While
-                Dim row = mapper.UltraGrid1.Rows.First(Function(r) r.Cells(0).Text.Contains("PrimaryLogin"))
+                ' The dialog reads the current labels once its schema tree is loaded, in its Load, where
+                ' Mono already shows it: until then it is handed over again, not waited for here.
+                Dim row = mapper.UltraGrid1.Rows.FirstOrDefault(Function(r) r.Cells(0).Text.Contains("PrimaryLogin"))
+                If row Is Nothing Then
+                    m_Answers.Again(mapper)
+                    Return
+                End If
                 row.Cells(1).Value = "Logged-in user"
                 row.Update()
                 mapper.btnOK.PerformClick()
             End Sub)
-        Click("ID_ChangeFieldLabels")
+        Guarded(Sub() Click("ID_ChangeFieldLabels"))
 
         Assert.Empty(m_Answers.Messages)
 
