@@ -9,12 +9,15 @@ Public Module Dialogs
     Public Function CloseEach(Of T As Form)(ByVal action As Action, Optional ByVal result As DialogResult = DialogResult.OK) As Integer
         Dim closed As Integer = 0
         Dim running As Boolean = True
+        ' A form still shown five seconds after its answer (the answer came before its modal loop took it) is answered again.
+        Dim answeredAt As New Dictionary(Of Form, Date)
         Dim watcher As New Thread(Sub()
                                       While running
                                           For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                              If TypeOf f Is T AndAlso f.Visible AndAlso f.Tag IsNot "closed" Then
+                                              If TypeOf f Is T AndAlso f.Visible AndAlso (f.Tag IsNot "closed" OrElse (answeredAt.ContainsKey(f) AndAlso Date.Now > answeredAt(f).AddSeconds(5))) Then
+                                                  If f.Tag IsNot "closed" Then Interlocked.Increment(closed)
                                                   f.Tag = "closed"
-                                                  Interlocked.Increment(closed)
+                                                  answeredAt(f) = Date.Now
                                                   f.BeginInvoke(Sub() f.DialogResult = result)
                                               End If
                                           Next

@@ -279,7 +279,8 @@ Public Class DictionaryTests
         Dim main As New AuditConsole.frmMain
         Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() MainWindowTests.ShowPastTheAbout(main))
         Try
-            action(main)
+            ' An About the start-up work shows late is closed too.
+            Dialogs.CloseEach(Of AuditConsole.frmAbout)(Sub() action(main))
         Finally
             Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() main.Close())
             File.WriteAllText(config, original)
