@@ -35,11 +35,13 @@ Public Class MainWindowTests
         Pump(3000)
     End Sub
 
-    ''' <summary>Runs the window's messages for a while, as the console's message loop would.</summary>
+    ''' <summary>Runs the window's messages for a while, as the console's message loop would, Idle included (Mono's
+    ''' DoEvents does not raise it; the main window's start-up work runs on it).</summary>
     Friend Shared Sub Pump(ByVal milliseconds As Integer)
         Dim until As Date = Date.Now.AddMilliseconds(milliseconds)
         While Date.Now < until
             Application.DoEvents()
+            Application.RaiseIdle(EventArgs.Empty)
             Threading.Thread.Sleep(20)
         End While
     End Sub
