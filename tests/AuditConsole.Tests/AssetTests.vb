@@ -288,6 +288,7 @@ Public Class AssetTests
         Dim until As Date = Date.Now.AddMilliseconds(milliseconds)
         While Date.Now < until AndAlso Not done()
             Application.DoEvents()
+            Application.RaiseIdle(EventArgs.Empty)   ' as the console's message loop does; Mono's DoEvents does not
             Thread.Sleep(20)
         End While
     End Sub
