@@ -503,8 +503,8 @@ exit_here:
                 Throw
             End Try
 
-            ' scan xml and update db
-            For Each RNode In m_DocToLoad("galnoFen")
+            ' scan xml and update db; the loop walks a copy of the list, as /C removes each machine from the document
+            For Each RNode In m_DocToLoad("galnoFen").ChildNodes.Cast(Of XmlNode)().ToList()
                 Select Case RNode.Name
 
                     '<Header>

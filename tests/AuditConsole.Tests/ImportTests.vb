@@ -6,13 +6,18 @@ Imports System.Windows.Forms
 ' records besides the asset (changes, captured files, its report to the main window).
 Public Class ImportTests
 
-    ' An agent's audit of one machine as XML, turned into an .inv file by the codec the XML to inv tool uses.
+    ' An agent's audit of one machine (or of each of a comma-separated list) as XML, turned into an .inv
+    ' file by the codec the XML to inv tool uses.
     Private Shared Function WriteInv(ByVal folder As String, ByVal assetID As String, Optional ByVal memory As String = "1024", Optional ByVal software As String = "") As String
         Dim name As String = Path.Combine(folder, assetID.Replace("\", "_"))
-        File.WriteAllText(name & ".xml", "<?xml version=""1.0"" ?><galnoFen><Source>RemoteAudit</Source><AuditMachine><HardwareAudit>" &
-            "<Admin><AssetID>" & assetID & "</AssetID><AssetType>Win32</AssetType><AuditDateTime>3 Feb 2025 10:20:30</AuditDateTime><NetworkAudit>1</NetworkAudit></Admin>" &
-            "<Win32_ComputerSystem><PC_Name>" & assetID & "</PC_Name><PC_TotalPhysicalMemory>" & memory & "</PC_TotalPhysicalMemory></Win32_ComputerSystem>" &
-            "</HardwareAudit><SoftwareAudit>" & software & "</SoftwareAudit></AuditMachine></galnoFen>")
+        Dim machines As String = ""
+        For Each id As String In assetID.Split(","c)
+            machines &= "<AuditMachine><HardwareAudit>" &
+                "<Admin><AssetID>" & id & "</AssetID><AssetType>Win32</AssetType><AuditDateTime>3 Feb 2025 10:20:30</AuditDateTime><NetworkAudit>1</NetworkAudit></Admin>" &
+                "<Win32_ComputerSystem><PC_Name>" & id & "</PC_Name><PC_TotalPhysicalMemory>" & memory & "</PC_TotalPhysicalMemory></Win32_ComputerSystem>" &
+                "</HardwareAudit><SoftwareAudit>" & software & "</SoftwareAudit></AuditMachine>"
+        Next
+        File.WriteAllText(name & ".xml", "<?xml version=""1.0"" ?><galnoFen><Source>RemoteAudit</Source>" & machines & "</galnoFen>")
         Assert.True(New LZW.Codec().Compress(name & ".xml", name & ".inv"))
         File.Delete(name & ".xml")
         Return name & ".inv"
@@ -72,16 +77,17 @@ Public Class ImportTests
     Public Sub HeadlessImportLoadsTheFilesOfEveryLocationAndSkipsABadOne()
         TestDatabase.NewJetDatabase()
         Dim first As String = NewFolder(), second As String = NewFolder()
-        WriteInv(first, "WORKGROUP\PC01")
+        WriteInv(first, "WORKGROUP\PC01,WORKGROUP\PC03")
         File.WriteAllText(Path.Combine(second, "bad.inv"), "not an inventory")
         WriteInv(second, "WORKGROUP\PC02")
         AuditConsole.UserSettings.InvLocations = first & ";" & Path.Combine(first, "missing") & ";" & second
         AuditConsole.UserSettings.AutoLoad_DeleteFileAfterImport = True
 
-        Dim shown As Integer = Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() AuditConsole.Utils.LoadInvFilesAndExit(False))
+        ' /C: each machine is stripped from its file as it is loaded
+        Dim shown As Integer = Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() AuditConsole.Utils.LoadInvFilesAndExit(True))
 
         Assert.Equal(1, shown)
-        Assert.Equal("2", Query("SELECT COUNT(*) FROM Asset WHERE AssetID IN ('WORKGROUP\PC01', 'WORKGROUP\PC02')"))
+        Assert.Equal("3", Query("SELECT COUNT(*) FROM Asset WHERE AssetID IN ('WORKGROUP\PC01', 'WORKGROUP\PC02', 'WORKGROUP\PC03')"))
         Assert.Equal(New Date(2025, 2, 3, 10, 20, 30), Date.Parse(Query("SELECT AuditDateTime FROM Admin WHERE AssetID = 'WORKGROUP\PC02'")))
         Assert.Empty(Directory.GetFiles(first))
     End Sub
