@@ -121,6 +121,6 @@ Module API
     Declare Auto Function RegConnectRegistry Lib "advapi32.dll" (ByVal lpMachineName As String, ByVal hKey As Integer, ByRef phkResult As Integer) As Integer
     Declare Auto Function RegOpenKeyEx Lib "advapi32.dll" (ByVal hKey As Integer, ByVal lpSubKey As String, ByVal ulOptions As Integer, ByVal samDesired As Integer, ByRef phkResult As Integer) As Integer 'Opens the Registry Key.
     Declare Auto Function RegQueryValueEx Lib "advapi32.dll" (ByVal hKey As Integer, ByVal lpValueName As String, ByVal lpReserved As Integer, ByRef lpType As Integer, ByVal lpData As String, ByRef lpcbData As Integer) As Integer  'Queries the Registry Value Names and Values.
-    Declare Auto Function RegEnumKeyEx Lib "advapi32.dll" (ByVal hKey As Integer, ByVal dwIndex As Integer, ByVal lpName As String, ByVal lpcbName As String, ByVal lpReserved As Integer, ByVal lpClass As String, ByRef lpcbClass As Integer, ByRef lpftLastWriteTime As Integer) As Integer
+    Declare Auto Function RegEnumKeyEx Lib "advapi32.dll" (ByVal hKey As Integer, ByVal dwIndex As Integer, ByVal lpName As String, ByRef lpcbName As Integer, ByVal lpReserved As Integer, ByVal lpClass As String, ByRef lpcbClass As Integer, ByRef lpftLastWriteTime As Long) As Integer
 
 End Module

@@ -104,7 +104,7 @@ Public Class RemoteReg
         Dim hSubkey As Integer
         Dim Index As Integer
         Dim strName As String
-        Dim LastWrite As Integer
+        Dim LastWrite As Long
         Dim AL As ArrayList = New ArrayList
         Dim SKeys As String()
 
