@@ -675,7 +675,7 @@ Public Class Agent
     End Property
 
     ''' <summary>
-    ''' Copies the queued keys into RemoteAuditKeys and returns the byte length of their ';'-joined
+    ''' Moves the queued keys into RemoteAuditKeys and returns the byte length of their ';'-joined
     ''' buffer, which WriteConfig stores as Dat5.RemoteRegKeysLength. When
     ''' UserSettings.Agent_CollectRemoteRegKeys is off, it returns 0 without copying, so Dat5
     ''' records 0 and no key bytes follow. For example, keys "A" and "BC" join to "A;BC", and the
@@ -689,6 +689,7 @@ Public Class Agent
         For Each s In m_RemoteAuditKeys
             RemoteAuditKeys.AddKey(s)
         Next
+        m_RemoteAuditKeys.Clear()
 
         Return RemoteAuditKeys.KeysBuf.Length
     End Function
@@ -1164,8 +1165,7 @@ Public Class Agent
 
 
         ''' <summary>
-        ''' Clears the field list before reading, but headings are added to whatever m_PageHeadings
-        ''' already holds.
+        ''' Clears the field list and the page headings before reading.
         ''' </summary>
         Function ReadConfig(ByRef fsIn As FileStream) As Boolean
 
@@ -1173,6 +1173,7 @@ Public Class Agent
 
             Try
                 List.Clear()
+                m_PageHeadings.Clear()
 
                 Dim lFilePosition As Long
                 lFilePosition = fsIn.Read(m_Fhdr_t, 0, m_Fhdr_t.Length)
@@ -1515,6 +1516,7 @@ Public Class Agent
             AfldT.MaxLen = 61     'this is correct! C copies the MaxLen to ItemList.MaxLen when saving field 
 
             List.Add(AfldT)
+            Return True
 
         End Function
         ''' <summary>
