@@ -104,12 +104,15 @@ Module AgentUtils
                 If (len > (MaxLen - 1)) Then
                     len = MaxLen - 1
                 End If
-            ElseIf (len > MaxLen) Then
-                len = MaxLen
+            ElseIf (len >= MaxLen) AndAlso (MaxLen > 0) Then
+                len = MaxLen - 1
             End If
-            ' The copy writes len characters and then one zero byte, so with NullTerminate the
-            ' write ends inside the field.
+            ' The copy writes len characters and then one zero byte, so the write ends inside the
+            ' field; without NullTerminate a full field's last character is stored afterwards.
             EightBitsEncoding.GetBytesFromString(Value, 0, len, Bytes, Offset)
+            If (NullTerminate = False) AndAlso (MaxLen > 0) AndAlso (Value.Length >= MaxLen) Then
+                Bytes(Offset + MaxLen - 1) = EightBitsEncoding.GetBytesFromString(Value.Substring(MaxLen - 1, 1))(0)
+            End If
         Catch ex As Exception
             ' Errors such as an index past the array are only traced; the field may be left
             ' cleared or partly written, and nothing is returned to the caller.
