@@ -92,7 +92,7 @@ Public Class WMIRegAccess
         Try
             ' Set first so every early exit and the Catch return False.
             Open = False
-            m_ComputerName = SystemName.Trim
+            m_ComputerName = If(SystemName, "").Trim
 
             ' Set up the CompScope
             Dim scope As New ManagementScope()
@@ -111,9 +111,10 @@ Public Class WMIRegAccess
             scope.Path.NamespacePath = "root\default"
 
             ' Credentials and impersonation are applied only when the name, minus leading
-            ' backslashes, differs from this machine's name; for example "\\PC1" on PC1 is
-            ' treated as local, because WMI refuses explicit credentials on local connections.
-            If SystemName.TrimStart("\"c) <> System.Environment.MachineName Then
+            ' backslashes, is not empty and differs, ignoring case, from this machine's name; for
+            ' example "\\PC1" on PC1 is treated as local, because WMI refuses explicit credentials
+            ' on local connections.
+            If m_ComputerName.Length > 0 AndAlso String.Compare(m_ComputerName.TrimStart("\"c), System.Environment.MachineName, True) <> 0 Then
 
                 scope.Options.EnablePrivileges = True
                 scope.Options.Impersonation = System.Management.ImpersonationLevel.Impersonate
