@@ -165,7 +165,7 @@ Public Class NodeUserGroup
         Dim FolderNameExists As Boolean
 
         If Me.Text <> m_Title Then
-            strSQL = String.Format("SELECT Count(*) FROM UserGroups WHERE UserGroups.[Title] = '{0}'", Me.Text.Trim.Replace("'", "''"))
+            strSQL = String.Format("SELECT Count(*) FROM UserGroups WHERE UserGroups.[Title] = '{0}' AND UserGroups.[GroupID] <> {1}", Me.Text.Trim.Replace("'", "''"), m_GroupID)
             FolderNameExists = (CInt(m_Db.ExecuteScalar(strSQL)) > 0)
             If FolderNameExists Then
                 Me.Text = m_Title
