@@ -186,9 +186,10 @@ Public Class CreateDatabase
         ' Based on our database type
         Dim mJetSoftwareCreated, mJetSystemCreated As Boolean
         Try
-            ' Only the total is reset here. m_LinesSoFar and m_LastSent keep their values from any
-            ' earlier Start on the same instance.
+            ' All progress counters are reset so each Start reports from zero.
             m_LinesToProcess = 0
+            m_LinesSoFar = 0
+            m_LastSent = 0
 
             Trace.WriteLine(cMyClass & "Start")
             ' Based on our database type
@@ -342,19 +343,24 @@ Public Class CreateDatabase
             ' gets its asset's AID.
             For Each pRow2 In pDT2.Rows
                 mSQL2 = pRow2.Item("ImportFile").ToString.ToUpper
+                Dim mBestID As String = Nothing
                 For Each mAssetID In mAssets.Keys
-                    ' A row whose name contains several keys is updated once per match. Hashtable
-                    ' enumeration order is unspecified, so the AID left on the row depends on that
-                    ' order.
+                    ' A row whose name contains several keys takes the AID of the longest
+                    ' matching key, and is updated once.
                     If mSQL2.IndexOf(mAssetID) > -1 Then
-                        mAID = CInt(mAssets(mAssetID))
-                        ' Both values are integers from CInt, so the formatted SQL contains only
-                        ' numbers.
-                        mSQL = String.Format("UPDATE ImportHistory SET AID = {0} WHERE RowID = {1}", mAID, CInt(pRow2.Item("RowID")))
-                        Dim MyCommand2 As New OleDbCommand(mSQL, pConnect)
-                        MyCommand2.ExecuteNonQuery()
+                        If mBestID Is Nothing OrElse mAssetID.Length > mBestID.Length Then
+                            mBestID = mAssetID
+                        End If
                     End If
                 Next
+                If Not mBestID Is Nothing Then
+                    mAID = CInt(mAssets(mBestID))
+                    ' Both values are integers from CInt, so the formatted SQL contains only
+                    ' numbers.
+                    mSQL = String.Format("UPDATE ImportHistory SET AID = {0} WHERE RowID = {1}", mAID, CInt(pRow2.Item("RowID")))
+                    Dim MyCommand2 As New OleDbCommand(mSQL, pConnect)
+                    MyCommand2.ExecuteNonQuery()
+                End If
             Next
 
             ' Close
@@ -363,6 +369,10 @@ Public Class CreateDatabase
 
         Catch ex As Exception
             Trace.WriteLine(cMyClass & "UpgradeImportHistory " & ex.Message)
+        Finally
+            If Not pConnect Is Nothing Then
+                pConnect.Close()
+            End If
         End Try
     End Sub
 
