@@ -162,8 +162,6 @@ Public Class DBAccess
             Dim DataSourcePos As Integer
             Dim tmp As String
 
-            Trace.WriteLine(cMyClass & "ConnectionString = '" & value & "'")
-
             'Set connection string
             Me.m_conString = value
 
@@ -232,6 +230,8 @@ Public Class DBAccess
                 End If
             End If
 
+            Trace.WriteLine(cMyClass & "ConnectionString = '" & Me.m_conString & "'")
+
             'Commit any open Transactions
             If Not Me.m_conn Is Nothing Then
                 ' An open transaction on the old connection is committed, not rolled back, before
@@ -297,15 +297,17 @@ Public Class DBAccess
     ' ***************************************************************************
         Try
             If Not Me.m_conn Is Nothing Then
-                'Commit any open Transactions
-                If Not Me.m_Transaction Is Nothing Then
-                    Try
-                        Me.m_Transaction.Commit()
-                        Me.m_Transaction = Nothing
-                    Catch ex As Exception
-                    End Try
-                End If
-                Me.m_conn.Close()
+                SyncLock Me.m_RunLock
+                    'Commit any open Transactions
+                    If Not Me.m_Transaction Is Nothing Then
+                        Try
+                            Me.m_Transaction.Commit()
+                            Me.m_Transaction = Nothing
+                        Catch ex As Exception
+                        End Try
+                    End If
+                    Me.m_conn.Close()
+                End SyncLock
             End If
         Catch ex As Exception
             Trace.WriteLine(cMyClass & "Close Err " & ex.Message)
@@ -344,7 +346,7 @@ Public Class DBAccess
 
     ''' <summary>
     ''' Errors are returned as text starting with "Err " and are never thrown, so callers must test
-    ''' for an empty string. This method does not take m_RunLock.
+    ''' for an empty string. This method takes m_RunLock while it opens and starts the transaction.
     ''' </summary>
     Public Function BeginTransaction() As String
     ' ***************************************************************************
@@ -360,10 +362,12 @@ Public Class DBAccess
                 Trace.WriteLine(cMyClass & "BeginTransaction " & BeginTransaction)
                 Exit Function
             End If
-            OpenIfRequired()
-            ' Every command built later passes m_Transaction, so all work, direct or queued, joins
-            ' this transaction until Commit or RollBack clears it.
-            Me.m_Transaction = Me.m_conn.BeginTransaction
+            SyncLock Me.m_RunLock
+                OpenIfRequired()
+                ' Every command built later passes m_Transaction, so all work, direct or queued, joins
+                ' this transaction until Commit or RollBack clears it.
+                Me.m_Transaction = Me.m_conn.BeginTransaction
+            End SyncLock
         Catch ex As Exception
             BeginTransaction = "Err " & ex.Message
             Trace.WriteLine(cMyClass & "BeginTransaction " & BeginTransaction)
@@ -384,8 +388,10 @@ Public Class DBAccess
         RollBack = ""
         Try
             If Not Me.m_Transaction Is Nothing Then
-                Me.m_Transaction.Rollback()
-                Me.m_Transaction = Nothing
+                SyncLock Me.m_RunLock
+                    Me.m_Transaction.Rollback()
+                    Me.m_Transaction = Nothing
+                End SyncLock
             Else
                 RollBack = "No tranaction set !"
                 Trace.WriteLine(cMyClass & "RollBack " & RollBack)
@@ -410,8 +416,10 @@ Public Class DBAccess
         Dim fCommit As Boolean = False
         Try
             If Not Me.m_Transaction Is Nothing Then
-                Me.m_Transaction.Commit()
-                Me.m_Transaction = Nothing
+                SyncLock Me.m_RunLock
+                    Me.m_Transaction.Commit()
+                    Me.m_Transaction = Nothing
+                End SyncLock
             Else
                 Commit = "No tranaction set !"
                 Trace.WriteLine(cMyClass & "Commit " & Commit)
@@ -545,7 +553,8 @@ Public Class DBAccess
 
                     ' CStr turns the first column of the first row into text; for example, a count
                     ' of 7 comes back as "7".
-                    RunExecuteScalar = CStr(command.ExecuteScalar)
+                    Dim scalarResult As Object = command.ExecuteScalar
+                    If Not IsDBNull(scalarResult) Then RunExecuteScalar = CStr(scalarResult)
                     Exit Function
 
                 Catch ex As OleDbException
@@ -839,7 +848,7 @@ Public Class DBAccess
     ''' <summary>
     ''' Looks the table up in m_schema first and only queries the database on a miss. On a miss it
     ''' builds a three-column layout of ColumnName, DataType code and ColumnSize, with one row per
-    ''' column, and that table stays in the cache.
+    ''' column, and caches that table only when it has at least one column.
     ''' </summary>
     Private Sub RunTableSchema(ByRef TableName As String, ByRef dt As DataTable)
         Dim SchemaReader As OleDbDataReader = Nothing
@@ -852,8 +861,8 @@ Public Class DBAccess
                 Dim schemaSqlCommand As OleDbCommand
                 Dim col_type As Data_Types
                 Dim schemadt As DataTable = New DataTable
-                ' The table is added to the cache before the query runs.
-                dt = Me.m_schema.Tables.Add(TableName)
+                ' The table is added to the cache only once its layout has been built.
+                dt = New DataTable(TableName)
                 Dim schemasqlcmd As String = "SELECT * FROM " & TableName
                 OpenIfRequired()
 
@@ -896,6 +905,7 @@ Public Class DBAccess
                         Case "System.Int16" : col_type = Data_Types.typeInt16
                         Case "System.Decimal" : col_type = Data_Types.typeDecimal
                         Case Else
+                            col_type = Nothing
                             Trace.WriteLine(cMyClass & "RunTableSchema Unknown type '" & DataType & "'")
                     End Select
                     NewRow.Item(1) = col_type
@@ -905,6 +915,7 @@ Public Class DBAccess
                     dt.Rows.Add(NewRow)
                     i += 1
                 Next
+                If schemadt.Rows.Count > 0 Then Me.m_schema.Tables.Add(dt)
                 ' Leaving through Exit Sub inside the Try still runs Finally, which closes the
                 ' reader.
                 Exit Sub

@@ -3817,7 +3817,7 @@ Module Utils
 		Dim VersionStr As String = ""
 
 		Try
-			Trace.WriteLine("Utils.GetDBVersion -> " & ConnectionString)
+			Trace.WriteLine("Utils.GetDBVersion")
 			Dim sql As String = "SELECT Major, Minor, Revision FROM ctlDBVersion"
 			Dim da As System.Data.OleDb.OleDbDataAdapter
 			da = New System.Data.OleDb.OleDbDataAdapter(sql, ConnectionString)

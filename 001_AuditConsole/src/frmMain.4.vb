@@ -131,7 +131,7 @@ Partial Public Class frmMain
             m_panelTree.MinWidth = 0
 
             UpdateStatusBase(False)
-            Trace.WriteLine("frmMain.frmMain_Load DB " & UserSettings.DataBaseConnection)
+            Trace.WriteLine("frmMain.frmMain_Load DB")
             ' The connection string must be set before UpdateDBConnection and before m_db is
             ' handed to the helper forms below, since they all share this one object.
             m_db.ConnectionString = UserSettings.DataBaseConnection
