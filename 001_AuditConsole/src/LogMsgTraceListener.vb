@@ -170,9 +170,12 @@ Public Class LogMsgTraceListener
             ' written without the lock. Each line is flushed so the file is current after every
             ' call.
             If System.Threading.Monitor.TryEnter(mFile, 1000) Then
-                mFile.WriteLine(output.ToCharArray, 0, output.Length)
-                mFile.Flush()
-                System.Threading.Monitor.Exit(mFile)
+                Try
+                    mFile.WriteLine(output.ToCharArray, 0, output.Length)
+                    mFile.Flush()
+                Finally
+                    System.Threading.Monitor.Exit(mFile)
+                End Try
             Else
                 mFile.WriteLine(output.ToCharArray, 0, output.Length)
                 mFile.Flush()

@@ -686,9 +686,12 @@ Module Utils
 				' Waits up to one second for the writer's lock. If the lock is not obtained, the
 				' write still goes ahead without it.
 				If (System.Threading.Monitor.TryEnter(m_INVTimingFile, 1000)) Then
-					m_INVTimingFile.WriteLine(FullText.ToCharArray(), 0, FullText.Length)
-					m_INVTimingFile.Flush()
-					System.Threading.Monitor.Exit(m_INVTimingFile)
+					Try
+						m_INVTimingFile.WriteLine(FullText.ToCharArray(), 0, FullText.Length)
+						m_INVTimingFile.Flush()
+					Finally
+						System.Threading.Monitor.Exit(m_INVTimingFile)
+					End Try
 				Else
 					m_INVTimingFile.WriteLine(FullText.ToCharArray(), 0, FullText.Length)
 					m_INVTimingFile.Flush()
