@@ -152,6 +152,7 @@ Public Class NodeComputerType
             strSQL = strSQL & String.Format(" AND Asset.[AssetType] = '{0}'", m_AssetType)
             Return strSQL
         Catch ex As Exception
+            MessageBox.Show(ex.Message & vbCrLf & vbCrLf & ex.StackTrace, "NodeComputerType.SQLLoadAssetsFromGroupPropertiesQuery: " & m_AssetType)
             Return "SELECT Asset.[AID] as AID, Asset.[AssetID] as AssetID FROM Asset WHERE Asset.[AID] = 0"
         End Try
     End Function

@@ -239,7 +239,7 @@ Partial Public Class frmMain
             Next
             SQLLoadAssetsFromGroupPropertiesQuery = sSQL
         Catch e
-
+            LogError("frmMain.SQLLoadAssetsFromGroupPropertiesQuery", e, False)
             SQLLoadAssetsFromGroupPropertiesQuery = ""
         End Try
     End Function
