@@ -183,11 +183,11 @@ Public Class RemoteAudit
 #Region "NewManagementScope"
     ''' <summary>
     ''' Builds a scope for ROOT\rootNamespace but does not connect it. An empty system name, or one
-    ''' equal to this machine's name once leading backslashes are stripped, gives a local path with
-    ''' no credentials, because WMI refuses user credentials on local connections. Any other name
-    ''' gets a \\server path with impersonation and privileges enabled. User name and password are
-    ''' set only when they are non-empty, so otherwise the caller's own identity is used. co is
-    ''' ByRef, so the caller receives the options object that was built.
+    ''' equal to this machine's name, ignoring case, once leading backslashes are stripped, gives a
+    ''' local path with no credentials, because WMI refuses user credentials on local connections.
+    ''' Any other name gets a \\server path with impersonation and privileges enabled. User name and
+    ''' password are set only when they are non-empty, so otherwise the caller's own identity is
+    ''' used. co is ByRef, so the caller receives the options object that was built.
     ''' </summary>
     Public Function NewManagementScope(ByRef rootNamespace As String, ByRef co As ConnectionOptions) As ManagementScope
         Dim ms As ManagementScope
@@ -196,7 +196,7 @@ Public Class RemoteAudit
 
             Trace.WriteLine("RemoteAudit.ManagementScopeConnect User Name '" & m_UserName & "'")
             ' Connect to remote machine 
-            If m_SystemName.TrimStart(New Char() {"\"c}) = System.Environment.MachineName Then
+            If String.Equals(m_SystemName.TrimStart(New Char() {"\"c}), System.Environment.MachineName, StringComparison.OrdinalIgnoreCase) Then
                 Trace.WriteLine("RemoteAudit.ManagementScopeConnect Local System")
                 ms = New ManagementScope("\ROOT\" & rootNamespace)
             Else
@@ -1035,6 +1035,7 @@ Public Class RemoteAudit
         Dim mobj As ManagementObject = Nothing
         Dim mq As ManagementObjectSearcher = Nothing
         Dim i As Integer
+        Dim instance As Integer = 0
         Dim vo As New Win32SystemSlot
         Trace.WriteLine("RemoteAudit.AddWMISystemSlotQueryToNode '" & cWMIItem & "','" & Fields & "'")
         m_Item = cWMIItem
@@ -1061,7 +1062,7 @@ Public Class RemoteAudit
                 props = mobj.Properties
                 newnode = m_XmlDoc.CreateNode(XmlNodeType.Element, tname, "")
                 newAttrNode = m_XmlDoc.CreateNode(XmlNodeType.Attribute, "id", "")
-                newAttrNode.InnerText = "id" & CStr(i)
+                newAttrNode.InnerText = "id" & CStr(instance)
                 newnode.Attributes.Append(newAttrNode)
 
                 For i = 0 To afld.GetUpperBound(0)
@@ -1088,6 +1089,7 @@ Public Class RemoteAudit
                 Next
 
                 DocNode.AppendChild(newnode)
+                instance = instance + 1
                 ' Each instance is disposed as soon as its row is written. The Finally block
                 ' disposes the last one again and then the searcher.
                 mobj.Dispose()
@@ -1247,7 +1249,7 @@ Public Class RemoteAudit
                 ' Otherwise use output name list same as input list
                 alst = FieldList.Split(New Char() {","c})
             End If
-            Dim i As Integer, tname As String
+            Dim i As Integer, tname As String, instance As Integer = 0
 
             ' An empty OutputName keeps the WMI class name as the element name. A non-empty one,
             ' such as Win32_NetInfo, renames every row.
@@ -1270,7 +1272,7 @@ Public Class RemoteAudit
                 props = mobj.Properties
                 newnode = m_XmlDoc.CreateNode(XmlNodeType.Element, tname, "")
                 newAttrNode = m_XmlDoc.CreateNode(XmlNodeType.Attribute, "id", "")
-                newAttrNode.InnerText = "id" & CStr(i)
+                newAttrNode.InnerText = "id" & CStr(instance)
                 newnode.Attributes.Append(newAttrNode)
 
                 For i = 0 To afld.GetUpperBound(0)
@@ -1287,6 +1289,7 @@ Public Class RemoteAudit
                 Next
 
                 DocNode.AppendChild(newnode)
+                instance = instance + 1
                 mobj.Dispose()
             Next
             ' Reached only when the enumeration finished. Zero instances still return True, so
@@ -1380,11 +1383,11 @@ Public Class RemoteAudit
 
                     ' The four values are reset for every key. This stops values from the previous
                     ' package from appearing on a key that lacks them.
+                    DisplayName = Nothing
+                    DisplayVersion = Nothing
+                    Publisher = Nothing
+                    InstalledOn = Nothing
                     If WMIRR.SetHiveAndSubKey(Microsoft.Win32.RegistryHive.LocalMachine, RegBaseKey & "\" & CurrentKey) Then
-                        DisplayName = Nothing
-                        DisplayVersion = Nothing
-                        Publisher = Nothing
-                        InstalledOn = Nothing
                         Try
                             re = WMIRR.GetSubKeyValue("SystemComponent")
                             ' WMIRegAccess returns DWORD values as hex text, so only an absent
@@ -1622,6 +1625,8 @@ Public Class RemoteAudit
                     HorizontalResolution = Utils.DecodeWMIValue(pd)
                     pd = props("VerticalResolution")
                     VerticalResolution = Utils.DecodeWMIValue(pd)
+                    MaxH = CInt(HorizontalResolution)
+                    MaxV = CInt(VerticalResolution)
                 Else
                     If NumberOfColors = MaxBitsPerPixel Then
                         ' Compare Horizontal and Vertical for higher resolution
