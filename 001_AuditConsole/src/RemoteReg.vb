@@ -48,7 +48,7 @@ Public Class RemoteReg
 
     Public Function CloseRemoteReg() As Integer
         Dim ResultCode As Integer = 0
-        If m_RemoteSystem <> Nothing Then
+        If m_RemoteSystem IsNot Nothing Then
             Trace.WriteLine(cMyClass + "CloseRemoteReg '" + m_RemoteSystem + "'")
             If m_hKey <> 0 Then
                 ResultCode = RegCloseKey(m_hKey)
@@ -66,7 +66,7 @@ Public Class RemoteReg
         Dim ResultCode As Integer = -1
         Dim hSubkey As Integer
         Value = Nothing
-        If m_RemoteSystem = Nothing Then
+        If m_RemoteSystem Is Nothing Then
             Return ResultCode
         End If
 
@@ -108,7 +108,7 @@ Public Class RemoteReg
         Dim AL As ArrayList = New ArrayList
         Dim SKeys As String()
 
-        If m_RemoteSystem = Nothing Then
+        If m_RemoteSystem Is Nothing Then
             ErrorMess = "Remote system name not set"
             Return Nothing
         End If
@@ -126,13 +126,13 @@ Public Class RemoteReg
         ' Loop through to get all of the keys.  Buffers are initially set to 255.
         Dim strKey As String = New String(CChar(" "), 255)
         Do
-            ' Only an ERROR_MORE_DATA result records a name and moves to the next index;
+            ' Only an ERROR_SUCCESS or ERROR_MORE_DATA result records a name and moves to the next index;
             ' ERROR_NO_MORE_ITEMS or any other code ends the loop, and the names already collected
             ' are still returned.
             ResultCode = RegEnumKeyEx(hSubkey, Index, strKey, "255", 0, "0", 0, LastWrite)
             If ResultCode = ERROR_NO_MORE_ITEMS Then
                 Exit Do
-            ElseIf ResultCode = ERROR_MORE_DATA Then
+            ElseIf ResultCode = ERROR_SUCCESS OrElse ResultCode = ERROR_MORE_DATA Then
                 strName = RemoveNullInString(strKey)
                 Trace.WriteLine(cMyClass + "GetSubKeyNames [" & Index & "] " & strName)
                 AL.Add(New String(CType(strName, Char())))
@@ -141,7 +141,7 @@ Public Class RemoteReg
                 Trace.WriteLine(cMyClass + "GetSubKeyNames Error (" & ResultCode & ") " & API.ErrorMessage(ResultCode))
                 Exit Do
             End If
-        Loop While ResultCode = ERROR_MORE_DATA
+        Loop While ResultCode = ERROR_SUCCESS OrElse ResultCode = ERROR_MORE_DATA
         Call RegCloseKey(hSubkey)
         SKeys = CType(Array.CreateInstance(GetType(String), AL.Count), String())
         For Index = 0 To AL.Count - 1
@@ -151,13 +151,13 @@ Public Class RemoteReg
     End Function
 
     ''' <summary>
-    ''' Returns the part of StrIn before its first null character; for example "abc" followed by a
-    ''' null and trailing spaces gives "abc".
+    ''' Returns the part of StrIn before its first null character, or all of StrIn when it has
+    ''' none; for example "abc" followed by a null and trailing spaces gives "abc".
     ''' </summary>
     Public Function RemoveNullInString(ByVal StrIn As String) As String
         Dim CharIn As Char
         Dim I As Integer
-        Dim StrOut As String = "" ' Initialize the return value.
+        Dim StrOut As String = StrIn ' Initialize the return value.
 
         For I = 0 To StrIn.Length - 1
             ' Read characters from the original string one at a time.
