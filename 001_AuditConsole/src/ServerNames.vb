@@ -147,6 +147,7 @@ Public Class ServerNames
                 Trace.WriteLine(cMyClass + "BeginProcessing Trying '" + strLDAP + "'")
 
                 d = New DirectoryEntry(strLDAP)
+                Using d
 
                 ' If a user id and password has been provided, then use this
                 strLDAP = UserSettings.Option_ADUserName
@@ -172,8 +173,10 @@ Public Class ServerNames
                 ' The filter finds all the children of our domain entry that have
                 ' an objectClass of computer (i.e. all computers).
                 searcher = New DirectorySearcher(d)
+                Using searcher
                 searcher.Filter = "(objectClass=computer)"
-                For Each result In searcher.FindAll
+                Using results As SearchResultCollection = searcher.FindAll
+                For Each result In results
                     Try
                         ' A name such as "CN=PC01" is lowercased and stripped of "cn=", giving
                         ' "pc01".
@@ -204,6 +207,9 @@ Public Class ServerNames
                         Trace.WriteLine(cMyClass + "BeginProcessing Err (FindAll) " + ex.Message)
                     End Try
                 Next
+                End Using
+                End Using
+                End Using
             End If
         Catch ex As Exception
             ' Any failure in binding to or searching Active Directory is only traced, and the IP
@@ -237,8 +243,8 @@ Public Class ServerNames
                     Else
                         'Try to ping the returned addresses, if successfull add to list of computers
                         nu = New NetworkUtils
-                        ' StartIP is advanced one address at a time by IncArray until its bytes
-                        ' match EndIP; every address that answers a ping is added with "IP
+                        ' StartIP is advanced one address at a time by IncArray until it passes
+                        ' EndIP; every address that answers a ping is added with "IP
                         ' Address" as its domain.
                         Do While Utils.CompareByteArray(StartIP, EndIP) = False
                             ip = System.Net.IPAddress.Parse(Utils.BytesToIPAddress(StartIP))
