@@ -1087,8 +1087,9 @@ Module Utils
 		Try
 			Dim ConnectionString As String = ("Provider='SQLOLEDB';Data Source='" & SystemInformation.ComputerName & "\galnoFen';Initial Catalog='GALNOFENSQL';user id=sa;password=YOUR_PASSWORD;")
 			Dim oleDBConnection As New System.Data.OleDb.OleDbConnection(ConnectionString)
-			' Only whether Open succeeds counts. The connection is never closed here.
+			' Only whether Open succeeds counts. The connection is closed straight after.
 			oleDBConnection.Open()
+			oleDBConnection.Close()
 			Trace.WriteLine("Utils.CheckForMSDE MSDE Open")
 			DBFound = True
 		Catch ex As Exception
@@ -2573,6 +2574,7 @@ Module Utils
 					' value. The last one that changes the value wins.
 					For Each DR In DRs
 
+						NewValue = Value
 						If DR.IsNull("Operation") Then
 							Operation = ""
 						Else
@@ -3801,6 +3803,7 @@ Module Utils
 			Dim key As Microsoft.Win32.RegistryKey = Registry.LocalMachine.OpenSubKey(keyPath)
 			If key Is Nothing Then Exit Try
 			result = CStr(key.GetValue(valueName))
+			key.Close()
 		Catch ex As Exception
 			Trace.WriteLine("Utils.GetRegValue Err " & ex.Message)
 		End Try
