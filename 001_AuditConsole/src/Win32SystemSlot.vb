@@ -324,13 +324,14 @@ Public Class Win32SystemSlot
         ' ToString gives the member name, such as "PCI". GetField finds the public static field of
         ' that name, which carries the attributes.
         Dim fInfo As Reflection.FieldInfo = [cType].GetField(cEnum.ToString)
+        If fInfo Is Nothing Then Return "Not Recognised"
         ' Passing False does not search inherited attributes. Each member's own single
         ' DescriptionAttribute is the one returned.
         Dim cAttributes() As ComponentModel.DescriptionAttribute = _
             fInfo.GetCustomAttributes(GetType( _
             ComponentModel.DescriptionAttribute), False)
         ' The first attribute's text is returned, such as "PCI" for code 43. "Not Recognised"
-        ' comes back only when the member found has no DescriptionAttribute.
+        ' comes back when no member has the code or the member found has no DescriptionAttribute.
         If Not cAttributes Is Nothing AndAlso cAttributes.Length > 0 Then
             Return cAttributes(0).Description
         Else
@@ -349,6 +350,7 @@ Public Class Win32SystemSlot
             CType(value, Win32SystemSlotCurrentUsage)
         Dim [cType] As Type = cEnum.GetType
         Dim fInfo As Reflection.FieldInfo = [cType].GetField(cEnum.ToString)
+        If fInfo Is Nothing Then Return "Not Recognised"
         Dim cAttributes() As ComponentModel.DescriptionAttribute = _
             fInfo.GetCustomAttributes(GetType( _
             ComponentModel.DescriptionAttribute), False)
