@@ -85,7 +85,9 @@ Public Class frmAddAssetsToGroup
                 frmLoadDBSchema.ShowDialog()
 
                 ' On Cancel this form is closed, yet the help text below is still set.
-                If frmLoadDBSchema.DialogResult = Windows.Forms.DialogResult.Cancel Then Me.Close()
+                Dim bCancelled As Boolean = (frmLoadDBSchema.DialogResult = Windows.Forms.DialogResult.Cancel)
+                frmLoadDBSchema.Dispose()
+                If bCancelled Then Me.Close()
 
                 Me.StatusBar1.Text = ""
                 Me.UltraLabel1.Text = "1. To select the assets to add to a group click Add." & ControlChars.CrLf & "2. Select one or more field names from the list, select an Operator (e.g. LIKE) and a FieldValue." & ControlChars.CrLf & ControlChars.CrLf & _
