@@ -139,6 +139,7 @@ Public Class frmAddComputer
             ' Both outcomes are reported modally over this dialog, which stays open for further
             ' entries.
             f.ShowDialog(Me)
+            f.Dispose()
 
         Catch ex As Exception
             LogError(cMyClass & "btnClose_Click", ex, False)
@@ -174,8 +175,7 @@ Public Class frmAddComputer
     End Sub
 
     Private Sub txtAssetID_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtAssetID.ValueChanged
-        ' TextLength counts untrimmed text, so an ID of "   " enables OK even though AssetID then
-        ' returns an empty string.
-        Me.btnOK.Enabled = Me.txtAssetID.TextLength > 0
+        ' The trimmed text is tested, so an ID of "   " leaves OK disabled.
+        Me.btnOK.Enabled = Me.txtAssetID.Text.Trim().Length > 0
     End Sub
 End Class
