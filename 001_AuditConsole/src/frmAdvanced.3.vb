@@ -135,6 +135,7 @@ Partial Public Class frmAdvanced
                 msg.Text = "Track Files"
                 msg.Message = "A maximum of 8 files !!"
                 msg.ShowDialog(Me)
+                msg.Dispose()
                 Exit Sub
             End If
             ' Single quotes are doubled for the DataTable.Select expression syntax. For example,
@@ -237,6 +238,7 @@ Partial Public Class frmAdvanced
                 msg.Text = "Capture Files"
                 msg.Message = "A maximum of 8 files !!"
                 msg.ShowDialog(Me)
+                msg.Dispose()
                 Exit Sub
             End If
             Dim dRows() As DataRow
