@@ -151,9 +151,8 @@ Partial Public Class frmAdvanced
         ' SaveUserSettings later reads. It runs again after a reset, so every table and list is
         ' created or cleared here first.
         txtLogFilePath.Text = UserSettings.Agent_LogFilePath
-        ' The box is set only when the setting is true. A false setting leaves the box in whatever
-        ' state it already had.
-        If UserSettings.Agent_GenerateLog = True Then chkGenerateLog.Checked = True
+        ' The box follows the setting, so a false setting clears it.
+        chkGenerateLog.Checked = UserSettings.Agent_GenerateLog
         txtRetryAttempts.Text = CStr(UserSettings.Agent_RetryAttempts)
         txtTimeout.Text = CStr(UserSettings.Agent_RetryTimeOut)
         ' The track and capture editors are enabled here only when m_FullFileScan is set. Nothing
@@ -223,6 +222,7 @@ Partial Public Class frmAdvanced
 
                     strCapType = ""
                     strCapLoc = ""
+                    eCapType = Agent.FileCaptureTypes.Root
                     ' A missing or non-numeric type entry raises here and is ignored, leaving the
                     ' location empty. The Select below then settles the type.
                     Try
@@ -618,8 +618,8 @@ Partial Public Class frmAdvanced
             Me.btnAddRemoteRegKey.Enabled = False
             Me.btnDeleteRemoteRegKey.Enabled = False
 
-            ' Add depends only on dtRegKeys existing, not on the collect-keys checkbox.
-            If dtRegKeys IsNot Nothing Then
+            ' Add depends on dtRegKeys existing and on the collect-keys checkbox.
+            If dtRegKeys IsNot Nothing AndAlso chkCollectRemoteAuditRegistryKeysData.Checked Then
                 Me.btnAddRemoteRegKey.Enabled = True
 
                 ' Delete needs an active row with a non-negative index. This matches the row

@@ -74,6 +74,7 @@ Public Class AgentTests
         Answers.Answer(Sub() result = wizard.ShowDialog(),
                        Answers.With(Of frmAdvanced)(Sub(a)
                                                         ShowKeysTab(a)
+                                                        a.chkCollectRemoteAuditRegistryKeysData.Checked = True
                                                         a.btnAddRemoteRegKey.PerformClick()
                                                         Answers.TypeInCell(a.ugdRemoteAuditRegistryKeys, 0, 1, "SOFTWARE\galnoFen")
                                                         ' The key's value is left empty.
