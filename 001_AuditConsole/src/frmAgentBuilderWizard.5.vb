@@ -399,7 +399,7 @@ Partial Public Class frmAgentBuilderWizard
                 Dim IdxStr As String = UserSettings.Agent_TrackFile
                 ' Tracked files are kept in UserSettings as one semicolon-joined string. Empty
                 ' entries, such as the one after a trailing ";", are skipped, so "a;b;" stores two
-                ' files at positions 0 and 1. The count is still taken from the split length.
+                ' files at positions 0 and 1. The count is the number of files stored.
                 Dim tmpArray() As String = IdxStr.Split(";")
 
                 Dim td As String
@@ -412,7 +412,7 @@ Partial Public Class frmAgentBuilderWizard
                         RowCount = RowCount + 1
                     End If
                 Next
-                m_agent.NumTrackedFiles = tmpArray.Length
+                m_agent.NumTrackedFiles = RowCount
 
                 Dim CapIdxStr As String = UserSettings.Agent_CaptureFile
                 Dim CapTypeStr As String = UserSettings.Agent_CaptureType
@@ -432,7 +432,7 @@ Partial Public Class frmAgentBuilderWizard
                         RowCount = RowCount + 1
                     End If
                 Next
-                m_agent.NumCapturedFiles = CapFileArray.Length
+                m_agent.NumCapturedFiles = RowCount
 
             Catch ex As Exception
                 ' A failure while loading tracked or captured files is logged and the build
