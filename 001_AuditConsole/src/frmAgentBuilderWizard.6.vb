@@ -194,6 +194,7 @@ Partial Public Class frmAgentBuilderWizard
                     frmMessage.Text = "Failed to save agent profile"
                     frmMessage.Message = strError
                     frmMessage.ShowDialog(Me)
+                    frmMessage.Dispose()
                 End If
             End If
         Catch ex As Exception
@@ -236,6 +237,8 @@ Partial Public Class frmAgentBuilderWizard
                 frmMessage.Text = "Failed to load"
                 frmMessage.Message = strError
                 frmMessage.ShowDialog(Me)
+                frmMessage.Dispose()
+                Exit Sub
             End If
 
             ' The loaded tables are applied to the form, and the wizard then goes back to its
@@ -516,9 +519,9 @@ Partial Public Class frmAgentBuilderWizard
                 ' A new page can be added only while the current page holds at least one field, so
                 ' an empty page can never be followed by another one.
                 btnAddPage.Enabled = grdSelectedFields.Rows.Count > 0
-                If grdPages.Rows.Count > 0 Then
-                    ' Whenever the questionnaire is on and pages exist, the first page row is
-                    ' marked selected, so the page-dependent checks below see a selection.
+                If grdPages.Rows.Count > 0 AndAlso grdPages.Selected.Rows.Count = 0 Then
+                    ' When the questionnaire is on, pages exist and none is selected, the first
+                    ' page row is marked selected, so the page-dependent checks below see a selection.
                     grdPages.Rows(0).Selected = True
                 End If
 
@@ -642,7 +645,7 @@ Partial Public Class frmAgentBuilderWizard
                     End If
                     intPageNo = intPageNo + 1
                 Loop While intPageNo <= cMaxQuestionnairePages
-                If intPageNo = cMaxQuestionnairePages Then
+                If intPageNo > cMaxQuestionnairePages Then
                     Exit Sub
                 End If
                 ' MAX over an empty table returns DBNull rather than an Integer, so the type check
@@ -659,7 +662,7 @@ Partial Public Class frmAgentBuilderWizard
                 m_dtPages.Rows.Add(rowNew)
                 ' Add new page to grid, then scroll to it and select it
                 For i = 0 To grdPages.Rows.Count - 1
-                    If grdPages.Rows(i).Cells(0).Text = CStr(intPageNo) Then
+                    If grdPages.Rows(i).Cells(0).Text = CStr(intMaxPageNo + 1) Then
 
                         grdPages.Selected.Rows.Clear()
                         grdPages.Rows(i).Selected = True
@@ -715,11 +718,10 @@ Partial Public Class frmAgentBuilderWizard
                 If intRowIndex > 0 Then
                     intRowIndex = intRowIndex - 1
                 End If
-                grdPages.Rows(intRowIndex).Selected = True
-                ' Set after the selection above, so the flag lets the next selection change
-                ' through grdPages_BeforeSelectChange once, such as the row-0 selection that
-                ' EnableQuestionnaireButtons makes.
+                ' Set before the selection below, so the flag lets that selection change
+                ' through grdPages_BeforeSelectChange once.
                 m_PageDeleted = True
+                grdPages.Rows(intRowIndex).Selected = True
                 EnableQuestionnaireButtons()
             End If
 
