@@ -33,9 +33,12 @@ Partial Public Class frmAgentBuilderWizard
             ' exactly the values the remove code writes to mark a field as unassigned.
             If nPageRef > 0 AndAlso sPageRef.Length > 0 AndAlso grdAvailableFields.Selected.Rows.Count > 0 Then
                 nIndex = grdAvailableFields.Selected.Rows(0).Index
-                ' New fields go to the end of the page: with three fields already on it,
-                ' FieldOrder becomes 4.
-                Dim nMaxOrder As Integer = 1 + m_dvSelectedFields.Count
+                ' New fields go to the end of the page: FieldOrder becomes one more than the
+                ' highest order already on it.
+                Dim nMaxOrder As Integer = 1
+                For Each dvSel As DataRowView In m_dvSelectedFields
+                    If Not dvSel.Row.IsNull("FieldOrder") Then nMaxOrder = Math.Max(nMaxOrder, CType(dvSel("FieldOrder"), Integer) + 1)
+                Next
                 Dim dv As DataRowView = CType(m_dvAvailableFields(nIndex), DataRowView)
                 Dim nFieldID As Integer = CType(dv("FieldID"), Integer)
 
@@ -99,9 +102,12 @@ Partial Public Class frmAgentBuilderWizard
                     ' Stops early when the available list runs out.
                     If grdAvailableFields.Rows.Count = 0 Then Exit For
 
-                    ' FieldOrder counts up as the selected view grows, giving 5, 6 and 7 when four
-                    ' fields were already on the page.
-                    nMaxOrder = 1 + m_dvSelectedFields.Count
+                    ' FieldOrder is one more than the highest order already on the page, so it
+                    ' counts up as the selected view grows.
+                    nMaxOrder = 1
+                    For Each dvSel As DataRowView In m_dvSelectedFields
+                        If Not dvSel.Row.IsNull("FieldOrder") Then nMaxOrder = Math.Max(nMaxOrder, CType(dvSel("FieldOrder"), Integer) + 1)
+                    Next
                     ' Always takes the first available row. Once its PageNo and PageName are set
                     ' it leaves the available view, and the next row moves up to index 0.
                     dv = CType(m_dvAvailableFields(0), DataRowView)
@@ -134,6 +140,7 @@ Partial Public Class frmAgentBuilderWizard
         f.Text = "User questionnaire"
         f.Message = "Maximum of 10 fields per page is allowed. To add further fields please create a new page."
         f.ShowDialog(Me)
+        f.Dispose()
     End Sub
 
     Private Sub btnRemoveField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveField.Click
@@ -218,6 +225,7 @@ Partial Public Class frmAgentBuilderWizard
                     drRow("PageName") = sPageName
                 Next
             End If
+            f.Dispose()
 
         Catch ex As Exception
             Utils.LogError(NameOf(frmAgentBuilderWizard) & "." & NameOf(RePagePage), ex, False)
@@ -641,6 +649,7 @@ Partial Public Class frmAgentBuilderWizard
                     End If
                 Next
             End If
+            f.Dispose()
 
         Catch ex As Exception
             Utils.LogError(NameOf(frmAgentBuilderWizard) & "." & NameOf(FieldProperties), ex, False)
