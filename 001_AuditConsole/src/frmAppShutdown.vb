@@ -40,6 +40,7 @@ Public Class frmAppShutdown
         Trace.WriteLine("frmAppShutdown.Timer1_Elapsed")
         If Not AutoLoader.IsLoadingAsset Then
             Trace.WriteLine("frmAppShutdown.Timer1_Elapsed load complete")
+            Me.Timer1.Enabled = False
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Hide()
         End If
