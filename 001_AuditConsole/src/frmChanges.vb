@@ -115,7 +115,9 @@ Public Class frmChanges
             schema.db = db
             schema.ShowDialog()
             ' Cancelling the schema load closes this dialog as well.
-            If schema.DialogResult = Windows.Forms.DialogResult.Cancel Then
+            Dim schemaResult As DialogResult = schema.DialogResult
+            schema.Dispose()
+            If schemaResult = Windows.Forms.DialogResult.Cancel Then
                 Me.Close()
             End If
         End If
@@ -636,6 +638,9 @@ Public Class frmChanges
                     End If
                 End Try
             Next
+            If errorCount > 0 Then
+                MessageBox.Show(Me, CStr(errorCount) & " change(s) could not be saved.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            End If
         Catch ex As Exception
             LogError("frmChanges.btnOK_Click", ex, False)
         End Try

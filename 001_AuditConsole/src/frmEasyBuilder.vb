@@ -85,7 +85,9 @@ Public Class frmEasyBuilder
 
                 ' Cancelling the schema load closes this form, but execution still continues to
                 ' the status-text lines below.
-                If objfrmLoadDBSchema.DialogResult = DialogResult.Cancel Then
+                Dim schemaResult As DialogResult = objfrmLoadDBSchema.DialogResult
+                objfrmLoadDBSchema.Dispose()
+                If schemaResult = DialogResult.Cancel Then
                     Me.Close()
                 End If
                 If lstTableFieldNames.Items.Count = 0 Then

@@ -151,7 +151,9 @@ Public Class frmTableFieldMapper
             ' Run form as modal
             vForm.ShowDialog()
             ' If data refresh was stopped then close the display
-            If vForm.DialogResult = DialogResult.Cancel Then
+            Dim vResult As DialogResult = vForm.DialogResult
+            vForm.Dispose()
+            If vResult = DialogResult.Cancel Then
                 ' Close form
                 Me.Close()
             End If
