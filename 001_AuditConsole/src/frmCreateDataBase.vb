@@ -57,7 +57,7 @@ Partial Public Class frmCreateDataBase
 			Return m_FirstTime
 		End Get
 		Set(ByVal Value As Boolean)
-			m_FirstTime = True
+			m_FirstTime = Value
 		End Set
 	End Property
 
