@@ -31,6 +31,11 @@ Public Class frmDownloadFile
     End Sub
 
     Private Sub DownloadFileCallback(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
+        If e.Error IsNot Nothing OrElse e.Cancelled Then
+            Me.DialogResult = System.Windows.Forms.DialogResult.Abort
+        Else
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
+        End If
         Me.Close()
     End Sub
 

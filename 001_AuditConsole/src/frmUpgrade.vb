@@ -100,8 +100,7 @@ Public Class frmUpgrade
             Dim dl As New frmDownloadFile
             dl.FileName = Path.GetFileName(SetupFile)
             dl.FilePath = SetupFile
-            dl.ShowDialog(Me)
-            If Not File.Exists(SetupFile) OrElse New FileInfo(SetupFile).Length = 0 Then
+            If dl.ShowDialog(Me) <> DialogResult.OK OrElse Not File.Exists(SetupFile) OrElse New FileInfo(SetupFile).Length = 0 Then
                 MessageBox.Show("The upgrade could not be downloaded", "galnoFen Upgrade", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
             End If
