@@ -405,9 +405,9 @@ Public Class frmEasyBuilder
                         For Each dbrow As DataRow In m_dbWhere.Rows
                             dbValue = CStr(dbrow.Item(0))
                             operatorValue = CStr(dbrow.Item(1))
-                            ' Single quotes are removed from the value for every data type before
-                            ' it is used.
-                            dataText = CStr(dbrow.Item(2)).Replace("'", "")
+                            ' The value is taken as entered; string values have their single
+                            ' quotes doubled below.
+                            dataText = CStr(dbrow.Item(2))
                             dataType = CType(CInt(dbrow.Item(3)), DBAccess.Data_Types)
                             Dim TableAndFieldName As String()
                             TableAndFieldName = dbValue.Split(CChar("."))
