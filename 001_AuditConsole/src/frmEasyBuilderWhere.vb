@@ -247,6 +247,8 @@ Public Class frmEasyBuilderWhere
 					End If
 				End If
 
+				frm.Dispose()
+
 				e.Cancel = True
 				' Commits the picked values to the DataTable so AllFieldsHaveValues sees them when
 				' the form is next activated.
@@ -467,10 +469,10 @@ Public Class frmEasyBuilderWhere
 			' Filtering depends on the active row's stored type; rows of date or string type
 			' accept every key.
 			Select Case CType(UltraGrid1.Rows(iActive).Cells(3).Value, DBAccess.Data_Types)
-				' For Int16 and Int32 only digits pass; every other character, control characters
-				' included, is marked handled and never reaches the cell.
+				' For Int16 and Int32 only digits and control keys pass; every other character is
+				' marked handled and never reaches the cell.
 				Case DBAccess.Data_Types.typeInt16, DBAccess.Data_Types.typeInt32
-					If Char.IsDigit(e.KeyChar) Then
+					If Char.IsDigit(e.KeyChar) Or Char.IsControl(e.KeyChar) Then
 						e.Handled = False
 					Else
 						e.Handled = True
