@@ -151,7 +151,10 @@ Partial Public Class frmGenerateReport
         Trace.WriteLine("frmGenerateReport.btnCancel_Click")
         Try
             m_ThreadAbort = True
-            m_AssetToXML.Abort = True
+            Dim gen As AssetToXML = m_AssetToXML
+            If gen IsNot Nothing Then
+                gen.Abort = True
+            End If
             btnCancel.Enabled = False
         Catch ex As Exception
             Utils.LogError("frmGenerateReport.btnCancel_Click", ex, False)
@@ -178,8 +181,8 @@ Partial Public Class frmGenerateReport
     ''' <summary>
     ''' Completion callback from AssetToXML. A non-empty Status ends with Cancel; otherwise the
     ''' report text is kept, the temporary XML is loaded into memory and transformed into the HTML
-    ''' file, and OK is set unless the user cancelled meanwhile. An exception is only logged, with
-    ''' no result set here.
+    ''' file, and OK is set unless the user cancelled meanwhile. An exception is logged and ends
+    ''' with Cancel.
     ''' </summary>
     Private Sub AssetToXMLComplete(ByVal Status As String)
         Trace.WriteLine("frmGenerateReport.AssetToXMLComplete " & Status)
@@ -223,6 +226,7 @@ Partial Public Class frmGenerateReport
             SetResultCodePlusHide(DialogResult.OK)
         Catch ex As Exception
             Utils.LogError("frmGenerateReport.AssetToXMLComplete", ex, False)
+            SetResultCodePlusHide(DialogResult.Cancel)
         End Try
 
     End Sub
