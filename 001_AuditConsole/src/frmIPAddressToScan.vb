@@ -219,9 +219,8 @@ Public Class frmIPAddressToScan
                 ' have the same order.
                 Dim rownum As Integer = UltraGrid1.Selected.Rows(0).Index
                 btnRemove.Enabled = False
-                ' Delete marks the row as Deleted in the DataTable instead of taking it out of
-                ' Rows.
-                m_dtNetworkScanList.Rows(rownum).Delete()
+                ' RemoveAt takes the row out of Rows, so later grid indices still match the table.
+                m_dtNetworkScanList.Rows.RemoveAt(rownum)
             End If
         Catch ex As Exception
             Utils.LogError("frmIPAddressToScan.btnRemove_Click", ex, False)
