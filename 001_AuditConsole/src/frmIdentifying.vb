@@ -152,8 +152,10 @@ Public Class frmIdentifying
 
             ' Runs last, so an exception anywhere above skips it and leaves m_DummyAID at -1.
             m_DummyAID = Utils.GetOrAddSWPackage(db, cDummyManufacture, cDummyPackageName, cDummyMajorVersion, cDummyMinorVersion, 0, Nothing)
+            If m_DummyAID < 0 Then btnUpdate.Enabled = False
         Catch ex As Exception
             Utils.LogError(cMyClass & "frmIdentifying_Load", ex, False)
+            btnUpdate.Enabled = False
         End Try
     End Sub
 
@@ -362,7 +364,7 @@ Public Class frmIdentifying
             ' non-identifying mode, just flips the value.
             If m_Identifying And Not (booNewVal) Then
                 Dim iNewPkgID As Integer
-                Dim frm As New frmAddSoftwareDictionaryRecord
+                Using frm As New frmAddSoftwareDictionaryRecord
                 frm.db = db
                 frm.ShowDialog()
                 If frm.DialogResult = DialogResult.OK Then
@@ -372,6 +374,7 @@ Public Class frmIdentifying
                     iNewPkgID = Utils.GetOrAddSWPackage(db, frm.Manufacture, frm.PackageName, frm.MajorVersion, frm.MinorVersion, frm.ProtectedPackage, Nothing)
                     UltraGrid1.Rows(iOldRow).Cells(9).Value = iNewPkgID
                 End If
+                End Using
             Else
                 UltraGrid1.Rows(iOldRow).Cells(0).Value = Not (booNewVal)
             End If
