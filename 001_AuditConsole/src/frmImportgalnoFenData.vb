@@ -30,7 +30,7 @@ Public Class frmImportgalnoFenData
     Private Sub btnSelectDatabase_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSelectDatabase.Click
         Trace.WriteLine(cMyClass & "btnSelectDatabase_Click")
         Dim dlgResult As DialogResult
-        Dim frmOpenDB As frmOpenDatabase
+        Dim frmOpenDB As frmOpenDatabase = Nothing
         Dim dir As String
 
         Try
@@ -85,15 +85,15 @@ Public Class frmImportgalnoFenData
                         lblDataSource1.Text = "Microsoft SQL Server"
                         lblDataSource2.Text = "Data Source='" & frmOpenDB.SQLServerName & "' Initial Catalog='" & frmOpenDB.SQLDatabaseName & "'"
                         connectionString = "Provider='SQLOLEDB';" & _
-                               "Data Source='" & frmOpenDB.SQLServerName & "';" & _
-                                  "Initial Catalog='" & frmOpenDB.SQLDatabaseName & "';"
+                               "Data Source='" & frmOpenDB.SQLServerName.Replace("'", "''") & "';" & _
+                                  "Initial Catalog='" & frmOpenDB.SQLDatabaseName.Replace("'", "''") & "';"
 
                         ' Integrated security uses the current Windows account. Otherwise the user
                         ' name and the password, passed through Utils.EnDeCrypt, are added.
                         If frmOpenDB.SQLSecurityToUse = frmOpenDatabase.SQLSecurityMode.Integrated Then
                             connectionString &= "integrated security=SSPI;"
                         Else
-                            connectionString &= "user id=" & frmOpenDB.SQLUserName & ";"
+                            connectionString &= "user id='" & frmOpenDB.SQLUserName.Replace("'", "''") & "';"
                             connectionString &= "password=" & Utils.EnDeCrypt(frmOpenDB.SQLPassword) & ";"
                         End If
 
@@ -119,6 +119,10 @@ Public Class frmImportgalnoFenData
         Catch ex As Exception
             ' Any failure is logged and swallowed, and the dialog stays open for another attempt.
             Utils.LogError(cMyClass & "btnSelectDatabase_Click", ex, False)
+        Finally
+            If Not frmOpenDB Is Nothing Then
+                frmOpenDB.Dispose()
+            End If
         End Try
     End Sub
 

@@ -371,7 +371,7 @@ Partial Public Class frmMain
                                 ConnectionString = "Provider='Microsoft.Jet.OLEDB.4.0';Data Source='" & jf.Replace("'", "''") & "';User ID=Admin;Password=;"
                                 ConnectionStringForDBVer = ConnectionString
                             Case frmOpenDatabase.dbType.SQL
-                                ConnectionString = "Provider='SQLOLEDB';Data Source='" & dlg.SQLServerName & "';Initial Catalog='" & dlg.SQLDatabaseName & "';"
+                                ConnectionString = "Provider='SQLOLEDB';Data Source='" & dlg.SQLServerName.Replace("'", "''") & "';Initial Catalog='" & dlg.SQLDatabaseName.Replace("'", "''") & "';"
                                 ' Integrated security appends SSPI and nothing else, so both
                                 ' strings stay equal.
                                 If dlg.SQLSecurityToUse = frmOpenDatabase.SQLSecurityMode.Integrated Then
@@ -380,7 +380,7 @@ Partial Public Class frmMain
                                 Else
                                     ' The user id is appended before the strings split, so both
                                     ' share it. Only the password part differs between them.
-                                    ConnectionString &= "user id=" & dlg.SQLUserName & ";"
+                                    ConnectionString &= "user id='" & dlg.SQLUserName.Replace("'", "''") & "';"
                                     ConnectionStringForDBVer = ConnectionString
                                     ConnectionString &= "password=" & EnDeCrypt(dlg.SQLPassword) & ";"
                                     ConnectionStringForDBVer &= "password=" & dlg.SQLPassword & ";"
@@ -1336,12 +1336,12 @@ ByeBye:
                     frmDBCreate.JetFileName = jf
                     frmDBCreate.Connection = ConnectionString
                 Case frmOpenDatabase.dbType.SQL
-                    ConnectionString = "Provider='SQLOLEDB';Data Source='" & dlg.SQLServerName & "';Initial Catalog='" & dlg.SQLDatabaseName & "';"
+                    ConnectionString = "Provider='SQLOLEDB';Data Source='" & dlg.SQLServerName.Replace("'", "''") & "';Initial Catalog='" & dlg.SQLDatabaseName.Replace("'", "''") & "';"
                     If dlg.SQLSecurityToUse = frmOpenDatabase.SQLSecurityMode.Integrated Then
                         ConnectionString &= "integrated security=SSPI;"
                         frmDBCreate.Connection = ConnectionString
                     Else
-                        ConnectionString &= "user id=" & dlg.SQLUserName & ";"
+                        ConnectionString &= "user id='" & dlg.SQLUserName.Replace("'", "''") & "';"
                         frmDBCreate.Connection = ConnectionString & "password=" & dlg.SQLPassword & ";"
                         ConnectionString &= "password=" & EnDeCrypt(dlg.SQLPassword) & ";"
                     End If
