@@ -7,8 +7,8 @@ Imports system.threading
 ''' (m_RefreshInvFiles, m_CheckInvFiles, m_LoadInvFiles, m_StopRequested, m_threadShutdown) and
 ''' signal m_LoaderEvent. The thread acts on the flags in a fixed order on each pass and reports
 ''' back through Invoke-marshalled helpers and the LoadAsset events. The loader is a foreground
-''' thread whose loop only ends on m_threadShutdown, so Shutdown has to run before the process can
-''' exit.
+''' thread whose loop only ends on m_threadShutdown, so Shutdown or ShutdownDB has to run before
+''' the process can exit.
 ''' </summary>
 Public Class frmInventoryUpdate
 
@@ -58,7 +58,8 @@ Public Class frmInventoryUpdate
     ''' </summary>
     Private m_LoaderEvent As New AutoResetEvent(False)
     ''' <summary>
-    ''' When true, the loader thread leaves its loop at its next check. Only Shutdown sets it.
+    ''' When true, the loader thread leaves its loop at its next check. Only Shutdown and
+    ''' ShutdownDB set it.
     ''' </summary>
     Private m_threadShutdown As Boolean = False
     ''' <summary>
@@ -70,8 +71,9 @@ Public Class frmInventoryUpdate
     ' auto check variables
     Private m_Days As Integer
     ''' <summary>
-    ''' Parts of the scheduled import interval, read from UserSettings in Initialize and combined
-    ''' into a TimeSpan. For example, 0 days, 1 hour and 30 minutes give a 90 minute cadence.
+    ''' Parts of the scheduled import interval, read from UserSettings in Initialize and from the
+    ''' editors whenever auto mode is switched on, and combined into a TimeSpan. For example, 0
+    ''' days, 1 hour and 30 minutes give a 90 minute cadence.
     ''' </summary>
     Private m_Hours As Integer
     Private m_Minutes As Integer
@@ -233,13 +235,21 @@ Public Class frmInventoryUpdate
     End Property
 
     ''' <summary>
-    ''' Commits pending work and shuts the database down on the caller's thread so the application
-    ''' can exit. It runs only if the loader thread was created, and any exception is swallowed.
+    ''' Stops the loader thread and waits for it to leave, then commits pending work and shuts the
+    ''' database down so the application can exit. It runs only if the loader thread was created,
+    ''' and any exception is swallowed.
     ''' </summary>
     Public Sub ShutdownDB()
         Trace.WriteLine(cMyClass & "ShutdownDB Stopping db thread")
         If m_LoaderThread IsNot Nothing Then
             Try
+                ' let the loader thread finish its current file and leave before the db is closed
+                m_threadShutdown = True
+                m_LoaderEvent.Set()
+                While m_LoaderThread.IsAlive
+                    Application.DoEvents()
+                    Thread.Sleep(50)
+                End While
                 ' close db so that app can exit
                 If m_db IsNot Nothing Then
                     Trace.WriteLine(cMyClass & "ShutdownDB db shutdown")
@@ -605,6 +615,17 @@ Public Class frmInventoryUpdate
     End Sub
 
     ''' <summary>
+    ''' Enables the auto button on the UI thread, whichever thread calls it.
+    ''' </summary>
+    Private Sub EnableAutoButton()
+        If Me.InvokeRequired Then
+            Me.Invoke(New DelegateSubNoArgs(AddressOf EnableAutoButton))
+        Else
+            btnAutoOnOff.Enabled = True
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Completion callback given to the import LoadAsset. It clears the row's checkbox and marks
     ''' the row "Bad file" when the loader reports Result text. If the import log is on, it writes
     ''' an ImportHistory row. Finally it resets the status bar and progress bar for the next file.
@@ -729,6 +750,10 @@ Public Class frmInventoryUpdate
         Trace.WriteLine(cMyClass & "CheckInvComplete")
 
         Try
+            If Me.InvokeRequired Then
+                Me.Invoke(New DelegateSubNoArgs(AddressOf CheckInvComplete))
+                Return
+            End If
             If m_LoadAsset.Result.Length > 0 Then
                 Trace.WriteLine(cMyClass & "CheckInvComplete Err " & m_LoadAsset.Result)
                 UltraGrid1.Rows(m_Index).Cells(0).Value = False
@@ -946,6 +971,9 @@ Public Class frmInventoryUpdate
                 ' Example: with 0 days, 2 hours and 15 minutes set at 10:00, the first import is
                 ' due at 12:15. The loader thread compares this on each pass, and an idle thread
                 ' wakes every 15 seconds.
+                m_Days = txtDays.Value
+                m_Hours = txtHours.Value
+                m_Minutes = txtMinutes.Value
                 m_NextLoadTime = Now.Add(New TimeSpan(m_Days, m_Hours, m_Minutes, 0))
                 Trace.WriteLine(cMyClass & "AutoLoaderStateChanged Time to start set to '" & m_NextLoadTime.ToLongTimeString & "'")
                 m_AutoLoadRequired = True
@@ -1220,12 +1248,20 @@ skip:
                         m_LoadInvFiles = False
                         If Not m_AutoLoadRequired Then
                             EnableSelection()
-                            btnAutoOnOff.Enabled = True
+                            EnableAutoButton()
                             UpdatePanelText(UltraStatusBar1, "Status", "Complete")
                         End If
 
                     Catch ex As Exception
+                        ' drop the partly imported file; Close at the end of the pass would commit it
+                        m_db.RollBack()
                         Utils.LogError(cMyClass & "LoaderThread", ex, False)
+                        m_LoadInvFiles = False
+                        m_InvFileLoading = Nothing
+                        m_AssetLoadInProgress = False
+                        If Not m_AutoLoadRequired Then
+                            EnableSelection()
+                        End If
                     End Try
 skip1:
                     ' Reached after a normal run, a stop or an exception, so the Start and Stop
