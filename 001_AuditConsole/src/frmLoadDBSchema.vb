@@ -47,6 +47,10 @@ Partial Public Class frmLoadDBSchema
     ''' out.
     ''' </summary>
     Private m_IncludeWindowsSecurity As Boolean = True
+    ''' <summary>
+    ''' Set by Cancel; the worker thread stops adding nodes once it is true.
+    ''' </summary>
+    Private m_Cancelled As Boolean = False
 
     Public Sub New()
         MyBase.New()
@@ -123,6 +127,7 @@ Partial Public Class frmLoadDBSchema
             m_BuildTread = New Thread(AddressOf CreateSchemaTreeThread)
             m_BuildTread.Name = "Refresh Easy Builder"
             m_BuildTread.Priority = ThreadPriority.BelowNormal
+            m_BuildTread.IsBackground = True
             m_BuildTread.Start()
 
         Catch ex As Exception
@@ -153,7 +158,7 @@ Partial Public Class frmLoadDBSchema
     ''' <summary>
     ''' Reads the distinct asset types in alphabetical order and adds one root node per type, keyed
     ''' by its index ("0", "1", ...). It fills each root through AddNode and then closes the dialog
-    ''' with OK. If anything throws, the error is logged and the dialog result is left as it was.
+    ''' with OK. If anything throws, the error is logged and the dialog closes with Abort.
     ''' </summary>
     Private Sub CreateSchemaTreeThread()
 
@@ -168,7 +173,11 @@ Partial Public Class frmLoadDBSchema
 
             Trace.WriteLine(cMyClass & "CreateSchemaTreeThread Start")
 
-            Tree.Nodes.Clear()
+            If Tree.InvokeRequired Then
+                Tree.Invoke(New MethodInvoker(AddressOf Tree.Nodes.Clear))
+            Else
+                Tree.Nodes.Clear()
+            End If
 
             SQL = "SELECT DISTINCT AssetType FROM ctlAssetTableMap ORDER BY AssetType"
 
@@ -179,10 +188,11 @@ Partial Public Class frmLoadDBSchema
             ' The root index i starts each key path; child keys append ".n", so each key holds its
             ' whole position, such as "1.3.0".
             For Each dr In dt.Rows
+                If m_Cancelled Then Exit For
 
                 Category = CStr(dr(0))
 
-                RootNode = Tree.Nodes.Add(CStr(i), Category)
+                RootNode = AddTreeNode(Tree.Nodes, CStr(i), Category)
 
                 AddNode(RootNode, Category)
 
@@ -193,6 +203,7 @@ Partial Public Class frmLoadDBSchema
 
         Catch ex As Exception
             Utils.LogError(cMyClass & "CreateSchemaTreeThread", ex)
+            HideMe(Windows.Forms.DialogResult.Abort)
         End Try
 
         Trace.WriteLine(cMyClass & "CreateSchemaTreeThread Complete")
@@ -236,6 +247,16 @@ Partial Public Class frmLoadDBSchema
 
     Private Delegate Sub HideMe_Delegate(ByVal Result As System.Windows.Forms.DialogResult)
 
+    Private Delegate Function AddTreeNode_Delegate(ByVal Nodes As Infragistics.Win.UltraWinTree.TreeNodesCollection, ByVal Key As String, ByVal Text As String) As Infragistics.Win.UltraWinTree.UltraTreeNode
+
+    ' Move tree node creation to the tree's window thread
+    Private Function AddTreeNode(ByVal Nodes As Infragistics.Win.UltraWinTree.TreeNodesCollection, ByVal Key As String, ByVal Text As String) As Infragistics.Win.UltraWinTree.UltraTreeNode
+        If Tree.InvokeRequired Then
+            Return CType(Tree.Invoke(New AddTreeNode_Delegate(AddressOf AddTreeNode), New Object() {Nodes, Key, Text}), Infragistics.Win.UltraWinTree.UltraTreeNode)
+        End If
+        Return Nodes.Add(Key, Text)
+    End Function
+
     ''' <summary>
     ''' Counts one progress step for the asset type and queries its tables sorted by name. It adds a
     ''' child per table, keyed by the parent key plus the table's index, and fills each table's
@@ -267,18 +288,19 @@ Partial Public Class frmLoadDBSchema
 
             i = 0
             For Each dr In dt.Rows
+                If m_Cancelled Then Exit For
 
                 TableName = CStr(dr(0))
 
                 ' i advances for every row, even a skipped Win32FileMatch, so table keys can have
                 ' gaps, such as "2.0" then "2.2".
                 If m_IncludeWin32FileMatch Then
-                    TableNode = node.Nodes.Add((node.Key & "." & CStr(i)), TableName)
+                    TableNode = AddTreeNode(node.Nodes, (node.Key & "." & CStr(i)), TableName)
 
                     AddFieldNames(TableNode, TableName)
                 Else
                     If Not TableName.ToUpper = "WIN32FILEMATCH" Then
-                        TableNode = node.Nodes.Add((node.Key & "." & CStr(i)), TableName)
+                        TableNode = AddTreeNode(node.Nodes, (node.Key & "." & CStr(i)), TableName)
 
                         AddFieldNames(TableNode, TableName)
                     End If
@@ -297,7 +319,7 @@ Partial Public Class frmLoadDBSchema
 
                     TableName = "SWPackageAndWin32FoundFiles"
 
-                    TableNode = node.Nodes.Add((node.Key & "." & CStr(i)), TableName)
+                    TableNode = AddTreeNode(node.Nodes, (node.Key & "." & CStr(i)), TableName)
 
                     AddFieldNames(TableNode, TableName)
 
@@ -328,6 +350,7 @@ Partial Public Class frmLoadDBSchema
 
             i = 0
             For Each dr In dt.Rows
+                If m_Cancelled Then Exit For
                 IncProgress()
 
                 FieldName = CStr(dr(0))
@@ -341,7 +364,7 @@ Partial Public Class frmLoadDBSchema
                     ' AId and RowId are dropped in any letter case. i advances only for added
                     ' fields, so field keys stay consecutive. For example, table Win32Disk with
                     ' field Size of size 8 gets the Tag "Win32Disk.[Size].8".
-                    FieldNode = node.Nodes.Add((node.Key & "." & CStr(i)), FieldName)
+                    FieldNode = AddTreeNode(node.Nodes, (node.Key & "." & CStr(i)), FieldName)
                     ' AssetTables.AssetTypeTable and AssetTypeField form the key to the report definition profile
                     ' This is a full table name and field size
                     FieldNode.Tag = TableName & ".[" & FieldName & "]." & CStr(FieldSize)
@@ -357,10 +380,12 @@ Partial Public Class frmLoadDBSchema
 
 
     ''' <summary>
-    ''' Sets the result to Cancel and hides the form; this handler does nothing with m_BuildTread.
+    ''' Sets the result to Cancel and hides the form, and tells the build thread to stop adding nodes.
     ''' </summary>
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Trace.WriteLine(cMyClass & "btnCancel_Click")
+
+        m_Cancelled = True
 
         DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Hide()
