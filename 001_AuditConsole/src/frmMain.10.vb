@@ -41,9 +41,9 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Picks the first free default title, then inserts the group and adds its node under
-    ''' UMyGroups. With stored titles "New group", "New group (1)", "New group (3)", the candidate
-    ''' matches the first two, becomes "New group (2)", differs from the third row, and that title
-    ''' is used. With no matching rows the title is plain "New group".
+    ''' UMyGroups. With stored titles "New group", "New group (1)", "New group (3)", the first two
+    ''' candidates are taken, so "New group (2)" is used. With no matching rows the title is plain
+    ''' "New group".
     ''' </summary>
     Private Sub CreateNewGroup()
         Dim sNewGroupTitle As String
@@ -56,10 +56,9 @@ Partial Public Class frmMain
         i = 0
         sNewGroupTitle = "New group"
         Dim bExit As Boolean = False
-        ' Walks the sorted titles in step with the candidate name and stops at the first row that
-        ' differs from it.
+        ' Tries candidate names in turn and stops at the first one that no stored title matches.
         Do While i < dtGroups.Rows.Count And Not bExit
-            bExit = Not (sNewGroupTitle = dtGroups.Rows(i)("Title").ToString())
+            bExit = dtGroups.Select(String.Format("Title = '{0}'", sNewGroupTitle)).Length = 0
             If Not bExit Then
                 i = i + 1
                 sNewGroupTitle = String.Format("New group ({0})", i)
@@ -353,6 +352,7 @@ Partial Public Class frmMain
             ' "Top". Files that already contain the marker go to RunQuery unchanged.
             flSQL = File.OpenText(FileName)
             sSavedQuery = flSQL.ReadToEnd
+            flSQL.Close()
             sNewQuery = ""
             If sSavedQuery.IndexOf("##SQL#") = -1 Then
                 sNewQuery = "##TITLE#" & vbCrLf
@@ -624,12 +624,23 @@ Partial Public Class frmMain
             Threading.Thread.Sleep(2000)
 
             If Not defaultBrowser Is Nothing Then
-                defaultBrowser.SetValue("header", sHeader)
-                defaultBrowser.SetValue("footer", sFooter)
+                If sHeader Is Nothing Then
+                    defaultBrowser.DeleteValue("header", False)
+                Else
+                    defaultBrowser.SetValue("header", sHeader)
+                End If
+                If sFooter Is Nothing Then
+                    defaultBrowser.DeleteValue("footer", False)
+                Else
+                    defaultBrowser.SetValue("footer", sFooter)
+                End If
             End If
         Catch ex
             LogError("frmMain.IEPrintOrPreview", ex, False)
         End Try
+        If Not defaultBrowser Is Nothing Then
+            defaultBrowser.Close()
+        End If
     End Sub
 
 
