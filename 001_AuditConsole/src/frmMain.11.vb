@@ -392,6 +392,8 @@ Partial Public Class frmMain
             nNode = Nothing
             If m_dsNetworkScan Is Nothing Then
                 rMyNetworkScan.Text = cMyNetworkScan
+                rMyNetworkScan.Expanded = True
+                Exit Try
             Else
                 rMyNetworkScan.Text = cMyNetworkScan & " (" & m_NetworkScanTime.ToString("HH:mm d MMM") & ")"
             End If
