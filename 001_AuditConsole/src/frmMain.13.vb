@@ -412,12 +412,12 @@ Partial Public Class frmMain
 
                                 Select Case sType
                                     Case "F"
-                                        ' Return ends the whole pass, not just this node, as soon
-                                        ' as a package that already has children is found.
-                                        If n2.Nodes.Count > 0 Then Return
+                                        ' A package that already has children is skipped and the
+                                        ' pass moves on to the next node.
+                                        If n2.Nodes.Count > 0 Then Continue For
                                         AddFileNodes(n2, n2.Key, oArray)
                                     Case "R"
-                                        If n2.Nodes.Count > 0 Then Return
+                                        If n2.Nodes.Count > 0 Then Continue For
                                         AddRegNodes(n2, n2.Key, oArray)
                                 End Select
 
@@ -552,7 +552,7 @@ Partial Public Class frmMain
             ' Get count of assets
             Dim sSQL As String
             ' ORDER BY 1,2 sorts by AssetID, then AID, so the child order is stable between loads.
-            sSQL = "SELECT DISTINCT Asset.[AssetID], Asset.AID FROM Asset LEFT JOIN Win32_OperatingSystem ON Win32_OperatingSystem.AID = Asset.AID " & _
+            sSQL = "SELECT DISTINCT Asset.[AssetID], Asset.AID, Asset.NetworkAudit FROM Asset LEFT JOIN Win32_OperatingSystem ON Win32_OperatingSystem.AID = Asset.AID " & _
                     " WHERE Win32_OperatingSystem.Caption = '" & sOSName.Replace("'", "''") & "' AND Win32_OperatingSystem.SerialNumber = '" & sOSSerialNumber.Replace("'", "''") & "' ORDER BY 1,2"
 
             m_db.FillDataTable(sSQL, oSoftware)
@@ -605,7 +605,7 @@ Partial Public Class frmMain
             End If
 
             Dim sSQL As String
-            sSQL = "SELECT DISTINCT Asset.AssetID, Asset.AID" & _
+            sSQL = "SELECT DISTINCT Asset.AssetID, Asset.AID, Asset.NetworkAudit" & _
                 " FROM Asset INNER JOIN Win32FilesFound ON Asset.AID = Win32FilesFound.AID" & _
                 " WHERE (((Win32FilesFound.Win32FilesFoundFileName)='" & CType(Params.Item(1), String).Replace("'", "''") & "')" & _
                 " AND ((Win32FilesFound.Win32FilesFoundSize)=" & CType(Params.Item(2), String) & ")" & _
@@ -663,7 +663,7 @@ Partial Public Class frmMain
             End If
 
             Dim sSQL As String
-            sSQL = "SELECT DISTINCT Asset.AssetID, Asset.AID FROM Asset INNER JOIN Win32_RegisteredPackage ON Asset.AID = Win32_RegisteredPackage.AID WHERE Win32_RegisteredPackage.RegisteredName='" & _
+            sSQL = "SELECT DISTINCT Asset.AssetID, Asset.AID, Asset.NetworkAudit FROM Asset INNER JOIN Win32_RegisteredPackage ON Asset.AID = Win32_RegisteredPackage.AID WHERE Win32_RegisteredPackage.RegisteredName='" & _
                     CType(Params.Item(1), String).Replace("'", "''") & "' "
 
             ' An empty creator matches rows where Creator is null or blank, because
