@@ -26,6 +26,8 @@ Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
 #Region "DECLARATIONS"
+    Private m_PrintHeaderImage As Drawing.Image
+    Private m_PrintFooterImage As Drawing.Image
 
 #End Region
 
@@ -243,7 +245,7 @@ Partial Public Class frmMain
                     ' When the image file is missing, the header band keeps its height and border
                     ' but stays blank.
                     If File.Exists(UserSettings.Page_HeaderText) Then
-                        lpli.PageHeaderAppearance.ImageBackground = Drawing.Image.FromFile(UserSettings.Page_HeaderText)
+                        lpli.PageHeaderAppearance.ImageBackground = LoadPageImage(UserSettings.Page_HeaderText, m_PrintHeaderImage)
                         lpli.PageHeaderAppearance.ImageBackgroundStyle = ImageBackgroundStyle.Stretched
                     End If
                 End If
@@ -278,7 +280,7 @@ Partial Public Class frmMain
                         ' As with the header, a missing footer image leaves an empty bordered band
                         ' of the configured height.
                         If File.Exists(UserSettings.Page_FooterText) Then
-                            lpli.PageFooterAppearance.ImageBackground = Drawing.Image.FromFile(UserSettings.Page_FooterText)
+                            lpli.PageFooterAppearance.ImageBackground = LoadPageImage(UserSettings.Page_FooterText, m_PrintFooterImage)
                             lpli.PageFooterAppearance.ImageBackgroundStyle = ImageBackgroundStyle.Stretched
                         End If
                     End If
@@ -291,6 +293,16 @@ Partial Public Class frmMain
             LogError("frmMain.SetupPrinterPageLayout", ex, False)
         End Try
     End Sub
+
+    Private Shared Function LoadPageImage(ByVal path As String, ByRef current As Drawing.Image) As Drawing.Image
+        Dim loaded As Drawing.Image
+        Using img As Drawing.Image = Drawing.Image.FromFile(path)
+            loaded = New Drawing.Bitmap(img)
+        End Using
+        If current IsNot Nothing Then current.Dispose()
+        current = loaded
+        Return current
+    End Function
 
     ''' <summary>
     ''' Writes the edited grid row straight to the database with SQL, by the mode the grid loader
