@@ -53,15 +53,22 @@ Partial Public Class frmMain
                 sql = "DELETE FROM Asset WHERE aid = " & aid
                 m_db.ExecuteNonQuery(sql)
               Catch ex As Exception
-                ' A failure on one row is logged and the loop moves on to the next row.
+                ' A failure on one row is logged, the row is restored in the DataSet, and the loop
+                ' moves on to the next row.
                 Diagnostics.Trace.WriteLine("frmMain.UltraGrid1_AfterRowsDeleted Err " & ex.Message)
+                For Each cr As DataRow In m_CurrentDS.Tables(0).Rows
+                  If cr.RowState = DataRowState.Deleted AndAlso cr("AID", DataRowVersion.Original).Equals(r("AID", DataRowVersion.Original)) Then
+                    cr.RejectChanges()
+                    Exit For
+                  End If
+                Next
               End Try
             Next
 
           End If
 
-          ' Removes the deleted rows from the DataSet for good, whether or not each database
-          ' delete succeeded, so a later GetChanges will not report them again.
+          ' Removes the deleted rows from the DataSet for good, except those restored above after a
+          ' failed database delete, so a later GetChanges will not report them again.
           m_CurrentDS.AcceptChanges()
 
           ' Rebuild the 'General Equipment' node
@@ -342,7 +349,14 @@ Partial Public Class frmMain
 
             Catch ex As OleDb.OleDbException
               ' Any OleDb error from this row's statements is shown to the user as a duplicate
-              ' AssetID, and the loop goes on with the next modified row.
+              ' AssetID, the row's edit is undone in the DataSet, and the loop goes on with the next
+              ' modified row.
+              For Each cr As DataRow In m_CurrentDS.Tables(0).Rows
+                If cr.RowState = DataRowState.Modified AndAlso Not cr.IsNull("AID") AndAlso CInt(cr("AID")) = aid Then
+                  cr.RejectChanges()
+                  Exit For
+                End If
+              Next
               Dim oFrmShowMessage As New frmShowMessage
               Diagnostics.Trace.WriteLine("frmMain.UpdateGeneralEquipment Exception")
               oFrmShowMessage.Text = "AuditConsole"
