@@ -1565,7 +1565,11 @@ skip1:
             Trace.WriteLine(cMyClass & "UltraGrid1_Error ErrorText " & e.ErrorText)
             DataErrorInfo = e.DataErrorInfo
             If DataErrorInfo IsNot Nothing Then
-                Trace.WriteLine(cMyClass & "UltraGrid1_Error Row " & DataErrorInfo.Row.Index & " Cell " & DataErrorInfo.Cell.Column.Index)
+                If DataErrorInfo.Cell Is Nothing Then
+                    Trace.WriteLine(cMyClass & "UltraGrid1_Error Row " & DataErrorInfo.Row.Index)
+                Else
+                    Trace.WriteLine(cMyClass & "UltraGrid1_Error Row " & DataErrorInfo.Row.Index & " Cell " & DataErrorInfo.Cell.Column.Index)
+                End If
             End If
 
         Catch ex As Exception

@@ -736,8 +736,12 @@ Partial Public Class frmMain
             ' Data error details exist only for some errors, so the row and cell are reported only
             ' when they are present.
             If Not dd Is Nothing Then
-                Trace.WriteLine("frmMain.UltraGrid1_Error Row " & dd.Row.Index & _
-                        " Cell " & dd.Cell.Column.Index)
+                If dd.Cell Is Nothing Then
+                    Trace.WriteLine("frmMain.UltraGrid1_Error Row " & dd.Row.Index)
+                Else
+                    Trace.WriteLine("frmMain.UltraGrid1_Error Row " & dd.Row.Index & _
+                            " Cell " & dd.Cell.Column.Index)
+                End If
             End If
         Catch ex As Exception
             LogError("frmMain.UltraGrid1_Error", ex, False)
