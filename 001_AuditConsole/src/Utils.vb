@@ -2476,9 +2476,8 @@ Module Utils
 			Else
 				' Console produced report - report is contained in the Report string
 				Try
-					' With no assembly, Report holds the script text itself, read as ASCII, so any
-					' non-ASCII character becomes "?".
-					sr = New StreamReader(New MemoryStream(System.Text.Encoding.ASCII.GetBytes(Report)))
+					' With no assembly, Report holds the script text itself, read back unchanged.
+					sr = New StreamReader(New MemoryStream(System.Text.Encoding.UTF8.GetBytes(Report)), System.Text.Encoding.UTF8)
 				Catch ex As Exception
 					Trace.WriteLine("Utils.CreateHTMLReport Err " & ex.Message)
 					Throw

@@ -412,7 +412,7 @@ Partial Public Class frmMain
             ' with ##CAPTION# becomes the parent row's Caption column; without that marker, the
             ' parent row has HiddenCol only.
             If Not m_CurrentReport Is Nothing Then
-                Dim sr As New System.IO.StreamReader(New MemoryStream(System.Text.Encoding.ASCII.GetBytes(m_CurrentReport)))
+                Dim sr As New System.IO.StreamReader(New MemoryStream(System.Text.Encoding.UTF8.GetBytes(m_CurrentReport)), System.Text.Encoding.UTF8)
 
                 Dim CaptionFound As Boolean = False
                 Dim [cstr] As String
@@ -433,7 +433,7 @@ Partial Public Class frmMain
                     End If
                 Loop
 
-                If Not CaptionFound Then
+                If DataSetDR Is Nothing Then
                     DataSetDR = MasterTableDT.NewRow()
                     DataSetDR(0) = 0
 
@@ -521,7 +521,9 @@ Partial Public Class frmMain
                     Dim fyesno As New frmYesNo
                     fyesno.Message = "Network scanning method has changed! Rescan now?"
                     fyesno.ShowDialog(Me)
-                    If fyesno.DialogResult = DialogResult.Yes Then
+                    Dim rescan As Boolean = (fyesno.DialogResult = DialogResult.Yes)
+                    fyesno.Dispose()
+                    If rescan Then
                         Cmds("ID_ScanNetwork")
                     End If
                 End If
