@@ -97,8 +97,8 @@ Partial Public Class frmMain
                             Case Else
 
                                 ' The value is read through the Utils helper that matches the
-                                ' column's type; a column of any other type only logs a trace line
-                                ' and adds no text for that row.
+                                ' column's type; a column of any other type logs a trace line and
+                                ' is written with ToString.
                                 Select Case col.DataType.ToString
 
                                     Case "System.String"
@@ -117,6 +117,7 @@ Partial Public Class frmMain
                                         lineData &= CStr(Utils.GetRowDouble(row, col.ColumnName)) & vbTab
                                     Case Else
                                         Trace.WriteLine("frmMain.DumpGridToTabFormat Unknown type " & col.DataType.ToString)
+                                        lineData &= row(col).ToString & vbTab
                                 End Select
 
                         End Select
