@@ -54,12 +54,16 @@ Partial Public Class frmMain
             ReportReadyToPrint = False                                                                              '#81CC
             ClearAssertSummaryCache(UserSettings.UserBase & UserSettings.AssetSummaryCache)
 
-            ' GetTempFileName creates an empty .tmp file; ChangeExtension only changes the
-            ' returned string, so the .xml path names a file that does not exist yet.
-            m_tmpXMLFile = Path.ChangeExtension(Path.GetTempFileName, ".xml")
+            ' GetTempFileName creates an empty .tmp file, which is deleted at once; ChangeExtension
+            ' only changes the name, so the .xml path names a file that does not exist yet.
+            Dim tmpFile As String = Path.GetTempFileName
+            File.Delete(tmpFile)
+            m_tmpXMLFile = Path.ChangeExtension(tmpFile, ".xml")
             Trace.WriteLine("frmMain.frmMain_Load XML -> '" & m_tmpXMLFile & "'")
 
-            m_tmpHTMLFile = Path.ChangeExtension(Path.GetTempFileName, ".html")
+            tmpFile = Path.GetTempFileName
+            File.Delete(tmpFile)
+            m_tmpHTMLFile = Path.ChangeExtension(tmpFile, ".html")
             Trace.WriteLine("frmMain.frmMain_Load HTML -> '" & m_tmpHTMLFile & "'")
 
             LoadColorScheme()
@@ -360,7 +364,9 @@ Partial Public Class frmMain
             ' traced and skipped, leaving the designer layout in place.
             If File.Exists(UserSettings.UserBase & "\DockManager.xml") Then
                 Try
-                    UltraDockManager1.LoadFromXML(File.OpenRead(UserSettings.UserBase & "\DockManager.xml"))
+                    Using dockStream As FileStream = File.OpenRead(UserSettings.UserBase & "\DockManager.xml")
+                        UltraDockManager1.LoadFromXML(dockStream)
+                    End Using
                 Catch ex As Exception
                     Trace.WriteLine("frmMain.frmMain_Load Err " & ex.Message)
                 End Try
