@@ -715,9 +715,12 @@ EndOfStuff:
 
             For iCount = 0 To aUsers.Length - 1
                 User = aUsers(iCount)
-                ' A password list shorter than the user list throws here, and the catch returns a
-                ' new table with no columns or rows, so AuditGroupAsset then makes no attempts.
-                Password = aPasswords(iCount)
+                ' A user with no matching entry in the password list gets an empty password.
+                If (iCount < aPasswords.Length) Then
+                    Password = aPasswords(iCount)
+                Else
+                    Password = ""
+                End If
                 If (User.Length > 0) Then
                     Record = dtGroupUsers.NewRow
                     Record(0) = User
@@ -806,6 +809,7 @@ EndOfStuff:
                     End Select
                     ' A non-empty asset ID from the audit window ends the loop.
                     AssetSaved = oAudit.AssetID
+                    oAudit.Dispose()
                 End If
             Catch Ex As Exception
                 LogError("frmMain.AuditGroupAsset", Ex, False)
@@ -815,7 +819,7 @@ EndOfStuff:
             idx = idx + 1
         End While
         Try
-            If ((bSucces = True) AndAlso (frmAuditAssets.FailedAssetList.Contains(SystemName) = False)) Then
+            If ((Answer = Windows.Forms.DialogResult.Abort) AndAlso (frmAuditAssets.FailedAssetList.Contains(SystemName) = False)) Then
                 frmAuditAssets.FailedAssetList.Add(SystemName)
             End If
         Catch ex As Exception
