@@ -65,8 +65,11 @@ Partial Public Class frmMain
                 bResults = True
                 ' The saved report SQL is rerun so the grid is refilled without opening the
                 ' generation dialog.
-                Dim rptReader As StreamReader = File.OpenText(sqlFileName)
-                RunQuery(rptReader.ReadToEnd(), False, False)
+                Dim rptSql As String
+                Using rptReader As StreamReader = File.OpenText(sqlFileName)
+                    rptSql = rptReader.ReadToEnd()
+                End Using
+                RunQuery(rptSql, False, False)
                 Return bResults
 
             End If
