@@ -175,10 +175,13 @@ Partial Public Class frmMain
                             ' The chosen report is copied text-for-text into m_tmpHTMLFile and the
                             ' browser shows that copy. ID_SaveReport later copies the same
                             ' temporary file, so a loaded report can be saved again unchanged.
-                            Dim txt As TextWriter = New StreamWriter(m_tmpHTMLFile)
-                            txt.Write(System.IO.File.OpenText(report_dlg.FileName).ReadToEnd())
-                            txt.Flush()
-                            txt.Close()
+                            Using txt As TextWriter = New StreamWriter(m_tmpHTMLFile)
+                                Using rdr As StreamReader = System.IO.File.OpenText(report_dlg.FileName)
+                                    txt.Write(rdr.ReadToEnd())
+                                End Using
+                                txt.Flush()
+                                txt.Close()
+                            End Using
                             ' The grid is hidden and the browser shown. This visibility state is
                             ' what ID_Print, ID_PrintPreview and ID_SaveReport test to decide
                             ' between grid output and HTML output.
@@ -784,7 +787,9 @@ Partial Public Class frmMain
                             ' The file's whole text goes to RunQuery unchanged. Its return code is
                             ' not checked here, so only failures to read the file reach the
                             ' message.
-                            RunQuery(System.IO.File.OpenText(sql_dlg.FileName).ReadToEnd(), True, True)
+                            Using rdr As StreamReader = System.IO.File.OpenText(sql_dlg.FileName)
+                                RunQuery(rdr.ReadToEnd(), True, True)
+                            End Using
                         Catch ex As Exception
                             Trace.WriteLine("frmMain.Cmds Err " & ex.Message)
                             Dim msg As New frmShowMessage
