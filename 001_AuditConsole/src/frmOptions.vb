@@ -120,7 +120,9 @@ Public Class frmOptions
         UserSettings.Option_ColorSchemes = sColors
         ' The saved active scheme is a grid row index. Load reuses it to pick the starting row and
         ' falls back to row 0 when it is out of range.
-        UserSettings.Option_ActiveColorScheme = CShort(ColorGrid.ActiveRow.Index)
+        If ColorGrid.ActiveRow IsNot Nothing Then
+            UserSettings.Option_ActiveColorScheme = CShort(ColorGrid.ActiveRow.Index)
+        End If
 
         'Console logging settings
         CurrentTraceLevel = CType(lstTraceLevel.SelectedIndex, TraceLevel)
@@ -129,10 +131,11 @@ Public Class frmOptions
             'Stop current logging
             TraceLevelChange(TraceLevel.Off)
             'Start new one if off is not selected
-            If UserSettings.TraceLevel <> TraceLevel.Off AndAlso _
+            If CurrentTraceLevel <> TraceLevel.Off AndAlso _
             txtLogFileName.Text.Length > 0 Then
                 ' Logging is switched Off before the file name changes. It is started again at the
-                ' chosen level only when a non-empty file name was entered.
+                ' chosen level, on the new file, only when a non-empty file name was entered.
+                UserSettings.TraceFile = txtLogFileName.Text
                 TraceLevelChange(CurrentTraceLevel)
             End If
             'setting still the same, check the trace level
@@ -142,8 +145,8 @@ Public Class frmOptions
             TraceLevelChange(CurrentTraceLevel)
         End If
 
-        ' UserSettings is updated only after the TraceLevelChange calls, so the comparisons above
-        ' still see the values from before this OK.
+        ' UserSettings is updated only after the comparisons above, so they still see the values
+        ' from before this OK.
         UserSettings.TraceFile = txtLogFileName.Text
         UserSettings.TraceLevel = CType(lstTraceLevel.SelectedIndex, TraceLevel)
         UserSettings.AutoLoad_KeepImportLog = chkKeepAutoImportLog.Checked
@@ -730,6 +733,7 @@ ByVal e As System.EventArgs) Handles btnHelp.Click
             If IPAddressDialog.DialogResult = Windows.Forms.DialogResult.OK Then
                 m_ScanNetworkChanged = True
             End If
+            IPAddressDialog.Dispose()
         Catch ex As Exception
             LogError(cMyClass & "btnUpdateIPAddressList_Click", ex, False)
         End Try
