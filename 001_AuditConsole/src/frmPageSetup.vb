@@ -393,7 +393,6 @@ Partial Public Class frmPageSetup
             ' handles.
             PenBlack.Dispose()
             PenBlackBig.Dispose()
-            e.Dispose()
             Trace.WriteLine("frmPageSetup.UltraPictureBox1_Paint " & "Status " & m_Error)
         Catch ex As Exception
             Utils.LogError(cMyClass & "UltraPictureBox1_Paint", ex, False)
