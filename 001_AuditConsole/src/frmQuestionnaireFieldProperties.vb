@@ -22,8 +22,8 @@ Public Class frmQuestionnaireFieldProperties
     End Property
 
     ''' <summary>
-    ''' Backed by m_FieldOption, which ReadAttributes rewrites every time a radio button changes. A
-    ''' caller reading this after Cancel can therefore see the last option picked rather than the
+    ''' Backed by m_FieldOption, which ReadAttributes rewrites every time a radio button changes.
+    ''' Cancel puts back the option that Load found, so a caller reading this after Cancel sees the
     ''' one it passed in.
     ''' </summary>
     Public Property FieldOption() As FieldOptions
@@ -72,6 +72,7 @@ Public Class frmQuestionnaireFieldProperties
 
     Private m_HelpComment As String
     Private m_FieldOption As FieldOptions
+    Private m_LoadedFieldOption As FieldOptions
     Private m_Required As Boolean
     ''' <summary>
     ''' Starts as an empty string rather than Nothing so that the Split in Load still works if the
@@ -112,6 +113,8 @@ Public Class frmQuestionnaireFieldProperties
             Dim ValueOrder As Int32
             Dim DropDownValue As String
             Dim tmp() As String
+
+            m_LoadedFieldOption = m_FieldOption
 
             txtHelpComment.Text = m_HelpComment
 
@@ -252,11 +255,6 @@ Public Class frmQuestionnaireFieldProperties
 
         Try
 
-            m_HelpComment = txtHelpComment.Text
-            ' Help comment and Required are copied back only here. Cancel leaves the originals in
-            ' place.
-            m_Required = chkRequired.Checked
-
             ' Select with the "Order" sort returns the current rows in position order, leaving out
             ' deleted rows. The rebuilt string therefore follows what the grid showed. The string
             ' is rebuilt whatever option is chosen, so the values are kept even for read-only or
@@ -309,6 +307,10 @@ Public Class frmQuestionnaireFieldProperties
                 Message.Message = "No values have been added to drop down list"
                 Message.ShowDialog(Me)
             Else
+                ' Help comment and Required are copied back only here. Cancel leaves the originals in
+                ' place.
+                m_HelpComment = txtHelpComment.Text
+                m_Required = chkRequired.Checked
                 SaveAttributes = True
             End If
 
@@ -441,6 +443,7 @@ Public Class frmQuestionnaireFieldProperties
         Trace.WriteLine(cMyClass & "btnCancel_Click")
         ' On a dialog shown with ShowDialog, setting DialogResult ends the modal loop and returns
         ' Cancel to the caller. The form object and its properties remain available.
+        m_FieldOption = m_LoadedFieldOption
         DialogResult = Windows.Forms.DialogResult.Cancel
         Me.Hide()
     End Sub
@@ -529,6 +532,7 @@ Public Class frmQuestionnaireFieldProperties
 
         Try
 
+            txtDropDownValue.Text = txtDropDownValue.Text.Replace("#", "")
             If txtDropDownValue.Text.Length > 0 Then
                 dr = m_dtDropDownValues.NewRow()
                 ' Compute returns DBNull when the table has no rows. The type test then skips the
