@@ -70,21 +70,20 @@ Public Class frmScanning
     Private Sub frmScanning_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) _
         Handles MyBase.Paint
         Try
-            Dim myPen As Pen = New Pen(Color.Black, 1)
-
             AnimateImage()
             ' Get the next frame ready for rendering.
             ImageAnimator.UpdateFrames()
 
             ' Draw the next frame in the animation.
             e.Graphics.DrawImage(Me.m_animatedImage, New Point(10, 10))
-            e.Graphics.DrawRectangle(myPen, 10, 10, 300, 45)
-
-            myPen = New Pen(Color.Red, 2)
-            e.Graphics.DrawRectangle(myPen, 130, 5, 65, 56)
             ' Dispose of the resources created.
-            myPen.Dispose()
-            e.Dispose()
+            Using myPen As Pen = New Pen(Color.Black, 1)
+                e.Graphics.DrawRectangle(myPen, 10, 10, 300, 45)
+            End Using
+
+            Using myPen As Pen = New Pen(Color.Red, 2)
+                e.Graphics.DrawRectangle(myPen, 130, 5, 65, 56)
+            End Using
 
         Catch exc As Exception
             Utils.LogError("frmScanning.frmScanning_Paint", exc, False)
