@@ -64,9 +64,9 @@ Public Class frmSelectSystem
     End Sub
 
     Private Sub frmSelectSystem_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
-        ' On each activation OK is enabled from the user ID alone, and focus goes to the system
-        ' name box. The two-field rule applies again after the next KeyUp.
-        Me.btnLogon.Enabled = txtUserID.Text.Length > 0
+        ' On each activation OK is enabled only while both the user ID and the system name are
+        ' non-empty, and focus goes to the system name box.
+        Me.btnLogon.Enabled = txtUserID.Text.Length > 0 And txtSystemName.Text.Length > 0
         txtSystemName.Focus()
     End Sub
 
