@@ -284,15 +284,15 @@ Public Class frmTableFieldMapper
 #Region "  Mapped table detail methods"
 
     ''' <summary>
-    ''' m_TrackIndex is set by UltraGrid1_AfterSelectChange and is used here as the DataTable row
-    ''' position. Delete marks that row deleted, and the bound grid drops it.
+    ''' m_TrackIndex is set by UltraGrid1_AfterSelectChange and is used here as the grid row
+    ''' position, so a sorted grid still deletes the row selected; the bound grid then drops it.
     ''' </summary>
     Private Sub btnRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemove.Click
         ' Remove selected table field entry from grid
         Try
             If m_TrackIndex >= 0 Then
                 ' Remove row 
-                m_GridDataTable.Rows(m_TrackIndex).Delete()
+                CType(UltraGrid1.Rows(m_TrackIndex).ListObject, DataRowView).Delete()
                 ' Disable Remove button
                 btnRemove.Enabled = False
             End If
@@ -565,7 +565,7 @@ Public Class frmTableFieldMapper
     ''' <summary>
     ''' Replaces the whole ctlColumnMap table with the grid contents. The designer gives btnOK the
     ''' DialogResult Cancel, so a modal caller gets Cancel from this button as well as from the
-    ''' Cancel button.
+    ''' Cancel button. If saving fails, the dialog stays open with the old mappings put back.
     ''' </summary>
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         ' Ok all operations
@@ -573,14 +573,19 @@ Public Class frmTableFieldMapper
         Dim Pos As Integer
         Dim TmpString As String
         Dim UpdateString As String
+        Dim SavedMaps As New DataTable
+        Dim MapsDeleted As Boolean = False
         Try
+            ' Keep the current mappings so they can be written back if saving fails
+            db.FillDataTable("SELECT [Table], [Column], ColumnHeading FROM ctlColumnMap", SavedMaps)
             ' Save ctlColumnMap
             ' First delete all rows
             UpdateString = "DELETE FROM ctlColumnMap"
             ' Every existing mapping is deleted before the grid rows are inserted. If a later
-            ' statement throws, the loop stops at that row, and the rows already inserted stay in
-            ' the table.
+            ' statement throws, the loop stops at that row, and the saved mappings are written
+            ' back.
             db.ExecuteNonQuery(UpdateString)
+            MapsDeleted = True
 
             ' Loop thru each row and create a new entry 
             Dim aTable() As String
@@ -606,9 +611,31 @@ Public Class frmTableFieldMapper
             Next
         Catch ex As Exception
             LogError(cMyClass & "btnOK_Click", ex, False)
+            If MapsDeleted Then RestoreMappings(SavedMaps)
+            ' Keep the dialog open
+            DialogResult = DialogResult.None
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' Writes the given mappings back into ctlColumnMap, replacing its contents.
+    ''' </summary>
+    Private Sub RestoreMappings(ByVal SavedMaps As DataTable)
+        Try
+            db.ExecuteNonQuery("DELETE FROM ctlColumnMap")
+            For Each SavedRow As DataRow In SavedMaps.Rows
+                db.ExecuteNonQuery("INSERT INTO ctlColumnMap([Table], [Column], ColumnHeading) VALUES(" & SqlValue(SavedRow(0)) & ", " & SqlValue(SavedRow(1)) & ", " & SqlValue(SavedRow(2)) & ")")
+            Next
+        Catch ex As Exception
+            LogError(cMyClass & "RestoreMappings", ex, False)
+        End Try
+    End Sub
+
+    Private Function SqlValue(ByVal Value As Object) As String
+        If IsDBNull(Value) Then Return "NULL"
+        Return "'" & CStr(Value).Replace("'", "''") & "'"
+    End Function
 
     ''' <summary>
     ''' Filters typed characters anywhere in the grid. Letters, digits and spaces pass through, and
