@@ -178,6 +178,8 @@ Public Class frmUpgradeDatabaseAdvisor
 
         Catch ex As Exception
             LogError(cMyClass & "UpgradeDatabase", ex, False)
+        Finally
+            If frmDBCreate IsNot Nothing Then frmDBCreate.Dispose()
         End Try
     End Sub
 
