@@ -65,7 +65,7 @@ Public Class frmWMIBrowser
     ''' returns to the local machine.
     ''' </summary>
     Private Sub ChangeWMISource()
-        Dim frm As frmSelectSystem
+        Dim frm As frmSelectSystem = Nothing
         Dim options As ConnectionOptions
         Try
             frm = New frmSelectSystem
@@ -109,9 +109,9 @@ Public Class frmWMIBrowser
                     Trace.WriteLine(cMyClass & "ChangeWMISource User Name '" & m_UserName & "'")
 
                     ' Leading backslashes are stripped before the comparison, so "\\PC1" becomes
-                    ' "PC1". If that equals the machine name, a plain local scope is used, because
-                    ' WMI rejects explicit credentials on local connections.
-                    If m_SystemName.TrimStart(New Char() {"\"c}) = System.Environment.MachineName Then
+                    ' "PC1". If that equals the machine name, ignoring case, a plain local scope is
+                    ' used, because WMI rejects explicit credentials on local connections.
+                    If String.Compare(m_SystemName.TrimStart(New Char() {"\"c}), System.Environment.MachineName, True) = 0 Then
                         Trace.WriteLine(cMyClass & "ChangeWMISource Local System")
                         m_ManagementScope = New ManagementScope(m_WMIPath)
                     Else
@@ -125,7 +125,7 @@ Public Class frmWMIBrowser
                         If m_Password.Length > 0 Then options.Password = m_Password
 
                         ' For example, system "PC1" gives "\\PC1\ROOT\CIMV2".
-                        m_WMIPath = "\\" & m_SystemName & "\ROOT\CIMV2"
+                        m_WMIPath = "\\" & m_SystemName.TrimStart(New Char() {"\"c}) & "\ROOT\CIMV2"
                         m_ManagementScope = New ManagementScope(m_WMIPath, options)
                     End If
                 Else
@@ -154,6 +154,8 @@ Public Class frmWMIBrowser
 
         Catch ex As Exception
             LogError(cMyClass & "ChangeWMISource", ex, False)
+        Finally
+            If Not frm Is Nothing Then frm.Dispose()
         End Try
     End Sub
 
@@ -171,7 +173,8 @@ Public Class frmWMIBrowser
     ' Refresh the tree control
     Private Sub RefreshTree()
         Dim strName As String
-        Dim mgmtClass As ManagementClass
+        Dim mgmtClass As ManagementClass = Nothing
+        Dim subclasses As ManagementObjectCollection = Nothing
         Dim mgmtObj As ManagementObject
         Dim options As EnumerationOptions
         Dim classList As ArrayList
@@ -196,7 +199,8 @@ Public Class frmWMIBrowser
             ' keys unique.
             m_rootNode = UltraTree1.Nodes.Add("0", "Root")
 
-            For Each mgmtObj In mgmtClass.GetSubclasses(options)
+            subclasses = mgmtClass.GetSubclasses(options)
+            For Each mgmtObj In subclasses
                 val = mgmtObj.Item("__Class")
                 If Not val Is Nothing Then
                     strName = CStr(val)
@@ -225,6 +229,9 @@ Public Class frmWMIBrowser
 
         Catch ex As Exception
             LogError(cMyClass & "RefreshTree", ex, False)
+        Finally
+            If Not subclasses Is Nothing Then subclasses.Dispose()
+            If Not mgmtClass Is Nothing Then mgmtClass.Dispose()
         End Try
     End Sub
 
