@@ -112,13 +112,15 @@ Public Class frmWMIQueryRunning
             Dim iIndex As Integer = 0
             ' Selects every property of every instance of the class in the given scope. The class
             ' name is joined straight into the query text.
-            Dim mosData As ManagementObjectSearcher = _
+            Using mosData As ManagementObjectSearcher = _
                 New ManagementObjectSearcher(m_ManagementScope, _
                                              New ObjectQuery("SELECT * FROM " & WMIClass), Nothing)
 
             m_dtResults = New System.Data.DataTable(WMIClass)
 
-            For Each moWMI As ManagementObject In mosData.Get()
+            Using mocData As ManagementObjectCollection = mosData.Get()
+            For Each moWMI As ManagementObject In mocData
+                Using moWMI
                 Dim pData As PropertyDataCollection = moWMI.Properties
 
                 ' Checked before the object is added, so a cancelled run keeps only whole rows.
@@ -157,7 +159,10 @@ Public Class frmWMIQueryRunning
                     Trace.WriteLine("frmWMIQueryRunning.WorkerThread Row Add Err " & ex.Message)
                 End Try
                 iIndex = iIndex + 1
+                End Using
             Next
+            End Using
+            End Using
 
             ' Fills the bar before the final pause so the finish is visible.
             UpdateProgress(9)
