@@ -31,7 +31,7 @@ Public Class frmWebBrowser
         End Set
     End Property
 
-    Private Sub frmWebBrowser_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub frmWebBrowser_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If e.KeyCode = Keys.F1 Then
             Try
                 ' The help file comes from UserSettings; any failure is logged instead of raised.
