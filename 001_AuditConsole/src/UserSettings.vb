@@ -1028,7 +1028,8 @@ Friend Module UserSettings
             ' Every child is searched in document order. Duplicate keys are possible, and only the
             ' first match is changed.
             For Each node In baseNodes
-                'this is the key
+                'this is the key; a comment or a child without one is skipped
+                If node.Attributes Is Nothing OrElse node.Attributes.ItemOf("key") Is Nothing Then Continue For
                 key = node.Attributes.ItemOf("key").Value
                 If key = elementName Then
                     'existing just set the value

@@ -155,7 +155,8 @@ Module UserSettings
 
                 ' Each call either overwrites the value attribute of a matching entry or
                 ' appends a new one, so missing keys are created on save.
-                UpdateNode(xmlDoc, baseNodes, "Trace.FileName", g_AppDataRoot)
+                ' Trace.FileName holds the console's full path; JetUtils only reads its base name,
+                ' so it is left as stored.
                 ' CStr of an enum gives its numeric text, so TraceLevel.Error is stored as
                 ' "1", which is the form the CInt parse in LoadUserSettings expects.
                 UpdateNode(xmlDoc, baseNodes, "Trace.TraceLevel", CStr(UserSettings.TraceLevel))
@@ -213,9 +214,11 @@ Module UserSettings
             ' its old value.
             For Each xmlNode In baseNodes
                 ' A child without a key attribute, or a node with no attributes such as a
-                ' comment, raises an exception here; it is caught and the function returns
-                ' False without adding anything.
-                _name = xmlNode.Attributes.ItemOf("key").Value
+                ' comment, is skipped.
+                _name = Nothing
+                If xmlNode.Attributes IsNot Nothing AndAlso xmlNode.Attributes.ItemOf("key") IsNot Nothing Then
+                    _name = xmlNode.Attributes.ItemOf("key").Value
+                End If
                 If _name = elementName Then
                     xmlNode.Attributes.ItemOf("value").Value = value
                     bFound = True
