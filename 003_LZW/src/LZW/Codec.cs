@@ -41,7 +41,7 @@ namespace LZW
         /// <summary>
         /// Size of the decode stack, and therefore the longest string one code may expand to.
         /// </summary>
-        private const int NMAX = 5552;
+        private const int NMAX = MAX_VALUE;
         #endregion
 
 
@@ -196,8 +196,10 @@ namespace LZW
                 m_nOutputBitBuffer = 0;
                 for (i = 0; i < TABLE_SIZE; i++)
                     m_pCodeValue[i] = UInt32.MaxValue;
+                m_fInputFile = null;
+                m_fOutputFile = null;
                 m_fInputFile = File.OpenRead(SrcFileName);
-                m_fOutputFile = File.OpenWrite(DestFileName);
+                m_fOutputFile = File.Create(DestFileName);
                 nNextCode = 256;
 
                 /* Start with the first symbol */
@@ -243,9 +245,16 @@ namespace LZW
                 if (m_fInputFile != null)
                     m_fInputFile.Close();
                 if (m_fOutputFile != null)
-                    m_fOutputFile.Flush();
-                if (m_fOutputFile != null)
-                    m_fOutputFile.Close();
+                {
+                    try
+                    {
+                        m_fOutputFile.Flush();
+                    }
+                    finally
+                    {
+                        m_fOutputFile.Close();
+                    }
+                }
             }
 
             return (bRetVal);
@@ -274,9 +283,12 @@ namespace LZW
 
                 m_fInputFile = InStream;
                 m_fOutputFile = new MemoryStream();
-                // The compressor's first emitted code is always a one-byte string, because its
-                // dictionary starts empty, so the first code is written directly as a byte.
+                // An end marker as the first code means empty input. Otherwise the first code is
+                // a one-byte string, because the compressor's dictionary starts empty, so it is
+                // written directly as a byte.
                 uint nNewCode = InputCode();
+                if (nNewCode == MAX_VALUE)
+                    return (MemoryStream)m_fOutputFile;
                 byte cChar = (byte)nNewCode;
 
                 m_fOutputFile.WriteByte((byte)nNewCode);
@@ -346,9 +358,13 @@ namespace LZW
                 uint nNextCode = 256;
                 int nDecodeStackEnd = 0;
 
+                m_fInputFile = null;
+                m_fOutputFile = null;
                 m_fInputFile = File.OpenRead(SrcFileName);
-                m_fOutputFile = File.OpenWrite(DestFileName);
+                m_fOutputFile = File.Create(DestFileName);
                 uint nNewCode = InputCode();
+                if (nNewCode == MAX_VALUE)
+                    return (true);
                 byte cChar = (byte)nNewCode;
 
             m_fOutputFile.WriteByte((byte)nNewCode);
@@ -391,9 +407,16 @@ namespace LZW
                 if (m_fInputFile != null)
                     m_fInputFile.Close();
                 if (m_fOutputFile != null)
-                    m_fOutputFile.Flush();
-                if (m_fOutputFile != null)
-                    m_fOutputFile.Close();
+                {
+                    try
+                    {
+                        m_fOutputFile.Flush();
+                    }
+                    finally
+                    {
+                        m_fOutputFile.Close();
+                    }
+                }
             }
             return (bRetVal);
         }
