@@ -40,7 +40,7 @@ namespace WebBrowserSubClassing
         private Win32WndProc newWndProc = null;
 
         /// <summary>
-        /// Browser server window found by the last successful search in IEFromhWnd.
+        /// Browser server window found by the last call to IEFromhWnd, or zero if none was found.
         /// </summary>
         private IntPtr GhWnd;
         private System.Windows.Forms.ContextMenu ieContextMenu;
@@ -108,8 +108,9 @@ namespace WebBrowserSubClassing
         public IntPtr IEFromhWnd(IntPtr hWnd)
         {
             // Searches the descendants of hWnd for the first window of class "Internet
-            // Explorer_Server" and returns what EnumChild stored. The search runs only when hWnd
-            // is nonzero and is not itself such a window.
+            // Explorer_Server" and returns what EnumChild stored, or zero if none is found. A hWnd
+            // that is itself such a window is returned without a search, and zero gives zero.
+            GhWnd = (hWnd != IntPtr.Zero && IsIEServerWindow(hWnd)) ? hWnd : IntPtr.Zero;
             if (hWnd != IntPtr.Zero && !IsIEServerWindow(hWnd))
             {
                 // A local delegate is enough here, because EnumChildWindows calls it only before
