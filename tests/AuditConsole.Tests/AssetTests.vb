@@ -130,11 +130,21 @@ Public Class AssetTests
                            node.Text = "Servers"
                            Invoke(main, "UltraTree1_AfterLabelEdit", main.UltraTree1, Nothing)
                            Assert.Equal("Servers", db.ExecuteScalar("SELECT Title FROM UserGroups WHERE GroupID = " & second).ToString())
+                           ' Its own name in other letters is no duplicate.
+                           node.Text = "SERVERS"
+                           Invoke(main, "UltraTree1_AfterLabelEdit", main.UltraTree1, Nothing)
+                           Assert.Equal("SERVERS", db.ExecuteScalar("SELECT Title FROM UserGroups WHERE GroupID = " & second).ToString())
 
                            Cmds(main, "ID_DeleteGroup")
                            Assert.Equal("0", db.ExecuteScalar("SELECT COUNT(*) FROM UserGroups WHERE GroupID = " & second).ToString())
                            Assert.Equal(1, myGroups.Nodes.Count)
                            Assert.Equal("New group", myGroups.Nodes(0).Text)
+
+                           ' Titles stay unique past "New group (10)", which sorts before "New group (2)".
+                           For i As Integer = 1 To 11
+                               Cmds(main, "ID_CreateNewGroup")
+                           Next
+                           Assert.Equal("12", db.ExecuteScalar("SELECT COUNT(*) FROM (SELECT DISTINCT Title FROM UserGroups)").ToString())
                        End Sub)
     End Sub
 

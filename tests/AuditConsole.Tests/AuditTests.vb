@@ -75,6 +75,17 @@ Public Class AuditTests
     End Sub
 
     <Fact>
+    Public Sub AuditOfThisMachineByItsNameInOtherLettersWithALogonSucceeds()
+        TestDatabase.LoadSettings()
+        Dim name As String = If(ThisPC = ThisPC.ToUpper(), ThisPC.ToLower(), ThisPC.ToUpper())
+        ' As the batch audit runs it, with the Connect as user and password the form was given.
+        Dim audit As New AuditConsole.RemoteAudit(Nothing, New Xml.XmlDocument, name, "auditor", "s3cret")
+        audit.DoWMIAudit()
+
+        Assert.Equal("", audit.Result)
+    End Sub
+
+    <Fact>
     Public Sub BatchAuditLoadsThisMachineAndListsTheHostThatFails()
         TestDatabase.NewJetDatabase()
         Respond(Sub() AuditConsole.Utils.SetLicenceDetails(), Nothing)
@@ -145,6 +156,8 @@ Public Class AuditTests
         ranges.Columns.Add("StartAddr")
         ranges.Columns.Add("EndAddr")
         ranges.Rows.Add("127.0.0.1", "127.0.0.3")
+        ' As the console reads them back from its scan file: unchanged rows.
+        ranges.AcceptChanges()
         Dim messages As New List(Of String)
         Dim form As New AuditConsole.frmIPAddressToScan
         form.dtNetworkScanList = ranges

@@ -98,6 +98,8 @@ Public Class OptionsTests
                         f.btnOK.PerformClick()
                     End Sub)
                 Assert.Equal(DialogResult.OK, options.DialogResult)
+                ' Logging, off till now, starts at once on the new file.
+                Assert.True(File.Exists(logFile))
                 Assert.True(AuditConsole.UserSettings.SaveUserSettings())
 
                 ' The next start reads the file again and starts the log at the chosen level.

@@ -166,7 +166,7 @@ Public Class ReportTests
     ' dialog (its field from the picker, its value typed), refused while the value is empty, then the query run.
     <Fact>
     Public Sub EasyBuilderRunsTheChosenFieldsWithAWhereClauseTypedInItsOwnDialog()
-        Query("UPDATE Admin SET DeptID = 'Sales' WHERE AssetID = 'WORKGROUP\PC02'")
+        Query("UPDATE Admin SET DeptID = 'Field''s sales' WHERE AssetID = 'WORKGROUP\PC02'")
         Dim status As String = Nothing, okWhileEmpty As Boolean = True, stillOpen As Boolean
         m_Answers.Handle(Of AuditConsole.frmSelectTableField)(
             Sub(picker)
@@ -185,7 +185,7 @@ Public Class ReportTests
                 okWhileEmpty = where.btnOK.Enabled
                 where.btnOK.PerformClick()
                 stillOpen = where.Visible
-                TypeInto(where.UltraGrid1, clause.Cells(2), "Sales")
+                TypeInto(where.UltraGrid1, clause.Cells(2), "Field's sales")
                 where.btnOK.PerformClick()
             End Sub)
         m_Answers.Handle(Of AuditConsole.frmEasyBuilder)(
@@ -275,6 +275,15 @@ Public Class ReportTests
 
         Assert.Equal(2, m_Main.UltraGrid1.Rows.Count)
         Assert.Contains("WORKGROUP\PC02", GridText())
+
+        ' A column that the query sorts keeps its values.
+        File.WriteAllText(Path.Combine(AuditConsole.UserSettings.UserBase, "Queries/Mine/Sorted machines.sql"),
+                          "##TITLE#" & vbCrLf & "Sorted machines" & vbCrLf & "##SQL#" & vbCrLf & "SELECT Asset.AssetID AS Machine FROM Asset" & vbCrLf &
+                          "##OPERATION#" & vbCrLf & "Machine" & vbCrLf & "Sort" & vbCrLf)
+        mine = OpenMenu("ID_SQLMine")
+        AllItems(mine.DropDownItems).Single(Function(i) i.Text = "Sorted machines").PerformClick()
+        MainWindowTests.Pump(1000)
+        Assert.Contains("WORKGROUP\PC01", GridText())
     End Sub
 
     <Fact>
