@@ -11,7 +11,7 @@ Public Class DatabaseTests
         Assert.Equal("UpToDate", AuditConsole.Utils.GetUpgradeFile(AuditConsole.Utils.GetDBVersion(connection)))
     End Sub
 
-    ' ---- The database layer as DBAccess uses it (issue 5) ----
+    ' ---- The database layer as DBAccess uses it ----
 
     <Fact>
     Public Sub DateWrittenAsTheConsoleFormatsItIsReadBackAndCompared()
@@ -77,7 +77,7 @@ Public Class DatabaseTests
         db.Shutdown()
     End Sub
 
-    ' ---- Create, open, upgrade, compact, import, Access and JetUtils (issue 6) ----
+    ' ---- Create, open, upgrade, compact, import, Access and JetUtils ----
 
     <Fact>
     Public Sub DatabaseNewAndOpenFromTheFileMenuSwitchTheConsoleToThatDatabase()
