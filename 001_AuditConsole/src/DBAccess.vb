@@ -1020,7 +1020,7 @@ Public Class DBAccess
                     Trace.WriteLine(cMyClass & "DBWorkerThread post job complete message")
                     ' The message carries no job data; the window is expected to call
                     ' GetCompleteJob to collect the job.
-                    API.PostMessage(newJob.m_hWnd, 1024, 0, 0)
+                    API.PostMessage(newJob.m_hWnd, WM_DBJOBCOMPLETE, 0, 0)
                 Else
                     Trace.WriteLine(cMyClass & "DBWorkerThread Failed to get lock on out queue!")
                     GoTo WaitForSignal

@@ -274,7 +274,7 @@ Public Class LoadAsset
 
 load_complete:
             If Not m_hWnd.Equals(IntPtr.Zero) Then
-                Call API.PostMessage(m_hWnd, 1031, 0, 0)
+                Call API.PostMessage(m_hWnd, WM_TREE_REFRESH_REQUIRED, 0, 0)
             End If
 
             If LicenceLimitReached Then
@@ -566,7 +566,7 @@ exit_here:
 
 load_complete:
             If Not m_hWnd.Equals(IntPtr.Zero) Then
-                Call API.PostMessage(m_hWnd, 1031, 0, 0)
+                Call API.PostMessage(m_hWnd, WM_TREE_REFRESH_REQUIRED, 0, 0)
             End If
 
             If LicenceLimitReached Then

@@ -1522,7 +1522,7 @@ Module Utils
 			If hWnd <> IntPtr.Zero Then
 				' Posted only when a window handle is given, so batch callers can pass IntPtr.Zero
 				' and skip the refresh.
-				API.PostMessage(hWnd, 1031, 0, 0)
+				API.PostMessage(hWnd, WM_TREE_REFRESH_REQUIRED, 0, 0)
 			End If
 
 			' REMOVE FROM USERGROUPS

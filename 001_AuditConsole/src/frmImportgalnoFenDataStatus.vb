@@ -113,7 +113,7 @@ Public Class frmImportgalnoFenDataStatus
 
 			m_Status = "Opening data source"
 			lstream.WriteLine(m_Status)
-			API.PostMessage(Handle, 1032, 0, 0)
+			API.PostMessage(Handle, WM_UPDATE_IMPORTSTATUS, 0, 0)
 
 			Dim dt As DataTable
 
@@ -205,7 +205,7 @@ Public Class frmImportgalnoFenDataStatus
 				lstream.WriteLine("")
 				lstream.WriteLine(m_Status)
 				lstream.Flush()
-				API.PostMessage(Handle, 1032, 0, 0)
+				API.PostMessage(Handle, WM_UPDATE_IMPORTSTATUS, 0, 0)
 				Dim v7_company As String
 				Dim v7_product As String
 				Dim v7_majorversion As String
@@ -314,7 +314,7 @@ Public Class frmImportgalnoFenDataStatus
 					lstream.WriteLine("")
 					lstream.WriteLine(m_Status)
 					lstream.Flush()
-					API.PostMessage(Handle, 1032, 0, 0)
+					API.PostMessage(Handle, WM_UPDATE_IMPORTSTATUS, 0, 0)
 
 					v6_aid = Utils.GetRowInteger(v6_row, "AID", 0, True)
 					Dim v6_serial As String = Utils.GetRowString(v6_row, "SWPacLicenceSerialNumber")
@@ -410,7 +410,7 @@ Public Class frmImportgalnoFenDataStatus
 				End If
 
 				m_Status = "Reading Asset " & cnt & " of " & dt.Rows.Count
-				API.PostMessage(Handle, 1032, 0, 0)
+				API.PostMessage(Handle, WM_UPDATE_IMPORTSTATUS, 0, 0)
 				Application.DoEvents()
 				v6_aid = Utils.GetRowInteger(v6_row, "AID", 0, True)
 
@@ -430,7 +430,7 @@ Public Class frmImportgalnoFenDataStatus
 					m_Status = "Loading Asset " & cnt & " of " & dt.Rows.Count
 					lstream.WriteLine(m_Status)
 					lstream.Flush()
-					API.PostMessage(Handle, 1032, 0, 0)
+					API.PostMessage(Handle, WM_UPDATE_IMPORTSTATUS, 0, 0)
 					Application.DoEvents()
 
 					m_LoadAsset = New LoadAsset(AddressOf LoadAssetComplete, asset, dest_db, Handle)
@@ -479,7 +479,7 @@ Public Class frmImportgalnoFenDataStatus
 			Trace.WriteLine("frmImportgalnoFenDataStatus.WorkerThread Complete")
 
 			m_Status = "Load complete"
-			API.PostMessage(Handle, 1032, 0, 0)
+			API.PostMessage(Handle, WM_UPDATE_IMPORTSTATUS, 0, 0)
 
 			' The two-second pause keeps "Load complete" on screen before DialogResult is set to
 			' OK.
@@ -528,7 +528,7 @@ Public Class frmImportgalnoFenDataStatus
 	Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
 		Try
 			Select Case m.Msg
-				Case 1032
+				Case WM_UPDATE_IMPORTSTATUS
 					lblStatus.Text = m_Status
 					ProgressBar1.Maximum = m_ProgressMax
 					ProgressBar1.Value = m_Progress
@@ -548,13 +548,13 @@ Public Class frmImportgalnoFenDataStatus
 	Private Sub ImportAssetStatus(ByVal sender As Object, ByVal e As AssetToXMLEventArgs) Handles m_AssetToXML.StatChanged
 		m_ProgressMax = e.MaxProgress
 		m_Progress = e.Progress
-		API.PostMessage(Handle, 1032, 0, 0)
+		API.PostMessage(Handle, WM_UPDATE_IMPORTSTATUS, 0, 0)
 	End Sub
 
 	Private Sub LoadAssetStatusdler(ByVal sender As Object, ByVal e As LoadAssetEventArgs) Handles m_LoadAsset.StatChanged
 		m_ProgressMax = e.MaxProgress
 		m_Progress = e.Progress
-		API.PostMessage(Handle, 1032, 0, 0)
+		API.PostMessage(Handle, WM_UPDATE_IMPORTSTATUS, 0, 0)
 	End Sub
 
 	''' <summary>

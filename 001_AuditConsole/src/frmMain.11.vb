@@ -489,7 +489,7 @@ Partial Public Class frmMain
 
         Try
             Select Case m.Msg
-                Case 1024
+                Case WM_DBJOBCOMPLETE
                     System.Diagnostics.Trace.WriteLine("frmMain.WndProc WM_USER ")
 
                     ' When no finished job is waiting, the message is ignored; otherwise the job's
@@ -500,9 +500,9 @@ Partial Public Class frmMain
                     'Call the callback
                     rJobInfo.m_CallBackSub.Invoke(rJobInfo)
 
-                Case 1025
+                Case WM_REFRESH
                     TreeRefresh()
-                Case 1026
+                Case WM_CREATENEWDB
                     System.Diagnostics.Trace.WriteLine("frmMain.WndProc WM_CREATENEWDB")
                     'First time we have run this app (or the db has been deleted)
                     'Even if there is no user db continue to show program since it
@@ -510,7 +510,7 @@ Partial Public Class frmMain
                     If CreateNewDataBase(True, True) Then
                         EnableMenus(True)
                         'Post a message to do menu items that need to clear all else it hangs.
-                        API.PostMessage(m_hWnd, 1030, 0, 0)
+                        API.PostMessage(m_hWnd, WM_SELFAUDITNETWORKSCAN, 0, 0)
                     Else
                         ' On failure the next start is marked as a first run again before the form
                         ' closes.
@@ -527,7 +527,7 @@ Partial Public Class frmMain
                     End If
                     ' Posted whether or not the licence details were set, so the startup chain
                     ' always continues.
-                    API.PostMessage(m_hWnd, 1030, 0, 0)
+                    API.PostMessage(m_hWnd, WM_SELFAUDITNETWORKSCAN, 0, 0)
                 Case 1029
                     System.Diagnostics.Trace.WriteLine("frmMain.WndProc WM_LICENCE_LIMIT")
                     Dim sm As New frmShowMessage()
@@ -535,7 +535,7 @@ Partial Public Class frmMain
                     sm.Message = "Licence limit reached"
                     sm.ShowDialog(Me)
                     TreeRefresh()
-                Case 1030
+                Case WM_SELFAUDITNETWORKSCAN
                     ' The offer appears only while this setting is True; the dialog's
                     ' ShowAtStartup value is saved afterwards, so the offer is shown again on
                     ' later 1030 messages only if it stays True.
@@ -561,7 +561,7 @@ Partial Public Class frmMain
                     'Start a thread to create asset/table map
                     StartAssetTableMapThread()
 
-                Case 1031
+                Case WM_TREE_REFRESH_REQUIRED
                     UpdateStatusBase(True)
 
             End Select

@@ -475,10 +475,10 @@ TidyUp:
                 UserSettings.FirstTimeAppRun = False
 
                 Trace.WriteLine("frmMain.RunOnIdle WM_CREATENEWDB called")
-                API.PostMessage(Me.m_hWnd, 1026, 0, 0)
+                API.PostMessage(Me.m_hWnd, WM_CREATENEWDB, 0, 0)
             Else
                 Trace.WriteLine("frmMain.RunOnIdle WM_REFRESH called")
-                API.PostMessage(Me.m_hWnd, 1025, 0, 0)
+                API.PostMessage(Me.m_hWnd, WM_REFRESH, 0, 0)
 
                 ' The minimize request is honoured once, and message 1028 is then not posted on
                 ' this start.

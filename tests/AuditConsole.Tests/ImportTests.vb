@@ -162,7 +162,7 @@ Public Class ImportTests
             Assert.Equal(DialogResult.OK, dialog.ShowDialog())
             WaitFor(Function()
                         Application.DoEvents()
-                        Return main.Posted.Contains(1031)
+                        Return main.Posted.Contains(AuditConsole.Msg.WM_TREE_REFRESH_REQUIRED)
                     End Function)
 
             Assert.Equal("WORKGROUP\PC01", dialog.AssetID)
