@@ -128,7 +128,7 @@ Partial Public Class frmAdvanced
         Trace.WriteLine("frmAdvanced.cmdTrackedAdd_Click " & m_TrackIndex & " " & m_dtTrack.Rows.Count)
         If txtTrackFiles.TextLength > 0 Then
             'Check if we have room to add
-            If m_dtTrack.Rows.Count >= 8 Then
+            If m_dtTrack.Rows.Count >= cMAXFILESTOTRACK Then
                 ' At 8 rows a message is shown and the handler exits before the text is cleared,
                 ' so the user keeps what they typed.
                 Dim msg As New frmShowMessage
@@ -233,7 +233,7 @@ Partial Public Class frmAdvanced
         Trace.WriteLine("frmAdvanced.btnCaptureAdd_Click " & m_CaptureIndex & " " & m_dtCapture.Rows.Count)
         If txtCaptureFiles.TextLength > 0 Then
             'Check if we have room to add
-            If m_dtCapture.Rows.Count >= 8 Then
+            If m_dtCapture.Rows.Count >= cMAXFILESTOCAPTURE Then
                 Dim msg As New frmShowMessage()
                 msg.Text = "Capture Files"
                 msg.Message = "A maximum of 8 files !!"

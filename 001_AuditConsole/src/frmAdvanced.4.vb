@@ -187,7 +187,7 @@ Partial Public Class frmAdvanced
                 End If
                 ' The table is limited to eight rows. Entries past the eighth are dropped and are
                 ' not written back on the next save.
-                If m_dtTrack.Rows.Count >= 8 Then Exit For
+                If m_dtTrack.Rows.Count >= cMAXFILESTOTRACK Then Exit For
             Next strTemp
         Catch ex As Exception
             LogError("frmAdvanced.LoadUserSettings", ex, False)
@@ -253,7 +253,7 @@ Partial Public Class frmAdvanced
                 End If
                 ' This is the same eight-row limit as the track table. The check runs before j
                 ' moves on, so it ends the loop right after the eighth row is added.
-                If m_dtCapture.Rows.Count >= 8 Then Exit For
+                If m_dtCapture.Rows.Count >= cMAXFILESTOCAPTURE Then Exit For
                 j = j + 1
             Next strCapFile
         Catch ex As Exception

@@ -65,7 +65,7 @@ Partial Public Class frmAdvanced
                     ' Walks columns 0 to 2 from left to right, then wraps to column 0 of the next
                     ' row, and from the last row back to row 0. With 3 rows, R=1,C=2 becomes
                     ' R=2,C=0, and R=2,C=2 becomes R=0,C=0.
-                    If C < 2 Then
+                    If C < cMaxColumnNum Then
                         C += 1
                     Else
                         C = 0

@@ -279,16 +279,16 @@ Partial Public Class frmAgentBuilderWizard
                     ' = 9.
                     QuestionnaireFieldFlags = 0
                     If ReadOnlyFlag > 0 Then
-                        QuestionnaireFieldFlags = QuestionnaireFieldFlags Or 1
+                        QuestionnaireFieldFlags = QuestionnaireFieldFlags Or Agent.FieldReadOnly
                     End If
                     If RequiredFlag > 0 Then
-                        QuestionnaireFieldFlags = QuestionnaireFieldFlags Or 2
+                        QuestionnaireFieldFlags = QuestionnaireFieldFlags Or Agent.FieldRequired
                     End If
                     If AutoDropFlag > 0 Then
-                        QuestionnaireFieldFlags = QuestionnaireFieldFlags Or 4
+                        QuestionnaireFieldFlags = QuestionnaireFieldFlags Or Agent.FieldAutoDrop
                     End If
                     If PickOnlyFlag > 0 Then
-                        QuestionnaireFieldFlags = QuestionnaireFieldFlags Or 8
+                        QuestionnaireFieldFlags = QuestionnaireFieldFlags Or Agent.FieldPickOnly
                     End If
 
                     ' A new collection for each field, so values from one drop-down never carry

@@ -98,7 +98,7 @@ Partial Public Class frmAgentBuilderWizard
                 ' Runs ten minus the current count times. With 7 fields on the page, nIndex goes
                 ' from 0 to 2 and three fields are added. With 10 or more fields the range is
                 ' empty and nothing is added.
-                For nIndex = 0 To 9 - grdSelectedFields.Rows.Count
+                For nIndex = 0 To cMaxFieldsPerPage - 1 - grdSelectedFields.Rows.Count
                     ' Stops early when the available list runs out.
                     If grdAvailableFields.Rows.Count = 0 Then Exit For
 

@@ -288,16 +288,16 @@ Partial Public Class frmAgentConfig
         ' bits 2 and 8 and reads "Options = '10' Required PickOnly".
         lsStr = "  Options = '" & CStr(lq.Options) & "' "
 
-        If (lq.Options And 1) > 0 Then
+        If (lq.Options And Agent.FieldReadOnly) > 0 Then
           lsStr &= "ReadOnly "
         End If
-        If (lq.Options And 2) > 0 Then
+        If (lq.Options And Agent.FieldRequired) > 0 Then
           lsStr &= "Required "
         End If
-        If (lq.Options And 4) > 0 Then
+        If (lq.Options And Agent.FieldAutoDrop) > 0 Then
           lsStr &= "AutoDrop "
         End If
-        If (lq.Options And 8) > 0 Then
+        If (lq.Options And Agent.FieldPickOnly) > 0 Then
           lsStr &= "PickOnly "
         End If
         lstAudit.Items.Add(lsStr)
