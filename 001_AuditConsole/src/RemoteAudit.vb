@@ -855,7 +855,7 @@ Public Class RemoteAudit
             Dim ErrorInfo As String = Nothing
             ' Just check the first entry for errors...
             mac = reg.OpenRemoteReg(m_SystemName)
-            If mac = 0 Then
+            If mac = RemoteReg.ERROR_SUCCESS Then
                 ' Listing the Uninstall subkeys doubles as the access check. Nothing means
                 ' failure, and ErrorInfo then carries the reason into Result.
                 SubKeyNames = reg.GetSubKeyNames("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall", ErrorInfo)
@@ -904,7 +904,7 @@ Public Class RemoteAudit
                 ' remain in the document.
                 Select Case Entry
                     Case RemoteReg.ERROR_SUCCESS ' Everything provided to check
-                    Case 2
+                    Case RemoteReg.ERROR_FILE_NOT_FOUND
                     Case Else
                         Result = "Failed to get key, Error " & CStr(Entry) & " -> " & API.ErrorMessage(Entry)
                         Exit Try

@@ -34,7 +34,7 @@ Public Class RemoteReg
             '*** Close any previously open registry
             Call CloseRemoteReg()
             ResultCode = RegConnectRegistry(SystemName, HKEY_LOCAL_MACHINE, m_hKey)
-            If ResultCode <> 0 Then
+            If ResultCode <> ERROR_SUCCESS Then
                 Trace.WriteLine(cMyClass + "OpenRemoteReg Error (" & ResultCode & ") " & API.ErrorMessage(ResultCode))
             Else
                 m_RemoteSystem = SystemName
@@ -52,7 +52,7 @@ Public Class RemoteReg
             Trace.WriteLine(cMyClass + "CloseRemoteReg '" + m_RemoteSystem + "'")
             If m_hKey <> 0 Then
                 ResultCode = RegCloseKey(m_hKey)
-                If ResultCode <> 0 Then
+                If ResultCode <> ERROR_SUCCESS Then
                     Trace.WriteLine(cMyClass + "CloseRemoteReg Error (" & ResultCode & ") " & API.ErrorMessage(ResultCode))
                 End If
             End If
@@ -71,7 +71,7 @@ Public Class RemoteReg
         End If
 
         Trace.WriteLine(cMyClass + "GetKey Key = " & Key)
-        ResultCode = RegOpenKeyEx(m_hKey, Key, 0, REG_SZ, hSubkey)
+        ResultCode = RegOpenKeyEx(m_hKey, Key, 0, KEY_QUERY_VALUE, hSubkey)
         If ResultCode = ERROR_SUCCESS Then
 
             '*** Try to get the value 
