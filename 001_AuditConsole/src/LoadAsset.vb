@@ -1519,7 +1519,7 @@ exit_here:
                             '
                             ' String
                             '
-                            Case 1
+                            Case DBAccess.Data_Types.typeString
                                 Dim S2 As String
                                 ' check data size to make sure it does not overflow c3 database
                                 S2 = nl.Item(Count).InnerText
@@ -1537,7 +1537,7 @@ exit_here:
                                     colNames.Add(s)
                                     colValues.Add(S2)
                                 End If
-                            Case 2
+                            Case DBAccess.Data_Types.typeDateTime
                                 Dim S2 As String
                                 ' DateTime
                                 S2 = nl.Item(Count).InnerText
@@ -1552,7 +1552,7 @@ exit_here:
                                     colNames.Add(s)
                                     colValues.Add(S2)
                                 End If
-                            Case 3
+                            Case DBAccess.Data_Types.typeInt32
                                 Dim S2 As String
                                 ' Integer
 
@@ -1570,7 +1570,7 @@ exit_here:
                                     colValues.Add(i.ToString)
                                 End If
 
-                            Case 4
+                            Case DBAccess.Data_Types.typeInt16
                                 Dim S2 As String
                                 ' short
 
@@ -1588,7 +1588,7 @@ exit_here:
                                     colValues.Add(i.ToString)
                                 End If
 
-                            Case 5
+                            Case DBAccess.Data_Types.typeDecimal
                                 Dim S2 As String
                                 ' long
 
