@@ -180,7 +180,7 @@ Partial Public Class frmAgentBuilderWizard
 		Me.GroupBox10.Controls.Add(Me.Label17)
 		Me.GroupBox10.Controls.Add(Me.txtAgentFolder)
 		Me.GroupBox10.Controls.Add(Me.btnAgentBrowse)
-		Me.GroupBox10.Location = New System.Drawing.Point(cMaxFieldsPerPage, 8)
+		Me.GroupBox10.Location = New System.Drawing.Point(10, 8)
 		Me.GroupBox10.Name = "GroupBox10"
 		Me.GroupBox10.Size = New System.Drawing.Size(600, 248)
 		Me.GroupBox10.TabIndex = 2
@@ -267,7 +267,7 @@ Partial Public Class frmAgentBuilderWizard
 		Me.GroupBox9.Controls.Add(Me.txtAuditPassword)
 		Me.GroupBox9.Controls.Add(Me.txtAuditUserName)
 		Me.GroupBox9.Controls.Add(Me.txtAuditDataLocation)
-		Me.GroupBox9.Location = New System.Drawing.Point(cMaxFieldsPerPage, 8)
+		Me.GroupBox9.Location = New System.Drawing.Point(10, 8)
 		Me.GroupBox9.Name = "GroupBox9"
 		Me.GroupBox9.Size = New System.Drawing.Size(600, 248)
 		Me.GroupBox9.TabIndex = 1
@@ -285,7 +285,7 @@ Partial Public Class frmAgentBuilderWizard
 		Me.Label16.Location = New System.Drawing.Point(24, 160)
 		Me.Label16.Name = "Label16"
 		Me.Label16.Size = New System.Drawing.Size(480, 40)
-		Me.Label16.TabIndex = cMaxFieldsPerPage
+		Me.Label16.TabIndex = 10
 		Me.Label16.Text = "Choose if the agent saves to the folder it runs from (easiest) or another locatio" & _
 		"n."
 		Me.Label16.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
@@ -381,7 +381,7 @@ Partial Public Class frmAgentBuilderWizard
 		Me.GroupBox4.Controls.Add(Me.grdPages)
 		Me.GroupBox4.Controls.Add(Me.grdAvailableFields)
 		Me.GroupBox4.Controls.Add(Me.chkQuestionnaire)
-		Me.GroupBox4.Location = New System.Drawing.Point(cMaxFieldsPerPage, 8)
+		Me.GroupBox4.Location = New System.Drawing.Point(10, 8)
 		Me.GroupBox4.Name = "GroupBox4"
 		Me.GroupBox4.Size = New System.Drawing.Size(600, 248)
 		Me.GroupBox4.TabIndex = 0
@@ -455,7 +455,7 @@ Partial Public Class frmAgentBuilderWizard
 		Me.btnRemoveField.Location = New System.Drawing.Point(232, 152)
 		Me.btnRemoveField.Name = "btnRemoveField"
 		Me.btnRemoveField.Size = New System.Drawing.Size(112, 23)
-		Me.btnRemoveField.TabIndex = cMaxFieldsPerPage
+		Me.btnRemoveField.TabIndex = 10
 		Me.btnRemoveField.Text = "<- Remove"
 		'
 		'btnAddAllFields
@@ -551,7 +551,7 @@ Partial Public Class frmAgentBuilderWizard
 		Me.GroupBox7.Controls.Add(Me.txtAuditTitle)
 		Me.GroupBox7.Controls.Add(Me.lblAuditTitle)
 		Me.GroupBox7.Controls.Add(Me.chkAuditMessage)
-		Me.GroupBox7.Location = New System.Drawing.Point(cMaxFieldsPerPage, 8)
+		Me.GroupBox7.Location = New System.Drawing.Point(10, 8)
 		Me.GroupBox7.Name = "GroupBox7"
 		Me.GroupBox7.Size = New System.Drawing.Size(600, 248)
 		Me.GroupBox7.TabIndex = 0
@@ -612,7 +612,7 @@ Partial Public Class frmAgentBuilderWizard
 		Me.GroupBox3.Controls.Add(Me.chkUseAuditTrigger)
 		Me.GroupBox3.Controls.Add(Me.fraFullAudit)
 		Me.GroupBox3.Controls.Add(Me.fraStdAudit)
-		Me.GroupBox3.Location = New System.Drawing.Point(cMaxFieldsPerPage, 8)
+		Me.GroupBox3.Location = New System.Drawing.Point(10, 8)
 		Me.GroupBox3.Name = "GroupBox3"
 		Me.GroupBox3.Size = New System.Drawing.Size(600, 248)
 		Me.GroupBox3.TabIndex = 1
@@ -861,7 +861,7 @@ Partial Public Class frmAgentBuilderWizard
 		Me.GroupBox2.Controls.Add(Me.Label4)
 		Me.GroupBox2.Controls.Add(Me.Label3)
 		Me.GroupBox2.Controls.Add(Me.Label1)
-		Me.GroupBox2.Location = New System.Drawing.Point(cMaxFieldsPerPage, 120)
+		Me.GroupBox2.Location = New System.Drawing.Point(10, 120)
 		Me.GroupBox2.Name = "GroupBox2"
 		Me.GroupBox2.Size = New System.Drawing.Size(600, 136)
 		Me.GroupBox2.TabIndex = 3
@@ -932,7 +932,7 @@ Partial Public Class frmAgentBuilderWizard
 		Me.GroupBox1.Controls.Add(Me.lnkMac)
 		Me.GroupBox1.Controls.Add(Me.Label6)
 		Me.GroupBox1.Controls.Add(Me.btnAdvanced)
-		Me.GroupBox1.Location = New System.Drawing.Point(cMaxFieldsPerPage, 8)
+		Me.GroupBox1.Location = New System.Drawing.Point(10, 8)
 		Me.GroupBox1.Name = "GroupBox1"
 		Me.GroupBox1.Size = New System.Drawing.Size(600, 104)
 		Me.GroupBox1.TabIndex = 2

@@ -477,7 +477,7 @@ Partial Public Class frmAgentBuilderWizard
       ' 6, and day from 8 and 9, with the separators unchecked. Non-numeric parts make CInt throw
       ' into the outer catch, which skips the remaining settings. An impossible date such as month
       ' 13 is only logged, and any other length shows the current time.
-      If UserSettings.Agent_StartDate.Length = cMaxFieldsPerPage Then
+      If UserSettings.Agent_StartDate.Length = 10 Then
         iYear = CInt(UserSettings.Agent_StartDate.Substring(0, 4))
         iMonth = CInt(UserSettings.Agent_StartDate.Substring(5, 2))
         iDay = CInt(UserSettings.Agent_StartDate.Substring(8, 2))
@@ -490,7 +490,7 @@ Partial Public Class frmAgentBuilderWizard
         dtStartDate.Value = Now
       End If
       ' The end date follows the same format and rules as the start date.
-      If UserSettings.Agent_EndDate.Length = cMaxFieldsPerPage Then
+      If UserSettings.Agent_EndDate.Length = 10 Then
         iYear = CInt(UserSettings.Agent_EndDate.Substring(0, 4))
         iMonth = CInt(UserSettings.Agent_EndDate.Substring(5, 2))
         iDay = CInt(UserSettings.Agent_EndDate.Substring(8, 2))
