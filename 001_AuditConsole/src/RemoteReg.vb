@@ -75,7 +75,7 @@ Public Class RemoteReg
         If ResultCode = ERROR_SUCCESS Then
 
             '*** Try to get the value 
-            Dim vBuffer As String = New String(CChar(" "), 255)
+            Dim vBuffer As String = New String(" "c, 255)
             ResultCode = RegQueryValueEx(hSubkey, Item, 0, REG_SZ, vBuffer, 255)
 
             '*** If an error retriving the data, log an error message
@@ -124,7 +124,7 @@ Public Class RemoteReg
         Index = 0
 
         ' Loop through to get all of the keys.  Buffers are initially set to 255.
-        Dim strKey As String = New String(CChar(" "), 255)
+        Dim strKey As String = New String(" "c, 255)
         Do
             ' Only an ERROR_SUCCESS or ERROR_MORE_DATA result records a name and moves to the next index;
             ' ERROR_NO_MORE_ITEMS or any other code ends the loop, and the names already collected
@@ -135,7 +135,7 @@ Public Class RemoteReg
             ElseIf ResultCode = ERROR_SUCCESS OrElse ResultCode = ERROR_MORE_DATA Then
                 strName = RemoveNullInString(strKey)
                 Trace.WriteLine(cMyClass + "GetSubKeyNames [" & Index & "] " & strName)
-                AL.Add(New String(CType(strName, Char())))
+                AL.Add(strName)
                 Index = Index + 1
             Else
                 Trace.WriteLine(cMyClass + "GetSubKeyNames Error (" & ResultCode & ") " & API.ErrorMessage(ResultCode))
@@ -145,7 +145,7 @@ Public Class RemoteReg
         Call RegCloseKey(hSubkey)
         SKeys = CType(Array.CreateInstance(GetType(String), AL.Count), String())
         For Index = 0 To AL.Count - 1
-            SKeys.SetValue(New String(CType(AL(Index), Char())), Index)
+            SKeys(Index) = CStr(AL(Index))
         Next
         Return SKeys
     End Function
@@ -161,7 +161,7 @@ Public Class RemoteReg
 
         For I = 0 To StrIn.Length - 1
             ' Read characters from the original string one at a time.
-            CharIn = CChar(StrIn.Substring(I, 1))
+            CharIn = StrIn(I)
 
             If CharIn = Chr(0) Then
                 ' We encountered a null character in the original string, return output.
@@ -169,7 +169,6 @@ Public Class RemoteReg
                 Exit For
             End If
         Next I
-        StrOut.Trim()
         Return StrOut
     End Function
 End Class

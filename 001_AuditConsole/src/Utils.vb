@@ -2737,7 +2737,7 @@ Module Utils
 					' "##ARG1#" becomes 42 and "##ARG2#" becomes PC01.
 					If Not (Args Is Nothing) AndAlso (Args.Count > 0) Then
 						For Each Part In Args
-							SQL = SQL.Replace("##ARG" & CStr(Index) & "#", CStr(Part))
+							SQL = SQL.Replace("##ARG" & CStr(Index) & "#", Part)
 							Index = Index + 1
 						Next
 					End If

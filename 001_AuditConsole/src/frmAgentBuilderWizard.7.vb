@@ -25,7 +25,7 @@ Partial Public Class frmAgentBuilderWizard
             End If
 
             Dim nIndex As Integer = grdPages.Selected.Rows(0).Index
-            Dim dvRow As DataRowView = CType(m_dvPages(nIndex), DataRowView)
+            Dim dvRow As DataRowView = m_dvPages(nIndex)
             Dim nPageRef As Integer = CType(dvRow("PageNo"), Integer)
             Dim sPageRef As String = CType(dvRow("PageName"), String)
 
@@ -39,7 +39,7 @@ Partial Public Class frmAgentBuilderWizard
                 For Each dvSel As DataRowView In m_dvSelectedFields
                     If Not dvSel.Row.IsNull("FieldOrder") Then nMaxOrder = Math.Max(nMaxOrder, CType(dvSel("FieldOrder"), Integer) + 1)
                 Next
-                Dim dv As DataRowView = CType(m_dvAvailableFields(nIndex), DataRowView)
+                Dim dv As DataRowView = m_dvAvailableFields(nIndex)
                 Dim nFieldID As Integer = CType(dv("FieldID"), Integer)
 
                 ' BeginEdit and EndEdit commit the three columns together, so the views see the
@@ -87,7 +87,7 @@ Partial Public Class frmAgentBuilderWizard
 
             Dim nIndex As Integer
             nIndex = grdPages.Selected.Rows(0).Index
-            Dim dvPage As DataRowView = CType(m_dvPages(nIndex), DataRowView)
+            Dim dvPage As DataRowView = m_dvPages(nIndex)
             Dim nPageRef As Integer = CType(dvPage("PageNo"), Integer)
             Dim sPageRef As String = CType(dvPage("PageName"), String)
 
@@ -110,7 +110,7 @@ Partial Public Class frmAgentBuilderWizard
                     Next
                     ' Always takes the first available row. Once its PageNo and PageName are set
                     ' it leaves the available view, and the next row moves up to index 0.
-                    dv = CType(m_dvAvailableFields(0), DataRowView)
+                    dv = m_dvAvailableFields(0)
 
                     dv.BeginEdit()
                     dv("PageNo") = nPageRef
@@ -168,7 +168,7 @@ Partial Public Class frmAgentBuilderWizard
         Trace.WriteLine(NameOf(frmAgentBuilderWizard) & "." & NameOf(RemoveAvailableItem))
         Try
             ' An index outside the view throws here and the Catch logs it, so no data changes.
-            Dim dvRow As DataRowView = CType(m_dvSelectedFields(ItemIndex), DataRowView)
+            Dim dvRow As DataRowView = m_dvSelectedFields(ItemIndex)
             dvRow.BeginEdit()
             dvRow("PageNo") = 0
             dvRow("PageName") = ""
@@ -197,7 +197,7 @@ Partial Public Class frmAgentBuilderWizard
             If grdPages.Selected.Rows.Count = 0 Then Return
 
             Dim nGridRowIndex As Integer = grdPages.Selected.Rows(0).Index
-            Dim dvDataView As DataRowView = CType(m_dvPages(nGridRowIndex), DataRowView)
+            Dim dvDataView As DataRowView = m_dvPages(nGridRowIndex)
 
             Dim nPageRef As Integer = CType(dvDataView("PageNo"), Integer)
             Dim sPageName As String = CType(dvDataView("PageName"), String)
@@ -242,7 +242,7 @@ Partial Public Class frmAgentBuilderWizard
             If grdPages.Selected.Rows.Count = 0 Then Return
 
             Dim nGridRowIndex As Integer = grdPages.Selected.Rows(0).Index
-            Dim dvRow As DataRowView = CType(m_dvPages(nGridRowIndex), DataRowView)
+            Dim dvRow As DataRowView = m_dvPages(nGridRowIndex)
 
             Dim nPageNo As Integer = CType(dvRow("PageNo"), Integer)
             Dim sPageName As String = CType(dvRow("PageName"), String)
@@ -254,7 +254,7 @@ Partial Public Class frmAgentBuilderWizard
                 ' and the next row comes to index 0; if the view kept showing edited rows, this
                 ' loop would never finish.
                 While m_dvSelectedFields.Count > 0
-                    Dim dvRow1 As DataRowView = CType(m_dvSelectedFields(0), DataRowView)
+                    Dim dvRow1 As DataRowView = m_dvSelectedFields(0)
 
                     dvRow1.BeginEdit()
                     dvRow1("PageNo") = 0
@@ -278,11 +278,11 @@ Partial Public Class frmAgentBuilderWizard
             If grdSelectedFields.Selected.Rows.Count = 0 Then Return
 
             Dim nGridRowIndex As Integer = grdSelectedFields.Selected.Rows(0).Index
-            Dim dvRow As DataRowView = CType(m_dvSelectedFields(nGridRowIndex), DataRowView)
+            Dim dvRow As DataRowView = m_dvSelectedFields(nGridRowIndex)
 
             ' Needs a row above the selected one. On the first row the index is -1, so the indexer
             ' throws and the Catch logs it before any value changes.
-            Dim dvRowUp As DataRowView = CType(m_dvSelectedFields(nGridRowIndex - 1), DataRowView)
+            Dim dvRowUp As DataRowView = m_dvSelectedFields(nGridRowIndex - 1)
 
             ' Only the FieldOrder values are exchanged: with orders 2 and 3, the selected field
             ' takes 2 and its neighbour takes 3.
@@ -322,10 +322,10 @@ Partial Public Class frmAgentBuilderWizard
             If grdSelectedFields.Selected.Rows.Count = 0 Then Return
 
             Dim nGridRowIndex As Integer = grdSelectedFields.Selected.Rows(0).Index
-            Dim dvRow As DataRowView = CType(m_dvSelectedFields(nGridRowIndex), DataRowView)
+            Dim dvRow As DataRowView = m_dvSelectedFields(nGridRowIndex)
             ' On the last row, index + 1 is past the end, so the indexer throws and the Catch logs
             ' it with nothing changed.
-            Dim dvRowDown As DataRowView = CType(m_dvSelectedFields(nGridRowIndex + 1), DataRowView)
+            Dim dvRowDown As DataRowView = m_dvSelectedFields(nGridRowIndex + 1)
 
             Dim nTempField1 As Integer = CType(dvRow("FieldOrder"), Integer)
 
@@ -362,10 +362,10 @@ Partial Public Class frmAgentBuilderWizard
             If grdPages.Selected.Rows.Count = 0 Then Return
 
             Dim nGridRowIndex As Integer = grdPages.Selected.Rows(0).Index
-            Dim dvRow As DataRowView = CType(m_dvPages(nGridRowIndex), DataRowView)
+            Dim dvRow As DataRowView = m_dvPages(nGridRowIndex)
             ' As with field moves, the top page has no row above it. The indexer throws there and
             ' the exception is logged.
-            Dim dvRowUp As DataRowView = CType(m_dvPages(nGridRowIndex - 1), DataRowView)
+            Dim dvRowUp As DataRowView = m_dvPages(nGridRowIndex - 1)
 
             Dim nPage1 As Integer = CType(dvRow("PageNo"), Integer)
             Dim sPage1 As String = CType(dvRow("PageName"), String)
@@ -423,10 +423,10 @@ Partial Public Class frmAgentBuilderWizard
             If grdPages.Selected.Rows.Count = 0 Then Return
 
             Dim nGridRowIndex As Integer = grdPages.Selected.Rows(0).Index
-            Dim dvRow As DataRowView = CType(m_dvPages(nGridRowIndex), DataRowView)
+            Dim dvRow As DataRowView = m_dvPages(nGridRowIndex)
             ' On the last page, index + 1 is past the end, so the indexer throws and the Catch
             ' logs it with nothing changed.
-            Dim dvRowDown As DataRowView = CType(m_dvPages(nGridRowIndex + 1), DataRowView)
+            Dim dvRowDown As DataRowView = m_dvPages(nGridRowIndex + 1)
 
             Dim nPage1 As Integer = CType(dvRow("PageNo"), Integer)
             Dim sPage1 As String = CType(dvRow("PageName"), String)
@@ -484,7 +484,7 @@ Partial Public Class frmAgentBuilderWizard
             If grdSelectedFields.Selected.Rows.Count = 0 Then Return
 
             Dim nIndex As Integer = grdSelectedFields.Selected.Rows(0).Index
-            Dim dvRow As DataRowView = CType(m_dvSelectedFields(nIndex), DataRowView)
+            Dim dvRow As DataRowView = m_dvSelectedFields(nIndex)
 
             Dim sHelpComment As String = ""
             Dim sDropdownValues As String = ""

@@ -399,7 +399,7 @@ Partial Public Class frmMain
                         For Each nodea In nNodeGen.Nodes
                             ' Drops the category letter and parses the rest as the AID; a
                             ' non-numeric tag throws and is logged.
-                            Dim strTagID As String = CType((CType(nodea.Tag, String)).Substring(1), String)
+                            Dim strTagID As String = CStr(nodea.Tag).Substring(1)
                             Dim idAssetID As Int32 = Int32.Parse(strTagID)
                             If AID = idAssetID Then
                                 nodea.Text = strAssetID

@@ -303,11 +303,11 @@ namespace LZW
                     if (nCode >= nNextCode)
                     {
                         pDecodeStack[0] = cChar;
-                        nDecodeStackEnd = (int)DecodeString(pDecodeStack, nNewCode, 1);
+                        nDecodeStackEnd = DecodeString(pDecodeStack, nNewCode, 1);
                     }
                     else
                     {
-                        nDecodeStackEnd = (int)DecodeString(pDecodeStack, nCode, 0);
+                        nDecodeStackEnd = DecodeString(pDecodeStack, nCode, 0);
                     }
                     // DecodeString leaves the string reversed, with its first byte on top. That
                     // byte is kept for the next dictionary entry, and the stack is popped from the
@@ -375,11 +375,11 @@ namespace LZW
                     if (nCode >= nNextCode)
                     {
                         pDecodeStack[0] = cChar;
-                        nDecodeStackEnd = (int)DecodeString(pDecodeStack, nNewCode, 1);
+                        nDecodeStackEnd = DecodeString(pDecodeStack, nNewCode, 1);
                     }
                     else
                     {
-                        nDecodeStackEnd = (int)DecodeString(pDecodeStack, nCode, 0);
+                        nDecodeStackEnd = DecodeString(pDecodeStack, nCode, 0);
                     }
                     cChar = pDecodeStack[nDecodeStackEnd];
 
@@ -515,7 +515,7 @@ namespace LZW
                 {
                     uint nNextByte = (uint)m_fInputFile.ReadByte();
 
-                    m_nInputBitBuffer |= nNextByte << (24 - (int)m_nInputBitCount);
+                    m_nInputBitBuffer |= nNextByte << (24 - m_nInputBitCount);
                     m_nInputBitCount += 8;
                 }
                 iReturnValue = m_nInputBitBuffer >> ((32 - BITS));
@@ -544,7 +544,7 @@ namespace LZW
         {
             try
             {
-                m_nOutputBitBuffer |= (uint)(nCode << (int)(32 - BITS) - (int)m_nOutputBitCount);
+                m_nOutputBitBuffer |= (uint)(nCode << (32 - BITS) - (int)m_nOutputBitCount);
                 m_nOutputBitCount += BITS;
                 while (m_nOutputBitCount >= 8)
                 {

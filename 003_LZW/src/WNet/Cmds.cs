@@ -206,7 +206,7 @@ namespace WNet
                             // Only entries with the container bit set are descended into. nr
                             // becomes the starting resource and szKey becomes the prefix for its
                             // children.
-                            if ((int)RESOURCE_USAGE.RESOURCEUSAGE_CONTAINER == ((int)nr.dwUsage & (int)RESOURCE_USAGE.RESOURCEUSAGE_CONTAINER))
+                            if (RESOURCE_USAGE.RESOURCEUSAGE_CONTAINER == (nr.dwUsage & RESOURCE_USAGE.RESOURCEUSAGE_CONTAINER))
                                 WNetOE(nr, szKey, r);
 
                             ptr2 += Marshal.SizeOf(nr);
