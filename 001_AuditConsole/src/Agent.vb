@@ -1028,8 +1028,7 @@ Public Class Agent
 
         Property EnableQuestionnaire() As Boolean
             Get
-                Dim flag As Short = (Me.m_AudPref(4580))
-                Return flag > 0
+                Return Me.m_AudPref(4580) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1651,8 +1650,7 @@ Public Class Agent
 
         Property GatherDescription() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(13))
-                Return flag > 0
+                Return Me.m_Dat4_t(13) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1665,8 +1663,7 @@ Public Class Agent
 
         Property GatherEXEType() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(14))
-                Return flag > 0
+                Return Me.m_Dat4_t(14) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1679,8 +1676,7 @@ Public Class Agent
 
         Property GatherCreateTime() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(16))
-                Return flag > 0
+                Return Me.m_Dat4_t(16) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1693,8 +1689,7 @@ Public Class Agent
 
         Property GatherLastAccessTime() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(17))
-                Return flag > 0
+                Return Me.m_Dat4_t(17) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1707,8 +1702,7 @@ Public Class Agent
 
         Property GatherLastWriteTime() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(18))
-                Return flag > 0
+                Return Me.m_Dat4_t(18) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1721,8 +1715,7 @@ Public Class Agent
 
         Property GatherCodePage() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(15))
-                Return flag > 0
+                Return Me.m_Dat4_t(15) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1735,8 +1728,7 @@ Public Class Agent
 
         Property GatherLanguageID() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(11))
-                Return flag > 0
+                Return Me.m_Dat4_t(11) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1749,8 +1741,7 @@ Public Class Agent
 
         Property GatherProductName() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(8))
-                Return flag > 0
+                Return Me.m_Dat4_t(8) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1763,8 +1754,7 @@ Public Class Agent
 
         Property GatherProductVersion() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(7))
-                Return flag > 0
+                Return Me.m_Dat4_t(7) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1777,8 +1767,7 @@ Public Class Agent
 
         Property GatherOriginalFileName() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(5))
-                Return flag > 0
+                Return Me.m_Dat4_t(5) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1791,8 +1780,7 @@ Public Class Agent
 
         Property GatherInternalName() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(10))
-                Return flag > 0
+                Return Me.m_Dat4_t(10) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1805,8 +1793,7 @@ Public Class Agent
 
         Property GatherCompanyName() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(9))
-                Return flag > 0
+                Return Me.m_Dat4_t(9) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1819,8 +1806,7 @@ Public Class Agent
 
         Property GatherFileVersion() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(4))
-                Return flag > 0
+                Return Me.m_Dat4_t(4) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1833,8 +1819,7 @@ Public Class Agent
 
         Property GatherMagic() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(0))
-                Return flag > 0
+                Return Me.m_Dat4_t(0) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1847,8 +1832,7 @@ Public Class Agent
 
         Property GatherFileSize() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(3))
-                Return flag > 0
+                Return Me.m_Dat4_t(3) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1861,8 +1845,7 @@ Public Class Agent
 
         Property GatherFilePath() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(2))
-                Return flag > 0
+                Return Me.m_Dat4_t(2) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -1901,8 +1884,7 @@ Public Class Agent
 
         Property EnableAuditMessage() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat4_t(12))
-                Return flag > 0
+                Return Me.m_Dat4_t(12) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -2074,8 +2056,7 @@ Public Class Agent
 
         Property ActivateAssetIDReset() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat5_t(963))
-                Return flag > 0
+                Return Me.m_Dat5_t(963) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -2088,8 +2069,7 @@ Public Class Agent
 
         Property UseUserIniPath() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat5_t(667))
-                Return flag > 0
+                Return Me.m_Dat5_t(667) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -2150,8 +2130,7 @@ Public Class Agent
 
         Property MultiFiles() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat5_t(918))
-                Return flag > 0
+                Return Me.m_Dat5_t(918) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -2164,8 +2143,7 @@ Public Class Agent
 
         Property NonWMIDection() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat5_t(920))
-                Return flag > 0
+                Return Me.m_Dat5_t(920) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -2179,8 +2157,7 @@ Public Class Agent
 
         Property WMIDection() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat5_t(919))
-                Return flag > 0
+                Return Me.m_Dat5_t(919) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -2204,8 +2181,7 @@ Public Class Agent
 
         Property GenerateLog() As Boolean
             Get
-                Dim flag As Short = (Me.m_Dat5_t(6))
-                Return flag > 0
+                Return Me.m_Dat5_t(6) > 0
             End Get
             Set(ByVal Value As Boolean)
                 If Value Then
@@ -2245,8 +2221,7 @@ Public Class Agent
 
         Property HWEveryNdays() As Byte
             Get
-                Dim b As Byte = (Me.m_Dat5_t(961))
-                Return b
+                Return Me.m_Dat5_t(961)
             End Get
             Set(ByVal Value As Byte)
                 Me.m_Dat5_t(961) = Value
@@ -2256,8 +2231,7 @@ Public Class Agent
 
         Property SWEveryNdays() As Byte
             Get
-                Dim b As Byte = (Me.m_Dat5_t(962))
-                Return b
+                Return Me.m_Dat5_t(962)
             End Get
             Set(ByVal Value As Byte)
                 Me.m_Dat5_t(962) = Value

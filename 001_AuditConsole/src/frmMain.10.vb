@@ -395,7 +395,7 @@ Partial Public Class frmMain
             ' fields empty.
             sQuery = "SELECT Asset.AID as AID, Asset.[AssetID], GeneralEqpt.[GEField01], GeneralEqpt.[GEField02], GeneralEqpt.[GEField03], GeneralEqpt.[GEField04], GeneralEqpt.[GEField05], GeneralEqpt.[GEField06], GeneralEqpt.[GEField07], GeneralEqpt.[GEField08], GeneralEqpt.[GEField09], GeneralEqpt.[GEField10], GeneralEqpt.[GEField11], GeneralEqpt.[GEField12], GeneralEqpt.[GEField13], GeneralEqpt.[GEField14], GeneralEqpt.[GEField15] FROM  (Asset LEFT JOIN GeneralEqpt ON GeneralEqpt.AID = Asset.AID) WHERE Asset.AssetType = 'GenEqpt' ORDER BY Asset.[AssetID]"
             If sHeader.Length > 0 Then
-                Dim sok As String = RunQuery(sHeader & sQuery, False, True)
+                RunQuery(sHeader & sQuery, False, True)
                 Exit Sub
             End If
             UltraGrid1.DisplayLayout.Appearance.ImageBackground = Nothing

@@ -479,10 +479,7 @@ namespace LZW
                     nCode = m_pPrefixCode[nCode];
                     if (nStackPointer++ >= NMAX)
                     {
-                        ApplicationException appException = new
-                            ApplicationException("Fatal error during code expansion");
-
-                        throw appException;
+                        throw new ApplicationException("Fatal error during code expansion");
                     }
                 }
                 pszBuffer[nStackPointer] = (byte)nCode;

@@ -220,7 +220,7 @@ namespace WNet
                 Marshal.FreeHGlobal(ptr);
 
                 // Releases this level's enumeration handle; the result is not checked.
-                res = Cmds.WNetCloseEnum(h);
+                Cmds.WNetCloseEnum(h);
             }
             catch (System.Exception e)
             {
