@@ -1174,14 +1174,14 @@ Public Class Agent
                 List.Clear()
                 m_PageHeadings.Clear()
 
-                Dim lFilePosition As Long
-                lFilePosition = fsIn.Read(m_Fhdr_t, 0, m_Fhdr_t.Length)
+                Dim lBytesRead As Long
+                lBytesRead = fsIn.Read(m_Fhdr_t, 0, m_Fhdr_t.Length)
 
 
                 ' A short read of the 4-byte header ends with False, which makes Agent.ReadConfig
                 ' stop.
-                If lFilePosition <> m_Fhdr_t.Length Then
-                    Trace.WriteLine(cMyClass & "ReadConfig failed to read header " & lFilePosition)
+                If lBytesRead <> m_Fhdr_t.Length Then
+                    Trace.WriteLine(cMyClass & "ReadConfig failed to read header " & lBytesRead)
                     Exit Function
                 End If
 
@@ -1189,9 +1189,9 @@ Public Class Agent
                 Dim Strs() As String
                 If HeadingBuffSize > 0 Then
                     Dim buf(HeadingBuffSize - 1) As Byte
-                    lFilePosition = fsIn.Read(buf, 0, HeadingBuffSize)
-                    If lFilePosition <> HeadingBuffSize Then
-                        Trace.WriteLine(cMyClass & "ReadConfig failed to read header " & lFilePosition)
+                    lBytesRead = fsIn.Read(buf, 0, HeadingBuffSize)
+                    If lBytesRead <> HeadingBuffSize Then
+                        Trace.WriteLine(cMyClass & "ReadConfig failed to read header " & lBytesRead)
                         Exit Function
                     End If
 
@@ -1441,11 +1441,11 @@ Public Class Agent
                 Try
                     ReadFieldSettings = False
 
-                    Dim lFilePosition As Long
-                    lFilePosition = fsIn.Read(m_Ahdr_t, 0, m_HeaderSize)
+                    Dim lBytesRead As Long
+                    lBytesRead = fsIn.Read(m_Ahdr_t, 0, m_HeaderSize)
 
-                    If lFilePosition <> m_HeaderSize Then
-                        Trace.WriteLine(cMyClass & "ReadFieldSettings Failed to read all of Header " & lFilePosition)
+                    If lBytesRead <> m_HeaderSize Then
+                        Trace.WriteLine(cMyClass & "ReadFieldSettings Failed to read all of Header " & lBytesRead)
                         Exit Function
                     End If
 
@@ -1453,10 +1453,10 @@ Public Class Agent
                     ' A BuffSize of 0 gives an empty array and a read of 0 bytes, which passes the
                     ' length check.
                     Dim buf(BuffSize - 1) As Byte
-                    lFilePosition = fsIn.Read(buf, 0, BuffSize)
+                    lBytesRead = fsIn.Read(buf, 0, BuffSize)
 
-                    If lFilePosition <> BuffSize Then
-                        Trace.WriteLine(cMyClass & "ReadFieldSettings Failed to read all of Buffer " & lFilePosition)
+                    If lBytesRead <> BuffSize Then
+                        Trace.WriteLine(cMyClass & "ReadFieldSettings Failed to read all of Buffer " & lBytesRead)
                         Exit Function
                     End If
 

@@ -831,7 +831,7 @@ Public Class RemoteAudit
         Trace.WriteLine("RemoteAudit.DoRegAudit")
         Result = ""
         Try
-            Dim mac As Integer
+            Dim OpenResult As Integer
             Dim SubKeyNames() As String
             Dim Entry As Long
             Dim SubKeyNumber As Long
@@ -854,8 +854,8 @@ Public Class RemoteAudit
 
             Dim ErrorInfo As String = Nothing
             ' Just check the first entry for errors...
-            mac = reg.OpenRemoteReg(m_SystemName)
-            If mac = RemoteReg.ERROR_SUCCESS Then
+            OpenResult = reg.OpenRemoteReg(m_SystemName)
+            If OpenResult = RemoteReg.ERROR_SUCCESS Then
                 ' Listing the Uninstall subkeys doubles as the access check. Nothing means
                 ' failure, and ErrorInfo then carries the reason into Result.
                 SubKeyNames = reg.GetSubKeyNames("SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall", ErrorInfo)
@@ -866,7 +866,7 @@ Public Class RemoteAudit
                     Result = ""
                 End If
             Else
-                Result = "Error (" & CStr(mac) & ") opening system '" & m_SystemName & "' -> " & API.ErrorMessage(mac)
+                Result = "Error (" & CStr(OpenResult) & ") opening system '" & m_SystemName & "' -> " & API.ErrorMessage(OpenResult)
                 Exit Try
             End If
 
@@ -1372,14 +1372,14 @@ Public Class RemoteAudit
                     Exit Try
                 End If
 
-                Dim sksk As ArrayList
+                Dim SortedSubKeys As ArrayList
 
-                sksk = New ArrayList(WMIRR.SubKeyKeys)
+                SortedSubKeys = New ArrayList(WMIRR.SubKeyKeys)
                 ' The subkey names are copied and sorted, so packages appear in a stable order by
                 ' key name, not in registry enumeration order.
-                sksk.Sort()
+                SortedSubKeys.Sort()
 
-                For Each CurrentKey In sksk
+                For Each CurrentKey In SortedSubKeys
 
                     ' The four values are reset for every key. This stops values from the previous
                     ' package from appearing on a key that lacks them.

@@ -2711,9 +2711,9 @@ Module Utils
 			Dim TableTitle As New ArrayList
 			Dim TheVertical As VerticalOperation
 			Dim TableVertical As New ArrayList
-			Dim VList As New ArrayList
+			Dim HeadingList As New ArrayList
 			Dim NegativeRedList As New ArrayList
-			Dim VOS As New ArrayList
+			Dim OneTableList As New ArrayList
 
 			' Get SQL and process queries in report
 			Dim QueryIndex As Integer = 0
@@ -2729,9 +2729,9 @@ Module Utils
 					' These parallel lists get entries only for queries that run, so index n in
 					' each list belongs to the nth table in ds.
 					TableTitle.Add(CStr(Row("Title")))
-					VList.Add(CBool(Row("Heading")))
+					HeadingList.Add(CBool(Row("Heading")))
 					NegativeRedList.Add(CBool(Row("NegativeRed")))
-					VOS.Add(CBool(Row("OneTable")))
+					OneTableList.Add(CBool(Row("OneTable")))
 					Index = 1
 					' Placeholders are numbered from 1, for example with Args = {"42","PC01"},
 					' "##ARG1#" becomes 42 and "##ARG2#" becomes PC01.
@@ -2829,7 +2829,7 @@ Module Utils
 
 			' When the first query sets ONETABLE, one outer HTML table holds every query's rows.
 			' Each later query without ONETABLE still opens its own table inside it.
-			If CBool(VOS(0)) Then
+			If CBool(OneTableList(0)) Then
 				SS.WriteLine("    <table cellspacing=""1"" cellpadding=""3"" width=""100%"" border=""1"" bordercolor=""#cccccc"">")
 			End If
 			Dim TableName As String
@@ -2837,7 +2837,7 @@ Module Utils
 			For Each dt In ds.Tables
 				' A query without ONETABLE gets its own HTML table, opened here and closed after
 				' its rows.
-				If Not CBool(VOS(Index)) Then
+				If Not CBool(OneTableList(Index)) Then
 					SS.WriteLine("    <table cellspacing=""1"" cellpadding=""3"" width=""100%"" border=""1"" bordercolor=""#cccccc"">")
 				End If
 
@@ -2900,8 +2900,8 @@ Module Utils
 						SS.WriteLine("        <td valign=""top"" colspan=""" & dt.Columns.Count & """ bordercolor=""#cccccc"" class=""boldorange"">" & MyEncode(Title) & "</td>")
 						SS.WriteLine("      </tr>")
 					End If
-					' Check VList.Item(Index) if true display heading "if present"
-					If CBool(VList.Item(Index)) Then
+					' Check HeadingList.Item(Index) if true display heading "if present"
+					If CBool(HeadingList.Item(Index)) Then
 						' The header row is written only when HEADING was left on. A HEADING false
 						' gives rows of data with no column names.
 						SS.WriteLine("      <tr>")
@@ -2942,14 +2942,14 @@ Module Utils
 
 				' Closes the table opened for this query. A shared outer table is closed only
 				' after the loop.
-				If Not CBool(VOS(Index)) Then
+				If Not CBool(OneTableList(Index)) Then
 					SS.WriteLine("    </table>")
 				End If
 				Index = Index + 1
 			Next
 
 			' Closes the outer table opened before the loop when the first query set ONETABLE.
-			If CBool(VOS(0)) Then
+			If CBool(OneTableList(0)) Then
 				SS.WriteLine("    </table>")
 			End If
 

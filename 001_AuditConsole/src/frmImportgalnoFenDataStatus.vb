@@ -551,7 +551,7 @@ Public Class frmImportgalnoFenDataStatus
 		API.PostMessage(Handle, WM_UPDATE_IMPORTSTATUS, 0, 0)
 	End Sub
 
-	Private Sub LoadAssetStatusdler(ByVal sender As Object, ByVal e As LoadAssetEventArgs) Handles m_LoadAsset.StatChanged
+	Private Sub LoadAssetStatus(ByVal sender As Object, ByVal e As LoadAssetEventArgs) Handles m_LoadAsset.StatChanged
 		m_ProgressMax = e.MaxProgress
 		m_Progress = e.Progress
 		API.PostMessage(Handle, WM_UPDATE_IMPORTSTATUS, 0, 0)

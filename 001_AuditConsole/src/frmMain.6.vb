@@ -617,7 +617,7 @@ EndOfStuff:
     ''' returns False on cancel or on an exception, which is logged.
     ''' </summary>
     Private Function ChooseLogon(ByRef SystemName As String, ByRef UserID As String, ByRef Password As String, ByVal UseLast As Boolean) As Boolean
-        Dim Anfser As DialogResult
+        Dim Answer As DialogResult
         Dim fLogOn As frmLogon
 
         ChooseLogon = False
@@ -639,8 +639,8 @@ EndOfStuff:
                     fLogOn.txtUserID.Text = lastUserID
                     fLogOn.txtPassword.Text = lastPassword
                     fLogOn.lblRemoteSystem.Text = SystemName
-                    Anfser = fLogOn.ShowDialog(Me)
-                    If (Anfser = Windows.Forms.DialogResult.OK) Then
+                    Answer = fLogOn.ShowDialog(Me)
+                    If (Answer = Windows.Forms.DialogResult.OK) Then
                         UserID = fLogOn.txtUserID.Text
                         Password = fLogOn.txtPassword.Text
                         lastUserID = fLogOn.txtUserID.Text

@@ -523,7 +523,7 @@ Public Class frmSoftwareLicense
         Dim AddEnabled As Boolean
         Dim strValue As String
         Dim ParentNode As Infragistics.Win.UltraWinTree.UltraTreeNode
-        Dim strTag As Object
+        Dim NodeTag As Object
 
         Try
             btnAdd.Enabled = False
@@ -535,17 +535,17 @@ Public Class frmSoftwareLicense
             ParentNode = UltraTree1.SelectedNodes(0)
             strValue = Nothing
 
-            strTag = ParentNode.Tag
-            If strTag Is Nothing Then
+            NodeTag = ParentNode.Tag
+            If NodeTag Is Nothing Then
                 Exit Sub
             Else
-                Select Case strTag.GetType.Name
+                Select Case NodeTag.GetType.Name
                     Case "ArrayList"
-                        AL = CType(strTag, ArrayList)
+                        AL = CType(NodeTag, ArrayList)
                         strValue = CStr(AL.Item(0))
 
                     Case "String"
-                        strValue = CStr(strTag)
+                        strValue = CStr(NodeTag)
 
                 End Select
             End If
