@@ -614,16 +614,6 @@ Public Class frmInventoryUpdate
 
     End Sub
 
-    ''' <summary>
-    ''' Enables the auto button on the UI thread, whichever thread calls it.
-    ''' </summary>
-    Private Sub EnableAutoButton()
-        If Me.InvokeRequired Then
-            Me.Invoke(New DelegateSubNoArgs(AddressOf EnableAutoButton))
-        Else
-            btnAutoOnOff.Enabled = True
-        End If
-    End Sub
 
     ''' <summary>
     ''' Completion callback given to the import LoadAsset. It clears the row's checkbox and marks
@@ -1247,8 +1237,8 @@ skip:
                         ' AutoLoaderStateChanged keeps it disabled while auto is on.
                         m_LoadInvFiles = False
                         If Not m_AutoLoadRequired Then
+                            ' EnableSelection also enables the auto button, on the UI thread.
                             EnableSelection()
-                            EnableAutoButton()
                             UpdatePanelText(UltraStatusBar1, "Status", "Complete")
                         End If
 

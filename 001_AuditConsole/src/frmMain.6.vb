@@ -751,7 +751,6 @@ EndOfStuff:
         Dim oAudit As frmAudit
         Dim AssetSaved As String
         Dim WorkingDoc As New XmlDocument
-        Dim bSucces As Boolean = False
         Dim Answer As DialogResult = Nothing
         ' Create User / Password table
         Dim dtGroupUsers As DataTable = GroupUserPasswordTable()

@@ -565,7 +565,7 @@ Public Class frmTableFieldMapper
     ''' <summary>
     ''' Replaces the whole ctlColumnMap table with the grid contents. The designer gives btnOK the
     ''' DialogResult Cancel, so a modal caller gets Cancel from this button as well as from the
-    ''' Cancel button. If saving fails, the dialog stays open with the old mappings put back.
+    ''' Cancel button. If saving fails, the transaction is rolled back and the dialog stays open.
     ''' </summary>
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         ' Ok all operations
@@ -573,19 +573,15 @@ Public Class frmTableFieldMapper
         Dim Pos As Integer
         Dim TmpString As String
         Dim UpdateString As String
-        Dim SavedMaps As New DataTable
-        Dim MapsDeleted As Boolean = False
         Try
-            ' Keep the current mappings so they can be written back if saving fails
-            db.FillDataTable("SELECT [Table], [Column], ColumnHeading FROM ctlColumnMap", SavedMaps)
+            ' The delete and the inserts are one transaction, so a failed save keeps the old mappings
+            db.BeginTransaction()
             ' Save ctlColumnMap
             ' First delete all rows
             UpdateString = "DELETE FROM ctlColumnMap"
             ' Every existing mapping is deleted before the grid rows are inserted. If a later
-            ' statement throws, the loop stops at that row, and the saved mappings are written
-            ' back.
+            ' statement throws, the loop stops at that row, and the transaction is rolled back.
             db.ExecuteNonQuery(UpdateString)
-            MapsDeleted = True
 
             ' Loop thru each row and create a new entry 
             Dim aTable() As String
@@ -609,33 +605,15 @@ Public Class frmTableFieldMapper
                 ' values can sit inside the quoted SQL literals.
                 db.ExecuteNonQuery(UpdateString)
             Next
+            db.Commit()
         Catch ex As Exception
+            db.RollBack()
             LogError(cMyClass & "btnOK_Click", ex, False)
-            If MapsDeleted Then RestoreMappings(SavedMaps)
             ' Keep the dialog open
             DialogResult = DialogResult.None
         End Try
 
     End Sub
-
-    ''' <summary>
-    ''' Writes the given mappings back into ctlColumnMap, replacing its contents.
-    ''' </summary>
-    Private Sub RestoreMappings(ByVal SavedMaps As DataTable)
-        Try
-            db.ExecuteNonQuery("DELETE FROM ctlColumnMap")
-            For Each SavedRow As DataRow In SavedMaps.Rows
-                db.ExecuteNonQuery("INSERT INTO ctlColumnMap([Table], [Column], ColumnHeading) VALUES(" & SqlValue(SavedRow(0)) & ", " & SqlValue(SavedRow(1)) & ", " & SqlValue(SavedRow(2)) & ")")
-            Next
-        Catch ex As Exception
-            LogError(cMyClass & "RestoreMappings", ex, False)
-        End Try
-    End Sub
-
-    Private Function SqlValue(ByVal Value As Object) As String
-        If IsDBNull(Value) Then Return "NULL"
-        Return "'" & CStr(Value).Replace("'", "''") & "'"
-    End Function
 
     ''' <summary>
     ''' Filters typed characters anywhere in the grid. Letters, digits and spaces pass through, and
