@@ -532,8 +532,8 @@ Public Class DBAccess
 
     ''' <summary>
     ''' Tries the command up to four times, sleeping 500 ms after each OleDbException; any other
-    ''' exception is rethrown at once. If all four attempts fail with an OleDbException, the loop
-    ''' ends and the function returns Nothing without throwing.
+    ''' exception is rethrown at once. If all four attempts fail with an OleDbException, the last
+    ''' one is rethrown.
     ''' </summary>
     Private Function RunExecuteScalar(ByVal sqlcmd As String) As String
 
@@ -559,6 +559,7 @@ Public Class DBAccess
 
                 Catch ex As OleDbException
                     Trace.WriteLine(cMyClass & "RunExecuteScalar [" & CStr(nPassLoop) & "] Err " & ex.Message)
+                    If nPassLoop = 3 Then Throw
                     System.Threading.Thread.Sleep(500)
 
                 Catch ex As Exception
@@ -635,8 +636,9 @@ Public Class DBAccess
 
 
     ''' <summary>
-    ''' Follows the same retry rules as RunExecuteScalar; after four OleDbExceptions it returns ""
-    ''' instead of a count.
+    ''' Retries as RunExecuteScalar does, but after four OleDbExceptions it returns "" instead of a
+    ''' count: DeleteAID deletes by AID from every table ctlAssetTableMap names, Win32_WindowsSecurity
+    ''' too, which is no table, and that failure is passed over here.
     ''' </summary>
     Private Function RunExecuteNonQuery(ByRef sqlcmd As String) As String
 
@@ -737,8 +739,7 @@ Public Class DBAccess
 
     ''' <summary>
     ''' Makes four attempts with 500 ms pauses, like the other Run routines. If all of them fail
-    ''' with an OleDbException, the table is left as the failed attempts left it and no exception is
-    ''' raised.
+    ''' with an OleDbException, the last one is rethrown.
     ''' </summary>
     Private Sub RunFillDataTable(ByRef sqlcmd As String, ByRef dt As DataTable)
         Trace.WriteLine(cMyClass & "RunFillDataTable Cmd = " & sqlcmd, "V")
@@ -763,6 +764,7 @@ Public Class DBAccess
                     Exit Sub
                 Catch ex As OleDbException
                     Trace.WriteLine(cMyClass & "RunFillDataTable [" & CStr(nPassLoop) & "] Err " & ex.Message)
+                    If nPassLoop = 3 Then Throw
                     System.Threading.Thread.Sleep(500)
                 Catch ex As Exception
                     ' Do not retry any other type of exception

@@ -60,7 +60,7 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
-    Public Sub AFailingStatementIsTriedFourTimesThenReportedAsNoResult()
+    Public Sub AFailingStatementIsTriedFourTimesThenGivesNoResultAndAFailingQueryThrows()
         Dim db As DBAccess = OpenNewDatabase()
         Assert.Equal("1", db.ExecuteNonQuery("INSERT INTO LicenseTypes (LicenseType) VALUES ('Campus')"))
 
@@ -70,9 +70,9 @@ Public Class DatabaseTests
         Assert.True(watch.ElapsedMilliseconds >= 1900, "retried for " & watch.ElapsedMilliseconds & " ms")
 
         Assert.Null(db.ExecuteScalar("SELECT LicenseType FROM LicenseTypes WHERE LicenseType = 'Nothing like it'"))
-        Dim dt As New DataTable
-        db.FillDataTable("SELECT * FROM NoSuchTable", dt)
-        Assert.Equal(0, dt.Rows.Count)
+        ' A query that fails all four times reports its error: it is no empty result.
+        Assert.Contains("NoSuchTable", Assert.ThrowsAny(Of Runtime.InteropServices.ExternalException)(Sub() db.FillDataTable("SELECT * FROM NoSuchTable", New DataTable)).Message)
+        Assert.Contains("NoSuchTable", Assert.ThrowsAny(Of Runtime.InteropServices.ExternalException)(Sub() db.ExecuteScalar("SELECT COUNT(*) FROM NoSuchTable")).Message)
         Assert.Equal("1", db.ExecuteScalar("SELECT COUNT(*) FROM LicenseTypes WHERE LicenseType = 'campus'"))
         db.Shutdown()
     End Sub

@@ -226,6 +226,15 @@ Public Class ReportTests
         Query("UPDATE Asset SET AssetID = 'WORKGROUP\NEWPC01' WHERE AssetID = 'WORKGROUP\PC01'")
         Click("ID_ReQuery")
         Assert.Contains("WORKGROUP\NEWPC01", GridText())
+
+        ' A query of a table the database does not hold fails, and says so.
+        m_Answers.Handle(Of AuditConsole.frmSQLBuilder)(
+            Sub(builder)
+                builder.txtSQL.Text = "SELECT AssetID FROM Assets"
+                builder.btnOK.PerformClick()
+            End Sub)
+        Click("ID_SQLBuilder")
+        Assert.Contains(m_Answers.Messages, Function(m) m.Contains("The query failed to run"))
     End Sub
 
     <Fact>
