@@ -21,8 +21,8 @@ Public Sub Main()
 
   ' Exit codes used below: 100 means no arguments or an unexpected error, 101 means a wrong
   ' parameter count, and 900 means the COM classes could not be created. Otherwise the code comes
-  ' from CInt of the action's Boolean result. An unknown command keeps this initial -1.
-  Dim lExitCode As Integer = -1               'assume failure
+  ' from CInt of the action's Boolean result. An unknown command, or none, keeps this initial 100.
+  Dim lExitCode As Integer = 100              'assume failure
 
   '--- load our settings
   UserSettings.LoadUserSettings()
@@ -64,7 +64,7 @@ Public Sub Main()
       Dim lOffset As Integer = lCmdLine.IndexOf(""""c, 1)
       lCmdLine = lCmdLine.Remove(0, lOffset + 1)
     ElseIf (lCmdLine.StartsWith(Environment.GetCommandLineArgs()(0))) Then
-      ' Mono does not quote the program path: it is cut off the same way.
+      ' An unquoted program path, as Mono gives it, is cut off the same way.
       lCmdLine = lCmdLine.Remove(0, Environment.GetCommandLineArgs()(0).Length)
     End If
 

@@ -312,6 +312,8 @@ Public Class DatabaseTests
 
         Assert.Equal(101, JetUtils("CreateJetDBFile," & master))
         Assert.Equal(0, JetUtils("CreateJetDBFile," & master & ",False"))
+        ' A command it does not know is a failure, not the success code.
+        Assert.Equal(100, JetUtils("CompactDataBase," & linked & "," & compacted))
     End Sub
 
     ' ---- helpers ----
