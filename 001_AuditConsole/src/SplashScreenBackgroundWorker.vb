@@ -6,8 +6,8 @@ Imports System.Windows.Forms
 Public Class SplashScreenBackgroundWorker
     Private WithEvents m_SplashScreenBW As BackgroundWorker
     ''' <summary>
-    ''' Replaced by a new form on the worker thread when the splash screen starts; CloseSplashScreen
-    ''' closes whichever instance the field holds at that moment.
+    ''' Replaced by a new form when the splash screen starts, before the worker runs it, so
+    ''' CloseSplashScreen always closes the form the worker shows.
     ''' </summary>
     Private m_frmSplashScreen As frmSplashScreen = New frmSplashScreen
     Private m_Running As Boolean
@@ -28,6 +28,7 @@ Public Class SplashScreenBackgroundWorker
 
     Public Sub ShowSplashScreen()
         m_Running = True
+        m_frmSplashScreen = New frmSplashScreen
         m_SplashScreenBW = New BackgroundWorker
         m_SplashScreenBW.RunWorkerAsync()
     End Sub
@@ -42,9 +43,9 @@ Public Class SplashScreenBackgroundWorker
 
     Private Sub m_SplashScreenBW_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles m_SplashScreenBW.DoWork
         System.Windows.Forms.Application.EnableVisualStyles()
-        m_frmSplashScreen = New frmSplashScreen
         ' Application.Run gives the worker thread its own message loop and blocks it until the
-        ' form closes, which ends the worker.
+        ' form closes, which ends the worker. A form already closed before it ran was disposed, and
+        ' Run then throws, which also ends the worker.
         System.Windows.Forms.Application.Run(m_frmSplashScreen)
     End Sub
 End Class

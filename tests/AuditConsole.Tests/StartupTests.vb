@@ -35,6 +35,22 @@ Public Class StartupTests
     End Sub
 
     <Fact>
+    Public Sub SplashScreenClosedRightAfterItIsShownGoesAway()
+        TestDatabase.LoadSettings()
+        Dim splash As New AuditConsole.SplashScreenBackgroundWorker
+        ' As a main window that loads quickly does: closed before the worker has put it up.
+        splash.ShowSplashScreen()
+        splash.CloseSplashScreen()
+        Threading.Thread.Sleep(3000)
+        Dim open As AuditConsole.frmSplashScreen() = System.Windows.Forms.Application.OpenForms.OfType(Of AuditConsole.frmSplashScreen)().ToArray()
+        For Each f As AuditConsole.frmSplashScreen In open
+            f.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf f.Close))
+        Next
+
+        Assert.Empty(open)
+    End Sub
+
+    <Fact>
     Public Sub HelpSwitchShowsTheUsageAndEnds()
         Using console As Process = ConsoleProcess.Start("/H")
             ConsoleProcess.Answer(ConsoleProcess.WaitForWindow("AuditConsole"), console)
