@@ -128,9 +128,19 @@ Public Class frmAddAssetsToGroup
     Protected Overrides Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Trace.WriteLine("frmGroupPropertiesBuilder.btnOK_Click")
 
-        ' If any row lacks a value, nothing is saved and the dialog stays open.
+        ' If any row lacks a value, nothing is saved and the dialog stays open. The save is one
+        ' transaction: when it fails part way, the group keeps its old rows and the dialog stays
+        ' open.
         If Me.AllFieldsHaveValues() Then
-            Me.UpdateUserGroupProperties()
+            Me.db.BeginTransaction()
+            Try
+                Me.UpdateUserGroupProperties()
+                Me.db.Commit()
+            Catch ex As Exception
+                Me.db.RollBack()
+                LogError(cMyClass & "btnOK_Click", ex, False)
+                Exit Sub
+            End Try
             Me.DialogResult = Windows.Forms.DialogResult.OK
             ' Hidden rather than closed, so the form object and its DialogResult remain usable
             ' after ShowDialog returns.
