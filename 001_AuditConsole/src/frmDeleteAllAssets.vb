@@ -74,13 +74,16 @@ Partial Public Class frmDeleteAllAssets
                 ' An empty list leaves without deleting anything and skips the delete-all path,
                 ' yet still ends with OK.
                 If m_ToDeleteList.Count = 0 Then Exit Try
-                Text = "Delete selected assets"
-                ProgressBar1.Maximum = m_ToDeleteList.Count
+                ' The form's controls are set on its own thread, through Invoke.
+                Invoke(New MethodInvoker(Sub()
+                                             Text = "Delete selected assets"
+                                             ProgressBar1.Maximum = m_ToDeleteList.Count
+                                         End Sub))
                 loop1 = 0
                 For Each row As Object In m_ToDeleteList
                     ' The bar shows items already finished, so 4 items show 0, 1, 2 and 3 and
                     ' never reach Maximum.
-                    ProgressBar1.Value = loop1
+                    Invoke(New MethodInvoker(Sub() ProgressBar1.Value = loop1))
                     System.Windows.Forms.Application.DoEvents()
                     System.Threading.Thread.Sleep(50)
                     ' The pause just before this check gives a Cancel click time to register
@@ -101,11 +104,11 @@ Partial Public Class frmDeleteAllAssets
 
 			Dim dt As New DataTable
 			db.FillDataTable("SELECT AID FROM Asset", dt)
-			ProgressBar1.Maximum = dt.Rows.Count
+			Invoke(New MethodInvoker(Sub() ProgressBar1.Maximum = dt.Rows.Count))
 			loop1 = 0
 
 			For Each dr As DataRow In dt.Rows
-				ProgressBar1.Value = loop1
+				Invoke(New MethodInvoker(Sub() ProgressBar1.Value = loop1))
 				System.Windows.Forms.Application.DoEvents()
 				System.Threading.Thread.Sleep(50)
 				If m_StopNow Then Exit Try
