@@ -54,6 +54,13 @@ Public Class NetworkUtils
     End Function
 
     ''' <summary>
+    ''' Releases the handle that IcmpCreateFile returned.
+    ''' </summary>
+    Private Shared Function IcmpCloseHandle(ByVal IcmpHandle As IntPtr) As Boolean
+        Return Global.Win32.Icmp.IcmpCloseHandle(IcmpHandle)
+    End Function
+
+    ''' <summary>
     ''' RequestData is marshalled with VBByRefStr, so the VB string's characters are passed by
     ''' reference. The Integer result is the number of replies written to ReplyBuffer.
     ''' </summary>
@@ -93,8 +100,9 @@ Public Class NetworkUtils
     Private Const ICMP_STATUS_GENERAL_FAILURE As Integer = 11050
 
     ''' <summary>
-    ''' Only the first address from GetHostEntry is tried, and it is returned through IP. A name
-    ''' that fails to resolve throws, is logged, and gives False.
+    ''' Only the first IPv4 address from GetHostEntry is tried, as the echo takes four address
+    ''' bytes, and it is returned through IP. A name that fails to resolve throws, is logged, and
+    ''' gives False.
     ''' </summary>
     Public Function Ping(ByVal sIP As String, _
         Optional ByRef IP As IPAddress = Nothing, _
@@ -102,7 +110,7 @@ Public Class NetworkUtils
         Optional ByRef RoundTrip As Integer = 0) _
         As Boolean
         Try
-            IP = Dns.GetHostEntry(sIP).AddressList(0)
+            IP = Array.Find(Dns.GetHostEntry(sIP).AddressList, Function(a) a.AddressFamily = Sockets.AddressFamily.InterNetwork)
             Return Ping(IP, Reply, RoundTrip)
         Catch ex As Exception
             LogError(cMyClass & "Ping", ex, False)
@@ -112,7 +120,8 @@ Public Class NetworkUtils
 
     ''' <summary>
     ''' Pings with a one-character payload "x" and TTL 255. Reply receives the status text and
-    ''' RoundTrip the reply's RoundTripTime. The result is True only when Status is 0.
+    ''' RoundTrip the reply's RoundTripTime. The result is True only when a reply came back with
+    ''' Status 0.
     ''' </summary>
     Public Function Ping(ByVal IP As IPAddress, _
        Optional ByRef Reply As String = "", _
@@ -159,13 +168,14 @@ Public Class NetworkUtils
             ' and ReplySize tells the native side how large iPing is.
             lRead = IcmpSendEcho(hFile, lDestination, sBuffer, sBuffer.Length, _
                 ICMPOptions, iPing, Runtime.InteropServices.Marshal.SizeOf(iPing), 30)
+            IcmpCloseHandle(hFile)
             ' Status and RoundTripTime are read from iPing whatever lRead returned.
             Reply = EvaluatePingResponse(iPing.Status)
             RoundTrip = iPing.RoundTripTime
             '
-            ' If the status reply is zero (ICMP_Success) then we have a
-            '  successful ping. Any other return code is an error value.
-            If iPing.Status = ICMP_SUCCESS Then
+            ' If a reply came back and its status is zero (ICMP_Success) then we
+            '  have a successful ping. Any other return code is an error value.
+            If lRead > 0 AndAlso iPing.Status = ICMP_SUCCESS Then
                 bData = True
             End If
 

@@ -9,6 +9,11 @@ Namespace Win32
             Return New IntPtr(1)
         End Function
 
+        ''' <summary>The handle above holds nothing, so there is nothing to release.</summary>
+        Public Shared Function IcmpCloseHandle(ByVal IcmpHandle As IntPtr) As Boolean
+            Return True
+        End Function
+
         ''' <summary>Returns the number of replies (0 or 1); Status is 0 on success, else 11010 (timed out),
         ''' 11003 (host unreachable) and so on, as IPStatus shares the IP_STATUS values; 11050 when no echo could be sent.</summary>
         Public Shared Function IcmpSendEcho(ByVal IcmpHandle As IntPtr, ByVal DestinationAddress As Integer, ByVal RequestData As String, _
