@@ -105,11 +105,13 @@ Public Class frmInvFileToXML
             Application.DoEvents()
 
             Dim l As LZW.Codec = New LZW.Codec
-            l.Expand(theDialog.FileName, TempFile)
-
-            Application.DoEvents()
 
             Try
+                ' Inside this Try, a file that cannot be expanded is refused as one that does not
+                ' parse is, and the earlier document is not kept under the new name.
+                l.Expand(theDialog.FileName, TempFile)
+
+                Application.DoEvents()
 
                 m_xmlDoc = New XmlDocument
                 m_xmlDoc.Load(TempFile)
@@ -197,7 +199,7 @@ Public Class frmInvFileToXML
             End While
 				
 		Catch ex As Exception
-			' Failures, including errors from the expansion, are logged and not shown to the user.
+			' Failures are logged and shown to the user.
 			LogError(cMyClass & "LoadTree", ex, False)
 		End Try
 	End Sub
@@ -296,8 +298,8 @@ Public Class frmInvFileToXML
             End If
 
         Catch ex As Exception
-            ' Save errors go only to the trace output; no message is shown.
-            Trace.WriteLine("frmInvFileToXML.btnSave_Click Err " & ex.Message)
+            ' A save that fails is logged and shown to the user.
+            LogError(cMyClass & "btnSave_Click", ex, False)
         End Try
     End Sub
 

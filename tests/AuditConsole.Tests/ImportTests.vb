@@ -279,4 +279,32 @@ Public Class ImportTests
             Assert.Equal(1, shown)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub InvViewerRefusesAFileItCannotExpandAndKeepsNoEarlierOneUnderItsName()
+        TestDatabase.LoadSettings()
+        Dim folder As String = NewFolder()
+        Dim good As String = WriteInv(folder, "WORKGROUP\PC01")
+        Dim notes As String = Path.Combine(folder, "notes.inv")
+        File.WriteAllText(notes, String.Concat(Enumerable.Repeat("This is not an inventory file at all. ", 300)))
+        Using viewer As New AuditConsole.frmInvFileToXML
+            Dim shown As Integer
+            PickFile(good, Sub() viewer.Show())
+            Assert.Contains("WORKGROUP_PC01.inv", viewer.Text)
+
+            PickFile(notes, Sub() shown = Dialogs.CloseEach(Of AuditConsole.frmShowMessage)(Sub() viewer.btnBrowse.PerformClick()))
+
+            Assert.Equal(1, shown)
+            Assert.DoesNotContain("notes.inv", viewer.Text)
+        End Using
+    End Sub
+
+    ''' <summary>Runs the action, and answers the open-file dialog it shows as a user does: types the file's name and clicks Open.</summary>
+    Private Shared Sub PickFile(ByVal file As String, ByVal action As Action)
+        OptionsTests.Answer(Of Form)(action, Sub(f)
+                                                 If f.GetType().Name <> "DialogForm" Then Return
+                                                 f.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = "").Text = file
+                                                 f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                                             End Sub)
+    End Sub
 End Class

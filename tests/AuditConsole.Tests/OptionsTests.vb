@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 Public Class OptionsTests
 
     ''' <summary>Does what a user does in each form of type T that opens during action, once per form, on its own thread.</summary>
-    Private Shared Function Answer(Of T As Form)(ByVal action As Action, ByVal respond As Action(Of T)) As Integer
+    Friend Shared Function Answer(Of T As Form)(ByVal action As Action, ByVal respond As Action(Of T)) As Integer
         Dim answered As New List(Of Form)
         Dim running As Boolean = True
         Dim watcher As New Thread(Sub()
