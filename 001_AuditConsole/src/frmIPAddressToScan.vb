@@ -140,8 +140,8 @@ Public Class frmIPAddressToScan
         Trace.WriteLine("frmIPAddressToScan.btnOK_Click")
         Try
             ' Copies values by column position 0 and 1, so both tables must keep their columns in
-            ' the same order. If the copy throws, the error is logged and DialogResult is still
-            ' set to OK below.
+            ' the same order. If the copy throws, the error is logged and the dialog ends with
+            ' Abort, so the caller does not take the list as changed.
             dtNetworkScanList.Rows.Clear()
             Dim nrowsource As DataRow
             Dim nrow As DataRow
@@ -151,10 +151,11 @@ Public Class frmIPAddressToScan
                 nrow(1) = nrowsource(1)
                 dtNetworkScanList.Rows.Add(nrow)
             Next
+            Me.DialogResult = Windows.Forms.DialogResult.OK
         Catch ex As Exception
             Utils.LogError("frmIPAddressToScan.btnOK_Click", ex, False)
+            Me.DialogResult = Windows.Forms.DialogResult.Abort
         End Try
-        Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
 
