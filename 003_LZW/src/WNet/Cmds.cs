@@ -151,7 +151,8 @@ namespace WNet
         /// <summary>
         /// Enumerates the children of resource o, or of the network root when o is null, and
         /// appends each one to r under a key built from prefix s. The key is s, a dot and the
-        /// entry's position i in the current batch, so with s = "0" the third entry becomes "0.2".
+        /// entry's position n among all the container's entries, counted across batches, so with
+        /// s = "0" the third entry becomes "0.2".
         /// A root call with empty s gives bare "0", "1" and so on. A failed open returns without
         /// adding anything, so that branch simply has no children.
         /// </summary>
@@ -168,7 +169,7 @@ namespace WNet
                 if (res != 0)
                     return;
 
-                int iCount, i;
+                int iCount, i, n = 0;
                 // Each recursion level allocates its own 16384-byte batch buffer, so a parent's
                 // entries stay intact while a child is enumerated.
                 int dw = 16384;
@@ -194,9 +195,10 @@ namespace WNet
                         {
                             string szKey;
                             if (s.Length == 0)
-                                szKey = i.ToString();
+                                szKey = n.ToString();
                             else
-                                szKey = s + "." + i.ToString();
+                                szKey = s + "." + n.ToString();
+                            n++;
 
                             // PtrToStructure copies the pointed-to text into managed strings, so
                             // nr keeps its values after the buffer is reused.
