@@ -9,9 +9,10 @@ Namespace Win32
             Return New IntPtr(1)
         End Function
 
-        ''' <summary>The handle above holds nothing, so there is nothing to release.</summary>
+        ''' <summary>The handle above holds nothing to release; as ICMP.DLL does, it answers whether the handle is one
+        ''' IcmpCreateFile gives.</summary>
         Public Shared Function IcmpCloseHandle(ByVal IcmpHandle As IntPtr) As Boolean
-            Return True
+            Return IcmpHandle = IcmpCreateFile()
         End Function
 
         ''' <summary>Returns the number of replies (0 or 1); Status is 0 on success, else 11010 (timed out),
